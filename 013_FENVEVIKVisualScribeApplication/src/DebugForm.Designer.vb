@@ -1,0 +1,4 @@
+Partial Class DebugForm
+    Inherits System.Windows.Forms.Form
+
+End Class
