@@ -599,7 +599,7 @@ Partial Public Class ScriptEditControl
 
                         ' A block ending in another open bracket means a further argument group
                         ' follows, so the loop goes on.
-                        If Right(sBlockContents, 1) = BRACKET_OPEN Then
+                        If Strings.Right(sBlockContents, 1) = BRACKET_OPEN Then
                             bDone = True
                         Else
                             bDone = False

@@ -679,4 +679,5 @@ Public Enum ItemType As Integer
     itPlainText = 0
     itToken = 1
     itComment = 2
+    itBuiltIn = 3
 End Enum
