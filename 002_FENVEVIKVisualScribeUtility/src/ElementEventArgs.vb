@@ -1,20 +1,20 @@
 Imports System.Drawing
 
-Public Class ElementEventArgs
+''' <summary>
+''' Keys of several elements (a selection) in one event. The single-key args are the engine's
+''' Engine.ElementEventArgs, which the classes below extend.
+''' </summary>
+Public Class ElementsEventArgs
     Inherits System.EventArgs
 
-    ''' <summary>
-    ''' Public field rather than a property. The constructor sets it, but handlers can still
-    ''' overwrite it.
-    ''' </summary>
-    Public ElementKey As String
-    Public Sub New(ByVal vsElementKey As String)
-        ElementKey = vsElementKey
+    Public ElementKeys() As String
+    Public Sub New(ByVal vsElementKeys() As String)
+        ElementKeys = vsElementKeys
     End Sub
 End Class
 
 Public Class ElementPositionEventArgs
-    Inherits ElementEventArgs
+    Inherits Engine.ElementEventArgs
 
     Public Point As Point
     Public Sub New(ByVal vsElement As String, ByVal voPoint As Point)
@@ -25,14 +25,14 @@ End Class
 
 
 Public Class ElementIOEventArgs
-    Inherits ElementEventArgs
+    Inherits Engine.ElementEventArgs
 
     Public Input As Boolean
-    Public NodeIndex As Integer
-    Public Sub New(ByVal vsElement As String, ByVal vbInput As Boolean, ByVal vnIndex As Integer)
+    Public NodeKey As String
+    Public Sub New(ByVal vsElement As String, ByVal vbInput As Boolean, ByVal vsNodeKey As String)
         MyBase.New(vsElement)
         Input = vbInput
-        NodeIndex = vnIndex
+        NodeKey = vsNodeKey
     End Sub
 End Class
 ''' <summary>
@@ -44,15 +44,15 @@ Public Class NodeLinkEventArgs
 
     Public FromElementKey As String
     Public FromElementInput As Boolean
-    Public FromNodeIndex As Integer
+    Public FromNodeKey As String
     ''' <summary>
     ''' The first three arguments go to the base class. The last three fill the From fields, so
-    ''' vnNodeIndex becomes FromNodeIndex, not NodeIndex.
+    ''' vsFromNodeKey becomes FromNodeKey, not NodeKey.
     ''' </summary>
-    Public Sub New(ByVal vsElementKey As String, ByVal vbInput As Boolean, ByVal vnIndex As Integer, _
-    ByVal vsFromElementKey As String, ByVal vbFromElementInput As Boolean, ByVal vnNodeIndex As Integer)
-        MyBase.New(vsElementKey, vbInput, vnIndex)
-        FromNodeIndex = vnNodeIndex
+    Public Sub New(ByVal vsElementKey As String, ByVal vbInput As Boolean, ByVal vsNodeKey As String, _
+    ByVal vsFromElementKey As String, ByVal vbFromElementInput As Boolean, ByVal vsFromNodeKey As String)
+        MyBase.New(vsElementKey, vbInput, vsNodeKey)
+        FromNodeKey = vsFromNodeKey
         FromElementInput = vbFromElementInput
         FromElementKey = vsFromElementKey
     End Sub

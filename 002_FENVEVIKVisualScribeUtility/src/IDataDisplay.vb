@@ -12,9 +12,8 @@ Imports FENVEVIK.VisualScribe.Engine
 Public Interface IDataDisplay
 
     ''' <summary>Initialises the User control by providing it with the data to be displayed.</summary>
-    ''' <param name="voData">The XML Node component of the data to be displayed.</param>
-    ''' <param name="voObject">The Custom object component of the data to be displayed.</param>
+    ''' <param name="voNode">The Node that contains the data to be displayed.</param>
     <Description("Initialises the User control by providing it with the data to be displayed.")> _
-    Sub DisplayData(<Description("The XML Node component of the data to be displayed.")> ByVal voData As XmlNode, <Description("The Custom object component of the data to be displayed.")> ByVal voObject As Object)
+    Sub DisplayData(<Description("The Node that contains the data to be displayed.")> ByVal voNode As Engine.Node)
 
 End Interface

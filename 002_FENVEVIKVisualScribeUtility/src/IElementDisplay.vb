@@ -10,10 +10,10 @@ Imports System
 Public Interface IElementDisplay
     ''' <summary>
     ''' The two overloads let a display be built either for one element or for a whole script
-    ''' template.
+    ''' template, with the number of inputs and outputs to show.
     ''' </summary>
-    Sub Init(ByRef voElement As Engine.Element)
-    Sub Init(ByRef voScriptTemplate As Engine.ScriptTemplate)
+    Sub Init(ByRef voElement As Engine.Element, ByVal vnInputs As Integer, ByVal vnOutputs As Integer)
+    Sub Init(ByRef voScriptTemplate As Engine.ScriptTemplate, ByVal vnInputs As Integer, ByVal vnOutputs As Integer)
     Sub Refresh()
     ''' <summary>
     ''' Being the default property, display(i) returns the position of input i, the same as

@@ -33,10 +33,10 @@ Public Class Intellisense
 
         oBIFs = New BuiltInFunctions
 
-        ' The menu collection is 1-based.
-        For nPos = 1 To oMenu.Count()
+        ' The menu collection is 0-based.
+        For nPos = 0 To oMenu.Count() - 1
             oItem = oMenu.Item(nPos)
-            If oItem.nItemType = DropDownType.eFuncAndVar Then
+            If oItem.nItemType = DropDownType.ddtBuiltInItem Then
                 Try
                     Call oBIFs.Add(oItem.sText)
                 Catch
@@ -64,12 +64,12 @@ Public Class Intellisense
         oLocal = New DropDownItems
 
 
-        oLocal.Add(New DropDownItem("IF", DropDownType.eFuncAndVar))
-        oLocal.Add(New DropDownItem("RAISEERROR", DropDownType.eFuncAndVar))
-        oLocal.Add(New DropDownItem("WARNING", DropDownType.eFuncAndVar))
+        oLocal.Add(New DropDownItem("IF", , DropDownType.ddtBuiltInItem))
+        oLocal.Add(New DropDownItem("RAISEERROR", , DropDownType.ddtBuiltInItem))
+        oLocal.Add(New DropDownItem("WARNING", , DropDownType.ddtBuiltInItem))
 
         'Called only by Template that includes (ME)
-        Dim ME_MenuItem As New DropDownItem("ME", DropDownType.eFuncAndVar)
+        Dim ME_MenuItem As New DropDownItem("ME", , DropDownType.ddtBuiltInItem)
         Dim ME_SubItems As New DropDownItems()
         ' The ME submenu lists the functions of clsParserMe for the given template. With no
         ' template, Nothing is passed as the context.
@@ -96,14 +96,14 @@ Public Class Intellisense
         Dim colDefs As Collection
         Dim nPos As Integer
 
-        colDefs = voElement.Template.VarDefinitions(FENVEVIK.VisualScribe.Engine.enumKeyBy.eByKey)
+        colDefs = Utility.VarDefsInTemplateScope(voElement.Template, Nothing, False)
 
         For nPos = 1 To colDefs.Count()
             Dim oDef As FENVEVIK.VisualScribe.Engine.VarDefinition
             oDef = colDefs(nPos)
             ' With vbPropertiesOnly False every definition is added. With True only property
             ' definitions are added, which is how parent elements contribute.
-            If Not vbPropertiesOnly Or oDef.DefType = enumVarDefType.enumVarDefProperty Then
+            If Not vbPropertiesOnly Or oDef.DefType = enumVarDefType.vdtProperty Then
                 pBuildNodes(oDef, voMenu, vcolTypesDone, voElement)
             End If
         Next
@@ -126,11 +126,11 @@ Public Class Intellisense
         Dim nPos As Integer
         Dim oDef As VarDefinition
 
-        colDefs = voTemplate.VarDefinitions(FENVEVIK.VisualScribe.Engine.enumKeyBy.eByKey)
+        colDefs = Utility.VarDefsInTemplateScope(voTemplate, Nothing, False)
 
         For nPos = 1 To colDefs.Count()
             oDef = colDefs(nPos)
-            If Not vbPropertiesOnly Or oDef.DefType = enumVarDefType.enumVarDefProperty Then
+            If Not vbPropertiesOnly Or oDef.DefType = enumVarDefType.vdtProperty Then
                 pBuildNodes(oDef, voMenu, vcolTypesDone)
             End If
         Next
@@ -172,7 +172,7 @@ Public Class Intellisense
                     voMenu.Add(oItem)
                     oItem.SubItems = New DropDownItems()
                     'For Required functions which are not accessible to the user
-                    pAddFunctions(oItem.SubItems, New RequiredTemplateParser, voTemplate)
+                    pAddFunctions(oItem.SubItems, New Engine.RequiredTemplateParser, voTemplate)
                 End If
             End While
 
@@ -222,7 +222,7 @@ Public Class Intellisense
 
         ' The parser is always found through the definition's own template document, even when
         ' voForElement is given.
-        oParser = voVarDef.VarDefinitions.Template().Templates().Library.Document.Finder(FENVEVIK.VisualScribe.Engine.FindObjectType.eParserByType, sDataType)
+        oParser = voVarDef.VarDefinitions.Template().Templates().Library.Document.Finder(FENVEVIK.VisualScribe.Engine.FindObjectType.fotParser, sDataType)
 
         Dim oSubItems As DropDownItems
         oSubItems = Nothing 'Default if not yet defined in collection
@@ -231,7 +231,7 @@ Public Class Intellisense
             ' The key joins the data type and CStr of a Boolean. For example, a property of type
             ' "String" gives "StringTrue", so property and non-property definitions of one type
             ' are looked up separately. A missing key leaves oSubItems Nothing.
-            oSubItems = vcolSubLists(sDataType & CStr(voVarDef.DefType = enumVarDefType.enumVarDefProperty))
+            oSubItems = vcolSubLists(sDataType & CStr(voVarDef.DefType = enumVarDefType.vdtProperty))
         Catch
         End Try
 
@@ -248,7 +248,7 @@ Public Class Intellisense
         pAddToSubItems(oSubItems, "NODE.DATATYPE")  'For arrays (May never be used with non-array defs)
         pAddToSubItems(oSubItems, "NODE.NAME")
         pAddToSubItems(oSubItems, "NODE.DESCRIPTION")
-        If voVarDef.DefType = enumVarDefType.enumVarDefGrammarElement Then
+        If voVarDef.DefType = enumVarDefType.vdtInput Then
             pAddToSubItems(oSubItems, "NODE.ISCONNECTED")
             pAddToSubItems(oSubItems, "NODE.SOURCE.NAME")
             pAddToSubItems(oSubItems, "NODE.SOURCE.DATATYPE")

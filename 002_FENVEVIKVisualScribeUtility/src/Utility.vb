@@ -99,7 +99,9 @@ Public Class Utility
 
         'Find the parser which passed in is for
         oMatchParser = poParser(voForTemplate.Templates.Library.Document, vsMatchType)
-        For Each parser As ParserBaseClass In voForTemplate.Templates.Library.Document.Finder(FindObjectType.Parsers)
+        Dim oFinder As Engine.FindObject = voForTemplate.Templates.Library.Document.Finder
+        For nParser As Integer = 1 To oFinder.Count(FindObjectType.fotParser)
+            Dim parser As ParserBaseClass = oFinder.Item(FindObjectType.fotParser, nParser)
             bCanCast = False
 
             If parser Is oMatchParser Then
@@ -182,10 +184,10 @@ Public Class Utility
                         Dim oFO As Engine.FindObject
                         oFO = voForTemplate.Templates.Library.Document.Finder()
                         Dim x As Integer
-                        For x = 1 To oFO.Count(Engine.FindObjectType.Parsers)
+                        For x = 1 To oFO.Count(Engine.FindObjectType.fotParser)
                             ' oMatchParser is reused as the loop variable, so after this loop
                             ' it no longer holds the parser for vsMatchType.
-                            oMatchParser = oFO.Item(Engine.FindObjectType.Parsers, x)
+                            oMatchParser = oFO.Item(Engine.FindObjectType.fotParser, x)
                             'Classify the cell variables as to whether they will be able
                             'to be made good on this because they are able to be reached
                             If oMatchParser.NativeType = sDataType OrElse oTestParser.CanCastDataFrom(oMatchParser) Then
@@ -240,15 +242,17 @@ Public Class Utility
     ''' properties, then parent template properties. Items are keyed by Key, so a later item
     ''' whose key is already present is dropped.
     ''' </summary>
-    Private Function pcolGetAllAvailVarDefs(ByVal voTemplate As FENVEVIK.VisualScribe.Engine.ScriptTemplate) As Collection
+    Private Function pcolGetAllAvailVarDefs(ByVal voTemplate As FENVEVIK.VisualScribe.Engine.ScriptTemplate, Optional ByVal vbIncludeRequired As Boolean = True) As Collection
         'Gets all of the written variables and any predefined ones
         Dim col As New Collection
-        Dim colNormal As Collection = voTemplate.VarDefinitions(Engine.enumKeyBy.GUID)
+        Dim colNormal As ScriptTemplate.VarDefinitionRODictionary = voTemplate.VarDefinitions(Engine.enumKeyBy.Key)
         Dim oVar As FENVEVIK.VisualScribe.Engine.VarDefinition
         Dim nCnt As Integer
-        For Each oVar In colNormal
+        For Each deNormal As DictionaryEntry In colNormal
+            oVar = deNormal.Value
             col.Add(oVar, oVar.Key)
         Next
+        If Not vbIncludeRequired Then Return col
 
         Dim reqItems As Engine.RequiredItems = voTemplate.RequiredItems
         For nCnt = 1 To reqItems.PredefinedPropertyCount
@@ -293,7 +297,7 @@ Public Class Utility
 
     Private Function poParser(ByVal voDoc As Engine.Document, ByVal vsType As String) As ParserBaseClass
         Dim oParser As ParserBaseClass
-        oParser = voDoc.Finder(Engine.FindObjectType.Parsers, vsType)
+        oParser = voDoc.Finder(Engine.FindObjectType.fotParser, vsType)
         Return oParser
     End Function
 
@@ -313,10 +317,10 @@ Public Class Utility
         ' passed in.
         roSourceElement = Nothing
         If voContextElement Is Nothing = False Then
-            roSourceNode = voContextElement.Template.VarDefinitions(Engine.enumKeyBy.GUID).Item(vsVarDefKey)
+            roSourceNode = voContextElement.Template.VarDefinitions(Engine.enumKeyBy.Key).Item(vsVarDefKey)
             ' Above the starting element only Property definitions count, so a non-property
             ' with the key is passed over there.
-            If Not roSourceNode Is Nothing AndAlso vbPropertiesOnly AndAlso roSourceNode.DefType <> enumVarDefType.Property Then
+            If Not roSourceNode Is Nothing AndAlso vbPropertiesOnly AndAlso roSourceNode.DefType <> enumVarDefType.vdtProperty Then
                 roSourceNode = Nothing
             End If
 
@@ -368,6 +372,24 @@ Public Class Utility
         End If
         voControl.Parent.Controls.Remove(voControl)
     End Sub
+
+    ''' <summary>
+    ''' Schema restrictions take Nothing, not "", to mean "any": an empty string gives Nothing.
+    ''' </summary>
+    Public Shared Function StringOrNothing(ByVal vsString As String) As String
+        If vsString = "" Then Return Nothing
+        Return vsString
+    End Function
+
+    ''' <summary>
+    ''' The Node definitions a template can see, keyed by Key: its own and, with vbIncludeRequired,
+    ''' the predefined and parent template properties it requires. voIgnoreVarDef is left out.
+    ''' </summary>
+    Public Shared Function VarDefsInTemplateScope(ByVal voTemplate As FENVEVIK.VisualScribe.Engine.ScriptTemplate, ByVal voIgnoreVarDef As FENVEVIK.VisualScribe.Engine.VarDefinition, ByVal vbIncludeRequired As Boolean) As Collection
+        Dim col As Collection = New Utility().pcolGetAllAvailVarDefs(voTemplate, vbIncludeRequired)
+        If voIgnoreVarDef IsNot Nothing AndAlso col.Contains(voIgnoreVarDef.Key) Then col.Remove(voIgnoreVarDef.Key)
+        Return col
+    End Function
 
     ''' <summary>
     ''' Char.IsWhiteSpace covers tabs, line breaks and Unicode spaces, so " a b" &amp; vbTab

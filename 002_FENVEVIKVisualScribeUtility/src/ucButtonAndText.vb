@@ -79,12 +79,19 @@ Partial Public MustInherit Class ucButtonAndText
         cmdOpen.Enabled = False
     End Sub
     Public Overridable Sub Init(ByVal voElement As FENVEVIK.VisualScribe.Engine.Element, ByVal vsPropertyKey As String) Implements IUserProperty.Init
+        TEInit(voElement, vsPropertyKey)
+        pRefresh()
+    End Sub
+    ''' <summary>
+    ''' Element setup; derived controls extend it (calling MyBase.TEInit first) before the text is
+    ''' shown.
+    ''' </summary>
+    Public Overridable Sub TEInit(ByVal voElement As FENVEVIK.VisualScribe.Engine.Element, ByVal vsPropertyKey As String)
         msProperty = vsPropertyKey
         ' The variable definition is looked up in the element's template by vsPropertyKey, so the
         ' key must name one of that template's properties.
         moVar = voElement.Template.Properties.Item(vsPropertyKey)
         moElem = voElement
-        pRefresh()
     End Sub
 
     Public Overridable Sub OnDataChanged()

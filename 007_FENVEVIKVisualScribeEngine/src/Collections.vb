@@ -168,7 +168,7 @@ End Class
 			' backslash, since the value is split on it later.
 			For vnInputNum = 1 To elem.Template.Inputs.Count
 				vsInputName = elem.Template.Inputs.Item(vnInputNum).Name
-				voInputNode = elem.Item(vsInputName)
+				voInputNode = elem.InputNode(vsInputName)
 				If Not voInputNode.SourceElement Is Nothing Then
 					' This Input node has a Source Element
 					vsElemKey = voInputNode.SourceElement.Key
@@ -248,10 +248,10 @@ End Class
 					vsOldKeysArr = vsNewSourceInput.Split("\"c)
 					voSourceElem = vcolNewElems.Item(vsOldKeysArr(0))
 					voOldOutputNode = voSourceElem.OutputNode(vsOldKeysArr(1))
-					voNewElem.Item(vsInputName) = voOldOutputNode
+					voNewElem.InputNode(vsInputName) = voOldOutputNode
 				Catch
 					' Unable to set, so set to empty
-					voNewElem.Item(vsInputName) = Nothing
+					voNewElem.InputNode(vsInputName) = Nothing
 				End Try
 			Next vnInputNum
 		Next voNewElem

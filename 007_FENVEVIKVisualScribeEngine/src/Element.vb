@@ -774,7 +774,7 @@ Public Class Element
 
 						' Get the appropriate output script
 						Try
-							moTargetScript = .Script(lnOutputLoop, mnCurrentInpScript).foScriptOutput()
+							moTargetScript = .fGetInputScript(lnOutputLoop, mnCurrentInpScript).foScriptOutput()
 						Catch mex
 							Err.Raise(vbObjectError, , "Output script Target not found")
 						End Try
@@ -1220,7 +1220,7 @@ Public Class Element
 					End If
 					' Duplicate key errors are ignored. The first cached entry wins.
 					Try
-						mcolResolveToken.Add(moResolved, .Token)
+						mcolResolveToken.Add(New clsResolveToken(vsFullToken, .Node, .sFunction, .InternalParser, .Token), .Token)
 					Catch
 					End Try
 				End Try

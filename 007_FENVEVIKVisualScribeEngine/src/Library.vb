@@ -220,7 +220,7 @@ Public Class Library
             Err.Raise(vbObjectError, , "Unable to Register - library not yet saved to disk")
         End If
         Dim loReg As New Register()
-        loReg.Register(Me.Name, Me.FileName)
+        loReg.AddLibrary(Me.Name, Me.FileName)
 
     End Sub
 
@@ -292,7 +292,7 @@ Public Class Library
             Else
                 REM --- Can we find it?
                 Me.SetFileName(vsFile)
-                If Not FileExists(FileName()) Then
+                If Not Utility.FileExists(FileName()) Then
                     Err.Raise(vbObjectError, , "Unable to load library '" & loName.Value & "': File not found (" & Me.FileName & ")")
                 End If
 

@@ -167,7 +167,7 @@ Dim pvTemplate As ScriptTemplate
         End Try
         If Not pvReturn And vbIncludeIO Then
             Try
-                pvNode = voElement.Item(msName)
+                pvNode = voElement.InputNode(msName)
                 pvReturn = Not (pvNode Is moIgnoreNode)
             Catch
             End Try

@@ -42,10 +42,10 @@ Public MustInherit Class ParserValueObject
     Get
       ' The cache is stored in the Document under the owning Element, this value's VarDefinition
       ' and the key, not on this object.
-      Return moBelongsToElement.Document.CacheObject(BelongsToElement, Me.VarDefinition, vsKey)
+      Return moBelongsToElement.Document.fCachedNodeObject(BelongsToElement, Me.VarDefinition, vsKey)
     End Get
     Set(ByVal value As Object)
-      moBelongsToElement.Document.CacheObject(BelongsToElement, Me.VarDefinition, vsKey) = value
+      moBelongsToElement.Document.fCachedNodeObject(BelongsToElement, Me.VarDefinition, vsKey) = value
     End Set
   End Property
   ''' <summary>Returns a collection of VarDefinition References (Property values only)</summary>

@@ -8,7 +8,7 @@ Imports System.ComponentModel
 ''' Parser that answers EXISTS and ANCESTOR by walking up the parents of the context element and
 ''' looking for an element built from the required template.
 ''' </summary>
-Friend Class RequiredTemplateParser
+Public Class RequiredTemplateParser
     Inherits ParserBaseClass2
 
 #Region "User Interface"

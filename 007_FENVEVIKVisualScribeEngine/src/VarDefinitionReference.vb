@@ -32,7 +32,7 @@ Public Class VarDefinitionReference
                  <Description("A string providing a short description to indicate what is being referenced.")> ByVal vsDisplayName As String)
     moRefCP = voPropertyVarDef.Configuration.SubItem(vsSubKey)
     ' Read once here; later changes reach the CustomProperty only through Save.
-    msRefKey = moRefCP("Key")
+    msRefKey = moRefCP.Value("Key")
     msDisplayName = vsDisplayName
   End Sub
   ''' <summary>Creates a new instance.</summary>
@@ -110,7 +110,7 @@ Public Class VarDefinitionReference
       moRefXML.InnerText = msRefKey
     Else
       If moRefCP Is Nothing = False Then
-        moRefCP("Key") = msRefKey
+        moRefCP.Value("Key") = msRefKey
       End If
     End If
   End Sub

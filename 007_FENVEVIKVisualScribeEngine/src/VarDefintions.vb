@@ -466,7 +466,7 @@ Public Class VarDefinition
         End If
 
         'Run through the list to check for illegal characters
-        If bContains(vsNewName, " .") Then
+        If Utility.bContains(vsNewName, " .") Then
             ' vbObjectError + 1 lets callers tell an illegal character apart from the name
             ' clashes, which use vbObjectError.
             Err.Raise(vbObjectError + 1, , "Name contains an illegal character")

@@ -7,6 +7,8 @@ namespace FENVEVIK.VisualScribe.Extensions.FENVEVIKExtensionLicenceKey
 	/// </summary>
 	public abstract class FENVEVIKExtensionKeyProcessor : LicenceKeyProcessor
 	{
+		private readonly byte mnProductId;
+
 		/// <summary>
 		/// Records the one-byte product identifier this processor licenses; any byte value is
 		/// accepted unchanged.
