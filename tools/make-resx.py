@@ -34,7 +34,7 @@ for part in sys.argv[1:]:
             if not f.lower().endswith(".vb"):
                 continue
             text = open(os.path.join(dirpath, f), encoding="utf-8-sig", errors="replace").read()
-            m = re.search(r"ComponentResourceManager\(GetType\((\w+)\)\)", text)
+            m = re.search(r"(?:Component)?ResourceManager\(GetType\((\w+)\)\)", text)
             if not m:
                 continue
             base = f.split(".")[0]

@@ -100,7 +100,7 @@ Public Class frmMain
 
     Private Sub cmdBrowse_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdBrowse.Click
         Try
-            Dim sBin As String = System.IO.Path.GetDirectoryName(Me.GetType.Assembly.Location) & "\Visual Scribe Components"
+            Dim sBin As String = System.IO.Path.Combine(System.IO.Path.GetDirectoryName(Me.GetType.Assembly.Location), "Visual Scribe Components")
             Dim bOK As Boolean
             ' Allow VB to confine the filedialog within the specected directory, for convenience
             dlgOpen.InitialDirectory = sBin & "\"
@@ -112,7 +112,7 @@ Public Class frmMain
                 bOK = True
                 If System.IO.Path.GetDirectoryName(sFile) <> sBin Then
                     ' Using Option Text
-                    bOK = (MsgBox("The Extension File you have chosen is not in the same directory as the Extension Manager (" & sBin & ")" & vbCrLf & "Only Extension Files in the above path, and Extension files in the Global Assembly Cache will be correctly loaded." & vbCrLf & "Do you still wish to attempt to load this library?", MsgBoxStyle.Critical + MsgBoxStyle.OkCancel, "Invalid Path") = MsgBoxResult.Ok)
+                    bOK = (MsgBox("The Extension File you have chosen is not in the same directory as the Extension Manager (" & sBin & ")" & vbCrLf & "Only Extension Files in the above path, and Extension files in the Global Assembly Cache will be correctly loaded." & vbCrLf & "Do you still wish to attempt to load this library?", MsgBoxStyle.Critical Or MsgBoxStyle.OkCancel, "Invalid Path") = MsgBoxResult.Ok)
                 End If
                 If bOK Then
                     pAddFile(dlgOpen.FileName)

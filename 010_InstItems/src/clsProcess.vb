@@ -81,7 +81,7 @@ Class clsProcess
                             lsRegName = FENVEVIK.VisualScribe.Engine.Libraries.GetLibFileRegName(lsFileName)
                         Catch ex As Exception
                         End Try
-                        lrRegLib.Register(lsRegName, lsFileName)
+                        lrRegLib.AddLibrary(lsRegName, lsFileName)
                     End If
                 End If
             Next
@@ -113,7 +113,7 @@ Class clsProcess
 
             '~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~
             ' Get extension manager path
-            lsProcess = System.IO.Path.GetDirectoryName(Application.ExecutablePath) & "\ExtensionManager.exe"
+            lsProcess = System.IO.Path.Combine(System.IO.Path.GetDirectoryName(Application.ExecutablePath), "ExtensionManager.exe")
             '~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~
 
             If Not (System.IO.File.Exists(lsProcess)) Then
@@ -139,7 +139,7 @@ Class clsProcess
                     pStatus("Registering Visual Scribe Extension File " & System.IO.Path.GetFileName(lsFileName))
                     If System.IO.File.Exists(lsFileName) Then
                         ' Waiting for each exit registers extensions one at a time, in file order.
-                        loStartInfo = Process.Start(lsProcess, "/A /FILE:" & lsFileName)
+                        loStartInfo = Process.Start(lsProcess, "/A /FILE:""" & lsFileName & """")
                         loStartInfo.WaitForExit()
                     End If
                 End If
