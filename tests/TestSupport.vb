@@ -1,0 +1,88 @@
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+''' <summary>
+''' Runs the programs of the run folder as a user does, in a fresh copy of that folder.
+''' </summary>
+Friend Module RunFolderCopy
+
+    Public ReadOnly Property RunFolder() As String
+        Get
+            Return IO.Path.GetDirectoryName(New Uri(GetType(RunFolderCopy).Assembly.CodeBase).LocalPath)
+        End Get
+    End Property
+
+    Public Function NewCopy() As String
+        Dim lsDir As String = IO.Path.Combine(IO.Path.GetTempPath(), "vs-run-" & Guid.NewGuid.ToString("N"))
+        IO.Directory.CreateDirectory(lsDir)
+        For Each lsFile As String In IO.Directory.GetFiles(RunFolder)
+            If {".exe", ".dll", ".config", ".xml", ".vslib"}.Contains(IO.Path.GetExtension(lsFile).ToLower) Then
+                IO.File.Copy(lsFile, IO.Path.Combine(lsDir, IO.Path.GetFileName(lsFile)))
+            End If
+        Next
+        For Each lsMade As String In {"Libraries.xml", "Extensions.xml"}
+            IO.File.Delete(IO.Path.Combine(lsDir, lsMade))
+        Next
+        Return lsDir
+    End Function
+
+    Public Sub Run(ByVal vsDir As String, ByVal vsExe As String, ByVal vsArgs As String)
+        Dim loInfo As New ProcessStartInfo(IO.Path.Combine(vsDir, vsExe), vsArgs)
+        loInfo.WorkingDirectory = vsDir
+        loInfo.UseShellExecute = False
+        Using loProc As Process = Process.Start(loInfo)
+            If Not loProc.WaitForExit(120000) Then
+                loProc.Kill()
+                Throw New TimeoutException(vsExe & " " & vsArgs & " did not finish")
+            End If
+        End Using
+    End Sub
+
+End Module
+
+''' <summary>
+''' The tests behind the licence run in the run folder itself, after the installer's own trial
+''' path has written its licence there (once, as a user's install does).
+''' </summary>
+Friend Module TrialInstall
+
+    Private mbInstalled As Boolean
+
+    Public Sub EnsureTrialInstalled()
+        If mbInstalled Then Return
+        If Not IO.File.Exists(IO.Path.Combine(RunFolder, "VisualScribe.lic")) Then
+            Run(RunFolder, "InstItems.exe", "/AUTO /FILE:Install.xml")
+        End If
+        mbInstalled = True
+    End Sub
+
+End Module
+
+''' <summary>
+''' Runs engine code in a fresh copy of the run folder (its own application domain), where no
+''' licence file and no register exist yet.
+''' </summary>
+Public Class InFreshCopy
+    Inherits MarshalByRefObject
+
+    Public Shared Function Create() As InFreshCopy
+        Dim loSetup As New AppDomainSetup
+        loSetup.ApplicationBase = NewCopy()
+        Dim loDomain As AppDomain = AppDomain.CreateDomain("copy", Nothing, loSetup)
+        Return CType(loDomain.CreateInstanceAndUnwrap(GetType(InFreshCopy).Assembly.FullName, GetType(InFreshCopy).FullName), InFreshCopy)
+    End Function
+
+    Public Function NewDocumentError() As String
+        Try
+            Dim loDoc As New FENVEVIK.VisualScribe.Engine.Document
+            Return ""
+        Catch ex As Exception
+            Return ex.GetType.Name
+        End Try
+    End Function
+
+    Public Function RegisterAndReadBack(ByVal vsKey As String, ByVal vsFile As String) As String
+        Call New FENVEVIK.VisualScribe.RegLib.Register().AddLibrary(vsKey, vsFile)
+        Return New FENVEVIK.VisualScribe.RegLib.Register().GetLibraryInfo(vsKey).Path
+    End Function
+
+End Class
