@@ -901,17 +901,17 @@ Public Class LabelDesignTimeSettings
         moFontProp = voPropertyVarDef.Configuration().SubItem("FONT")
         ' Val yields 0 for missing or non-numeric text, so only a non-zero number turns underline
         ' on. For example, "1" gives True, while "" and "abc" give False.
-        mbUnderline = (Val(moUnderline("Value")) <> 0)
+        mbUnderline = (Val(moUnderline.Value("Value")) <> 0)
         Try
             ' Any failure here is swallowed and moFont stays Nothing. For example, an empty family
             ' name, or a missing size that Val reads as 0, leaves no font.
             moFont = New System.Drawing.Font( _
-                                            New System.Drawing.FontFamily(moFontProp("Family")), _
-                                            CType(Val(moFontProp("Size")), Single), _
-                                            CType(Val(moFontProp("Style")), System.Drawing.FontStyle))
+                                            New System.Drawing.FontFamily(moFontProp.Value("Family")), _
+                                            CType(Val(moFontProp.Value("Size")), Single), _
+                                            CType(Val(moFontProp.Value("Style")), System.Drawing.FontStyle))
         Catch ex As Exception
         End Try
-        nAlign = Val(moAlign("Value"))
+        nAlign = Val(moAlign.Value("Value"))
         ' 0, the value read from a missing setting, is not a ContentAlignment member, so it falls
         ' back to TopLeft (1).
         If nAlign = 0 Then
@@ -979,19 +979,19 @@ Public Class LabelDesignTimeSettings
 
 
         ' Written as "1" or "0", which the constructor reads back through Val <> 0.
-        moUnderline("Value") = IIf(Me.Underline, "1", "0")
+        moUnderline.Value("Value") = IIf(Me.Underline, "1", "0")
         ' With no font, the existing FONT entries are left as they were. A font that failed to
         ' load therefore does not erase the stored family, size or style.
         If Me.Font IsNot Nothing Then
-            moFontProp("Family") = moFont.FontFamily.Name
-            moFontProp("Size") = CStr(moFont.Size)
+            moFontProp.Value("Family") = moFont.FontFamily.Name
+            moFontProp.Value("Size") = CStr(moFont.Size)
             ' Style is stored as its integer flags. For example, Bold (1) plus Italic (2) is
             ' stored as "3".
-            moFontProp("Style") = CStr(CInt(moFont.Style))
+            moFontProp.Value("Style") = CStr(CInt(moFont.Style))
         End If
         ' Stored as the enum's number. A TopLeft that was defaulted from a missing 0 is saved back
         ' as "1".
-        moAlign("Value") = CStr(CInt(mnAlign))
+        moAlign.Value("Value") = CStr(CInt(mnAlign))
 
     End Sub
 

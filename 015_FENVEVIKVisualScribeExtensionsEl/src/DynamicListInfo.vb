@@ -54,7 +54,7 @@ Public Class DynamicListInfo
 		End Set
 	End Property
 
-	Public Overrides Function SelectedItem() As FENVEVIK.VisualScribe.Engine.ListItem
+	Public Overrides Function SelectedItem() As ListItem
 		Dim lsVal As String
 		Dim loItem As ListItem
 		Dim loDesign As DynamicListDesignTimeSettings
@@ -70,7 +70,7 @@ Public Class DynamicListInfo
 					'Select automatically
 					If loDesign.AutoCheck Then
 						If ListOfItems.Count = 1 Then
-							moSelItem = ListOfItems(0)
+							moSelItem = ListOfItems.Item(0)
 						End If
 					End If
 				Else
@@ -87,7 +87,7 @@ Public Class DynamicListInfo
 					If moSelItem Is Nothing Then
 						If loDesign.AutoCheck Then
 							If ListOfItems.Count = 1 Then
-								moSelItem = ListOfItems(0)
+								moSelItem = ListOfItems.Item(0)
 							End If
 						End If
 					End If
@@ -118,7 +118,7 @@ Public Class DynamicListInfo
 		' Items come from the "List" value of the node referenced by LISTSOURCE and stay cached
 		' until the property XML is restored; CType throws if that value is not a SimpleListInfo.
 		If moInfo Is Nothing Then
-			loInfo = CType(NodeReferences("LISTSOURCE").FindNodeRef.ValueObject("List"), SimpleListInfo)
+			loInfo = CType(NodeReferences.Item("LISTSOURCE").FindNodeRef.ValueObject("List"), SimpleListInfo)
 			moInfo = loInfo.ListOfItems
 		End If
 		Return moInfo

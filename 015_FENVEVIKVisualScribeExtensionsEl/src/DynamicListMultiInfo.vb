@@ -36,7 +36,7 @@ Public Class DynamicListMultiInfo
 	Public Overrides Function ListOfItems() As ListBase
 		Dim loInfo As SimpleListInfo
 		If moInfo Is Nothing Then
-			loInfo = CType(NodeReferences("LISTSOURCE").FindNodeRef.ValueObject("List"), SimpleListInfo)
+			loInfo = CType(NodeReferences.Item("LISTSOURCE").FindNodeRef.ValueObject("List"), SimpleListInfo)
 			moInfo = loInfo.ListOfItems
 		End If
 		Return moInfo

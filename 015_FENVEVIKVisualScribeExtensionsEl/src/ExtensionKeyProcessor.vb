@@ -13,7 +13,7 @@ Public Class ExtensionKeyProcessor
 
 	Public Overrides Function CheckLicenceStatus(ByVal vsNewKey As String) As String
 		Dim oV As Version = GetType(Engine.Document).Assembly.GetName.Version
-		Dim oLicence As New PrivateExtensionKeyProcessor(vsNewKey, ProductId, oV.Major, oV.Minor)
+		Dim oLicence As New PrivateExtensionKeyProcessor(vsNewKey, ProductId, CByte(oV.Major), CByte(oV.Minor))
 		Return "Valid"
 	End Function
 
@@ -51,7 +51,7 @@ Public Class ExtensionKeyProcessor
 
 			Dim oV As Version = GetType(Engine.Document).Assembly.GetName.Version
 			Try
-				moProcessor = New PrivateExtensionKeyProcessor(fs, ProductId, oV.Major, oV.Minor)
+				moProcessor = New PrivateExtensionKeyProcessor(fs, ProductId, CByte(oV.Major), CByte(oV.Minor))
 			Catch ex As Exception
 				moProcessor = Nothing
 				Throw ex
@@ -62,7 +62,7 @@ Public Class ExtensionKeyProcessor
 
 	Public Overrides Sub SetNewLicence(ByVal vsNewKey As String)
 		Dim oV As Version = GetType(Engine.Document).Assembly.GetName.Version
-		Dim oLicence As New PrivateExtensionKeyProcessor(vsNewKey, ProductId, oV.Major, oV.Minor)
+		Dim oLicence As New PrivateExtensionKeyProcessor(vsNewKey, ProductId, CByte(oV.Major), CByte(oV.Minor))
 		Dim fs As System.IO.FileStream
 		fs = New System.IO.FileStream(FullPathLicenceFile, IO.FileMode.Create, IO.FileAccess.Write)
 		oLicence.WriteToDisk(fs)

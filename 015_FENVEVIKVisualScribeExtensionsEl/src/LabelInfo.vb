@@ -40,7 +40,7 @@ Friend Class LabelInfo
             Try
                 ' Style is the FontStyle bit mask, e.g. 3 is Bold plus Italic. Any failure,
                 ' such as an unknown family, yields Nothing.
-                Return New Font(New FontFamily(moFont.Value("Family")), CSng(Val(moFont.Value("Size"))), CInt(Val(moFont.Value("Style"))))
+                Return New Font(New FontFamily(moFont.Value("Family")), CSng(Val(moFont.Value("Size"))), CType(Val(moFont.Value("Style")), FontStyle))
             Catch ex As Exception
                 Return Nothing
             End Try

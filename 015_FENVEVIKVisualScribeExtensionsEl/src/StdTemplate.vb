@@ -60,8 +60,8 @@ Public Class stdTemplate
         sInputEqualsOutput = voElement.Template.OutputConfiguration(vsOutputKey) _
                                             .SubItem("IOLINK").Value("EqualsInput")
         If sInputEqualsOutput <> "" Then
-            oLinkToVarDef = voElement.Template.VarDefinitions().Item(sInputEqualsOutput)
-            ' Raises when the linked input name is not defined, and below when that input has
+            oLinkToVarDef = voElement.Template.VarDefinitions(enumKeyBy.Key).Item(sInputEqualsOutput)
+            ' Raises when the linked input key is not defined, and below when that input has
             ' no connected node.
             If oLinkToVarDef Is Nothing Then _
               Err.Raise(vbObjectError, Description:="Output node is linked to an unknown input")
@@ -127,7 +127,7 @@ Public Class stdTemplate
         Dim mocalc As New clsStdOutputCalc(moPropCnfg, voElement.Template, vsOutputKey)
         ' Parser for the output's declared data type; it does every combine and the final
         ' cast.
-        mparser = voElement.Document.Finder().Item(FindObjectType.Obj_Parser, voElement.Template.OutputDataType(vsOutputKey))
+        mparser = voElement.Document.Finder().Item(FindObjectType.fotParser, voElement.Template.OutputDataType(vsOutputKey))
 
         If mparser Is Nothing Then
             Err.Raise(vbObjectError, Description:="Output '" & vsOutputKey & _
@@ -178,7 +178,7 @@ Public Class stdTemplate
                     mparser.Combine(voElement.Document.Finder(), _
                                     objBaseValue, _
                                     objBaseType, _
-                                    mocalc.bOp(lCount), _
+                                    mocalc.sOperator(lCount), _
                                     objItmValue, _
                                     objItmType, _
                                     objNewValue, _

@@ -22,7 +22,7 @@ Public Class XMLListDesignTimeSettings
         ' The "XMLTEXTSOURCE" key must match ucXMLTextSource.VarReferenceKey and
         ' XMLListInfo.SourceXMLTextNodeRef.
         Dim loRef As VarDefinitionReference = New VarDefinitionReference(voPropertyVarDef, "XMLTEXTSOURCE", "XML Text Source")
-        References.Add(loRef, loRef.Name)
+        References.Add(loRef, "XMLTEXTSOURCE")
 
         ' ITEMID, DISPLAYID and VALUEID are the stored keys. Renaming them loses queries already
         ' saved.

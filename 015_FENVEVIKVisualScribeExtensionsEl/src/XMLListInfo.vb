@@ -25,7 +25,7 @@ Public Class XMLListInfo
     Public Overridable Function SourceXMLTextNodeRef() As VisualScribe.Engine.NodeReference
 
         ' The key must match the reference added in XMLListDesignTimeSettings.
-        Return Me.NodeReferences("XMLTEXTSOURCE")
+        Return Me.NodeReferences.Item("XMLTEXTSOURCE")
     End Function
 
     <Description("Returns the source tables")> _

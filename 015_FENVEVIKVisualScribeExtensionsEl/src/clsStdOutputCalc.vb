@@ -167,7 +167,7 @@ Class clsStdOutputCalc
             lcolVars = New Collection
             For Each loMatch In loUtil.MatchingTypesCollection( _
                                             moTemplate, _
-                                            Me.moForOutputVar.DataType, MatchTypeMethod.ByData, Nothing)
+                                            Me.moForOutputVar.DataType, MatchTypeMethod.AbleToCast)
                     lcolVars.Add(loMatch, loMatch.Key)
             Next
             mcolVarsByKey = lcolVars
@@ -196,7 +196,7 @@ Class clsStdOutputCalc
             Dim loUtil As New FENVEVIK.VisualScribe.Utility.Utility
             mcolVarsByName = loUtil.MatchingTypesCollection( _
                                             moTemplate, _
-                                            Me.moForOutputVar.DataType, MatchTypeMethod.ByData, Nothing)
+                                            Me.moForOutputVar.DataType, MatchTypeMethod.AbleToCast)
         End If
 
         Try

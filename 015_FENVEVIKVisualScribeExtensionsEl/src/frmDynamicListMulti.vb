@@ -21,7 +21,7 @@ Public Class frmDynamicListMulti
            Dim lobjListItem As ListItem
 
            ' DirectCast throws if the stored value object is not a DynamicListMultiInfo.
-           moInfo = DirectCast(voElem.Item(voVarDef.Name).ValueObject("SelectableListMulti"), DynamicListMultiInfo)
+           moInfo = DirectCast(voElem.PropertyNode(voVarDef.Name).ValueObject("SelectableListMulti"), DynamicListMultiInfo)
 
            ' Clearing first keeps entries from appearing twice if Edit is called again on the
            ' same form.

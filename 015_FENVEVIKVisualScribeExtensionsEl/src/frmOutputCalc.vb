@@ -119,7 +119,7 @@ Friend Class frmOutputCalc
     Private Sub pFillOperatorCombo()
         cmbOperator.Items.Clear()
         Dim loParser As ParserBaseClass
-        loParser = Me.poParser(msName, enumVarDefType.enuNotSpecified)
+        loParser = Me.poParser(msName, enumVarDefType.vdtOutput)
         ' Without a parser or operators the combo stays empty, which blocks adding a second item.
         If loParser Is Nothing Then Exit Sub
         Dim loVarCollection As Microsoft.VisualBasic.Collection
@@ -148,8 +148,8 @@ Friend Class frmOutputCalc
         Dim loVarCollection As Collection
         Dim loType As VarDefinition
         Dim loUtil As New FENVEVIK.VisualScribe.Utility.Utility
-        loType = moTemplate.Outputs(msName)
-        loVarCollection = loUtil.MatchingTypesCollection(moTemplate, loType.DataType, MatchTypeMethod.DelegatedToType, Nothing)
+        loType = moTemplate.Outputs.Item(msName)
+        loVarCollection = loUtil.MatchingTypesCollection(moTemplate, loType.DataType, MatchTypeMethod.AbleToCalculateFrom)
 
         cmbType.Items.Clear()
 
@@ -164,7 +164,7 @@ Friend Class frmOutputCalc
     End Sub
 
     Private Function poParser(ByVal vsName As String, ByVal vnType As enumVarDefType) As ParserBaseClass
-        Return CType(moDoc.Finder.Item(FindObjectType.enuFuncLib, moTemplate.DataType(vsName, vnType)), ParserBaseClass)
+        Return CType(moDoc.Finder.Item(FindObjectType.fotParser, moTemplate.DataType(vsName, vnType)), ParserBaseClass)
     End Function
 
     Private Sub pUpdateCalcDisplay()

@@ -18,14 +18,6 @@ Partial Module modBasic
 
     End Function
 
-    Public Function ElmeLiaHelpFile() As String
-
-        ' GetDirectoryName drops the last path segment, or only a trailing separator. For
-        ' example, "C:\App\Bin\" gives "C:\App\Bin", and the Help folder is appended to that.
-        ElmeLiaHelpFile = System.IO.Path.GetDirectoryName(ClientAssemblyDir()) & "\Help\FENVEVIK_Basic_Parsers.chm"
-
-    End Function
-
     Public Function ElmeLiaParsersEditLangSetting() As String
 
         ' No separator is inserted here, so any dot between the root and "ElmeLia.Path" must

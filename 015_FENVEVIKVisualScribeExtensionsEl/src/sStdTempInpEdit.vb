@@ -70,11 +70,11 @@ Friend Class sStdTempInpEdit
             sCurType = moData.SubItem("TYPE").Value("Value")
 
             Select Case vnDataType
-                Case Engine.enumVarDefType.DEF_VAR_INPUT
+                Case Engine.enumVarDefType.vdtInput
                     Me.lblCaption.Text = "Input Data type:"
-                Case Engine.enumVarDefType.DEF_VAR_OUTPUT
+                Case Engine.enumVarDefType.vdtOutput
                     Me.lblCaption.Text = "Output Data type:"
-                Case Engine.enumVarDefType.DEF_VAR_PROPERTY
+                Case Engine.enumVarDefType.vdtProperty
                     Me.lblCaption.Text = "Property Data type:"
             End Select
 
@@ -82,9 +82,9 @@ Friend Class sStdTempInpEdit
 
             With moTemplate.Templates.Library.Document.Finder
                 ' The finder's keys are numbered from 1.
-                For nLoop = 1 To .Count(FindObjectType.findParserDefinitions)
+                For nLoop = 1 To .Count(FindObjectType.fotParser)
 
-                    oParser = .Item(FindObjectType.findParserDefinitions, .Key(FindObjectType.findParserDefinitions, nLoop))
+                    oParser = .Item(FindObjectType.fotParser, .Key(FindObjectType.fotParser, nLoop))
                     oItem = New sStdTempInpEdit.ListItem
                     oItem.sDisplay = oParser.DisplayName
                     oItem.sKey = oParser.NativeType

@@ -15,6 +15,13 @@ Partial Public Class ucBoolean
    Private moDesign As StdBooleanDesignTimeSettings
    Private moInfo As StdBooleanInfo
 
+   Public Sub New()
+      InitializeComponent()
+      ' The designer's image stream is not shipped: blank icons stand in for False (0) and True (1).
+      imlIcons.Images.Add(New Bitmap(16, 16))
+      imlIcons.Images.Add(New Bitmap(16, 16))
+   End Sub
+
 
    ''' <summary>
    ''' Variable-definition path: moElement stays Nothing and moInfo is not assigned here, so the

@@ -11,6 +11,13 @@ Public Class ucBooleanDisplay
    ''' </summary>
    Private oVal As StdBooleanInfo
 
+   Public Sub New()
+      InitializeComponent()
+      ' The designer's image stream is not shipped: blank icons stand in for False (0) and True (1).
+      imlIcons.Images.Add(New Bitmap(16, 16))
+      imlIcons.Images.Add(New Bitmap(16, 16))
+   End Sub
+
    <Description("Initialises the User control by providing it with the data to be displayed.")> _
    Public Sub DisplayData(<Description("The Node that contains the data to be displayed.")> ByVal voNode As Node) Implements IDataDisplay.DisplayData
       Try

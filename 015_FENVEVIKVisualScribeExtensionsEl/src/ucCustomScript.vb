@@ -11,7 +11,7 @@ Partial Public Class ucCustomScript
     Private moInfo As CustomScriptInfo
 
     Public Event DataChanged(ByVal sender As Object, ByVal e As System.EventArgs) Implements IUserProperty.DataChanged
-    Public Event StatusMessage(ByVal sMessage As String, ByVal nPercent As Integer) Implements IMenuEntry.StatusMessage
+    Public Event StatusMessage(ByVal sender As Object, ByVal e As Engine.StatusMessageEventArgs) Implements IMenuEntry.StatusMessage
 
     Protected Sub OnDataChanged(ByVal e As EventArgs)
         RaiseEvent DataChanged(Me, e)
@@ -34,7 +34,7 @@ Partial Public Class ucCustomScript
             RemoveHandler seTest.ContentsChanged, AddressOf seTest_ContentsChanged
             seTest.oText = modXML.AddSingleNode(moInfo.Script, "SCRIPT")
             AddHandler seTest.ContentsChanged, AddressOf seTest_ContentsChanged
-            seTest.DropDowns = modBasic.IntellisenseMenu(voElement)
+            seTest.DropDowns = Intellisense.IntellisenseMenu(voElement)
         End If
         moButton.Init(voElement, vsPropertyKey)
     End Sub

@@ -20,7 +20,7 @@ Public Class ucLabel
         pInit()
     End Sub
 
-    Public Sub Init(ByVal voElement As Element, ByVal vsPropertyKey As String)
+    Public Sub Init(ByVal voElement As Element, ByVal vsPropertyKey As String) Implements IUserProperty.Init
         moVar = voElement.Template.Properties.Item(vsPropertyKey)
         moInfo = CType(moVar.DesignTimeSettings(), LabelDesignTimeSettings)
         pInit()
@@ -43,14 +43,14 @@ Public Class ucLabel
         grpUnderline.Visible = moInfo.Underline
     End Sub
 
-    Public Function PreferredHeight() As Integer
+    Public Function PreferredHeight() As Integer Implements IUserProperty.PreferredHeight
         ' Ceiling division gives the wrapped line count: width 500, control 200 gives
         ' (499\200+1)=3 lines, times Font.Height 13, plus 4 = 43. A zero control width throws
         ' DivideByZeroException.
         Return ((lblWidth.Width - 1) \ Me.Width + 1) * lblWidth.Font.Height + 4
     End Function
 
-    Public Function PreferredWidth() As Integer
+    Public Function PreferredWidth() As Integer Implements IUserProperty.PreferredWidth
         Return lblWidth.Width + 5
     End Function
 

@@ -44,10 +44,10 @@ Public Class ucScriptSelectorDesignControl
         Dim nSel As Integer
 
         For Each oElement In colDefs
-            ' Only DynamicList definitions with a non-empty DataType and
+            ' Only Property definitions with a non-empty DataType and
             ' StaticListDesignTimeSettings are offered. If none matches the stored key, nothing is
             ' selected and Edit stays disabled.
-            If oElement.DefType = enumVarDefType.DynamicList Then    ' and only types that allow DynamicLists
+            If oElement.DefType = enumVarDefType.vdtProperty Then    ' and only types that allow DynamicLists
                 If oElement.DataType <> "" Then
                     If TypeOf oElement.DesignTimeSettings Is StaticListDesignTimeSettings Then
                         nSel = cmbItems.Items.Add( _

@@ -31,7 +31,7 @@ Public Class ucSimpleTextDesignControl
 
     Public Event DataChanged(ByVal sender As Object, ByVal e As System.EventArgs) Implements Utility.IDesignProperty.DataChanged
 
-    Public Sub Init(ByVal voVarDef As Engine.VarDefinition)
+    Public Sub Init(ByVal voVarDef As Engine.VarDefinition) Implements Utility.IDesignProperty.Init
         mbInitialising = True
 
         ' The cast throws if DesignTimeSettings is not a SimpleTextDesignTimeSettings.

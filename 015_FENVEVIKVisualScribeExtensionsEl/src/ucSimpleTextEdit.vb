@@ -50,7 +50,7 @@ Public Class ucSimpleTextEdit
     lblWidth.Text = lblName.Text
   End Sub
 
-  Public Function PreferredHeight() As Integer
+  Public Function PreferredHeight() As Integer Implements IUserProperty.PreferredHeight
     Dim lnHeight As Integer
     If moDesign.HideFromUser = True Then
       lnHeight = 0
@@ -62,7 +62,7 @@ Public Class ucSimpleTextEdit
     Return lnHeight
   End Function
 
-  Public Function PreferredWidth() As Integer
+  Public Function PreferredWidth() As Integer Implements IUserProperty.PreferredWidth
     Dim lnWidth As Integer = lblWidth.Width
     ' Never narrower than 130.
     If lnWidth < 130 Then lnWidth = 130

@@ -40,10 +40,10 @@ Public Class ucStdContainer
         Dim loCols As IElementColors
 
         Select Case mnSelectedMode
-            Case enumElementSelection.eNormal
-                loCols = CType(IIf(ColorDepth() = SystemColorDepth._8Bit, New ElementColors256, New ElementColors), IElementColors)
-            Case enumElementSelection.eSelected
-                loCols = CType(IIf(ColorDepth() = SystemColorDepth._8Bit, New ElementColorsSelected256, New ElementColorsSelected), IElementColors)
+            Case enumElementSelection.esNotSelected
+                loCols = CType(IIf(Utility.Utility.ColorDepth() = SystemColorDepth.Color256, New ElementColors256, New ElementColors), IElementColors)
+            Case enumElementSelection.esSelected
+                loCols = CType(IIf(Utility.Utility.ColorDepth() = SystemColorDepth.Color256, New ElementColorsSelected256, New ElementColorsSelected), IElementColors)
         End Select
 
         pPaintPanel(g, voRect, loCols)
@@ -79,7 +79,7 @@ Public Class ucStdContainer
         ' A failing drawing call goes on to the next statement instead of leaving the paint.
         On Error Resume Next
 
-        loLineDark = New Pen(voColors.DarkColor, 1.0F)
+        loLineDark = New Pen(voColors.ShadeDarkColor, 1.0F)
         loBrush = New LinearGradientBrush(New Point(0, 0), New Point(Me.Width, Me.Height), voColors.ShadeDarkColor, voColors.ShadeLightColor)
 
         ' Top face: the slanted band from the tab's top edge down to the workspace's top edge.
@@ -89,7 +89,7 @@ Public Class ucStdContainer
                                                                     New PointF(loTabRectangle.Right, loTabRectangle.Top)})
         ' Right face: the band from the tab's right edge down to the workspace's right edge, dark
         ' for depth.
-        g.FillPolygon(New SolidBrush(voColors.DarkColor), New PointF() {New PointF(loTabRectangle.Right, loTabRectangle.Top), _
+        g.FillPolygon(New SolidBrush(voColors.ShadeDarkColor), New PointF() {New PointF(loTabRectangle.Right, loTabRectangle.Top), _
                                                                      New PointF(loWorkspaceRectangle.Right, loWorkspaceRectangle.Top), _
                                                                      New PointF(loWorkspaceRectangle.Right, loWorkspaceRectangle.Bottom), _
                                                                      New PointF(loTabRectangle.Right, loTabRectangle.Bottom)})

@@ -33,8 +33,8 @@ Public Class ucStdTemplate
     Private mnInputCount As Integer
     Private mnOutputCount As Integer
 
-    Protected moZoom As New clsZoom
-    Protected mnSelectedMode As enumElementSelection = enumElementSelection.eNormal
+    Protected moZoom As New clsZoom(enumElementZoom.ezZoom100)
+    Protected mnSelectedMode As enumElementSelection = enumElementSelection.esNotSelected
 
 #End Region
 
@@ -184,10 +184,10 @@ Public Class ucStdTemplate
         Dim loCols As IElementColors
 
         Select Case mnSelectedMode
-            Case enumElementSelection.eNormal
-                loCols = CType(IIf(ColorDepth() = SystemColorDepth._8Bit, New ElementColors256, New ElementColors), IElementColors)
-            Case enumElementSelection.eSelected
-                loCols = CType(IIf(ColorDepth() = SystemColorDepth._8Bit, New ElementColorsSelected256, New ElementColorsSelected), IElementColors)
+            Case enumElementSelection.esNotSelected
+                loCols = CType(IIf(Utility.Utility.ColorDepth() = SystemColorDepth.Color256, New ElementColors256, New ElementColors), IElementColors)
+            Case enumElementSelection.esSelected
+                loCols = CType(IIf(Utility.Utility.ColorDepth() = SystemColorDepth.Color256, New ElementColorsSelected256, New ElementColorsSelected), IElementColors)
         End Select
 
         pPaintPanel(g, voRect, loCols)
@@ -205,7 +205,7 @@ Public Class ucStdTemplate
 
         loBrush = New LinearGradientBrush(New Point(0, 0), New Point(Width, Height), voCols.ShadeDarkColor, voCols.ShadeLightColor)
         g.FillRectangle(loBrush, voArea)
-        g.DrawLines(New Pen(voCols.DarkColor, 1.0F), loGroundUp)
+        g.DrawLines(New Pen(voCols.ShadeDarkColor, 1.0F), loGroundUp)
         g.DrawLines(New Pen(voCols.LightColor, 1.0F), loGroundDown)
 
         'Draw the name of the element

@@ -74,7 +74,7 @@ Public Class ucStdTemplateOutputCalc
         moOutputType.Init(voTemplate, vsNodeName, vnDataType)
         moTemplate = voTemplate
         msName = vsNodeName
-        If vnDataType <> enumVarDefType.eOutput Then Err.Raise(vbObjectError, , "This Output calculator cannot be used for Inputs or Properties")
+        If vnDataType <> enumVarDefType.vdtOutput Then Err.Raise(vbObjectError, , "This Output calculator cannot be used for Inputs or Properties")
 
         ' Visibility is looked up by the output's key, while configuration is looked up by its
         ' name.
@@ -123,7 +123,7 @@ Public Class ucStdTemplateOutputCalc
 
         cmbLinkInput.Items.Clear()
 
-        oOutputParse = poParser(msName, enumVarDefType.eOutput)
+        oOutputParse = poParser(msName, enumVarDefType.vdtOutput)
 
         ' With no parser for the output's data type, no inputs are listed, and the empty-combo
         ' branch below disables the link group.
@@ -144,7 +144,7 @@ Public Class ucStdTemplateOutputCalc
                 If oOutputParse.NativeType = sDataTypeName Then
                     bLink = True
                 Else
-                    oParse = moTemplate.Templates.Library.Document.Finder.Item(FindObjectType.eParse, sDataTypeName)
+                    oParse = moTemplate.Templates.Library.Document.Finder.Item(FindObjectType.fotParser, sDataTypeName)
                     If oParse Is Nothing Then
                     ElseIf oParse.CanCastDataFrom(oOutputParse) Then
                         bLink = True
@@ -188,7 +188,7 @@ Public Class ucStdTemplateOutputCalc
 
     Private Function poParser(ByVal vsName As String, ByVal vnType As enumVarDefType) As ParserBaseClass
 
-        poParser = moDoc.Finder.Item(FindObjectType.eParse, moTemplate.DataType(vsName, vnType))
+        poParser = moDoc.Finder.Item(FindObjectType.fotParser, moTemplate.DataType(vsName, vnType))
     End Function
 
     Private Sub moOutputType_DataChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles moOutputType.DataChanged

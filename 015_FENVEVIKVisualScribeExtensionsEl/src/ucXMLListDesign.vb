@@ -97,6 +97,10 @@ Public Class ucXMLListDesign
         End Try
     End Sub
 
+    Private Sub ucXMLTextSource_DataChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles ucXMLTextSource.DataChanged
+        Me.OnDataChanged()
+    End Sub
+
     Protected Sub OnDataChanged()
         RaiseEvent DataChanged(Me, New System.EventArgs())
     End Sub
