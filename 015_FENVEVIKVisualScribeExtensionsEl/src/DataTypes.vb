@@ -318,8 +318,9 @@ Public Class GeneratedText
         ByVal voCastingContext As FENVEVIK.VisualScribe.Engine.Node)
 
         Select Case vsDataType
-            Case NativeType()
-                ' The same object reference is returned, not a copy.
+            Case NativeType(), MyBase.NativeType()
+                ' The same object reference is returned, not a copy: the value is also a Simple
+                ' Text value, the type CanCastTo accepts.
                 roCastObject = voCastFromObject
             Case Else
                 MyBase.CastTo(vsDataType, voCastFromObject, roCastObject, voCastingContext)
