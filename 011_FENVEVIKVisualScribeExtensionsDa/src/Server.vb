@@ -114,7 +114,7 @@ Public Class ServerGenOracle
 
         ' NOT NULL and DEFAULT are added only when type and constraints are both asked for;
         ' the default text is appended as given.
-        If vnType = FieldInfoType.fityTypeAndConstraints Then
+        If vnType = FieldInfoType.CreationSyntax Then
             If voField.AllowDBNull = False Then
                 sTypeName &= " NOT NULL"
             End If
@@ -200,11 +200,11 @@ Public Class ServerGenOracle
 #Region " GetGroupByToken() "
     Protected Overrides Function GetGroupByToken(ByVal voGroupByType As WhereClauseInfo.Field.GroupByType) As String
         Select Case voGroupByType
-            Case WhereClauseInfo.Field.GroupByType.Variance
+            Case WhereClauseInfo.Field.GroupByType.Var
                 Return "Variance"
-            Case WhereClauseInfo.Field.GroupByType.SelectDistinct, WhereClauseInfo.Field.GroupByType.CoutDistinct
-                ' Both distinct forms are rejected outright, and the message names them by the
-                ' base class token.
+            Case WhereClauseInfo.Field.GroupByType.CountDistinct
+                ' The distinct form is rejected outright, and the message names it by the base
+                ' class token.
                 Throw New ApplicationException( _
                   "'" & MyBase.GetGroupByToken(voGroupByType) & "' is not available for " & ServerTypeName())
             Case Else
@@ -222,10 +222,10 @@ Public Class ServerGenOracle
         ' nor quoted again.
         If Not rsName.StartsWith("""") Then
             Select Case vnType
-                ' Owner and field names are not cut to 30 characters; database, table and any
-                ' other kind are.
-                Case ItemType.Owner, ItemType.Field
-                Case ItemType.Database, ItemType.Table
+                ' Field names are not cut to 30 characters; table names (also database and owner
+                ' names) and any other kind are.
+                Case ItemType.FieldName
+                Case ItemType.TableName
                     ' The cut happens before quoting, so a 40 character table name ends as 30
                     ' characters plus two quotes.
                     rsName = Left(rsName, 30)
@@ -253,18 +253,18 @@ Public Class ServerGenOracle
           As String
         Dim sDB As String = voTable.DBName
         If sDB <> "" Then
-            GetSQLFormattedName(sDB, ItemType.Database)
+            GetSQLFormattedName(sDB, ItemType.TableName)
             ' Produces owner.table@db, for example SCOTT.EMP@REMOTE from owner SCOTT, table
             ' EMP and database REMOTE.
             sDB = "@" & sDB
         End If
         Dim sOwner As String = voTable.Owner
         If sOwner <> "" Then
-            GetSQLFormattedName(sOwner, ItemType.Owner)
+            GetSQLFormattedName(sOwner, ItemType.TableName)
             sOwner &= "."
         End If
         Dim sTable As String = voTable.TableName
-        GetSQLFormattedName(sTable, ItemType.Table)
+        GetSQLFormattedName(sTable, ItemType.TableName)
         Return sOwner & sTable & sDB
     End Function
 #End Region
@@ -281,14 +281,14 @@ Public Class ServerGenOracle
         ' referencing the field in a different database
         Dim sOwner As String = voTable.Owner
         If sOwner <> "" Then
-            GetSQLFormattedName(sOwner, ItemType.Owner)
+            GetSQLFormattedName(sOwner, ItemType.TableName)
             sOwner &= "."
         End If
-        GetSQLFormattedName(sDB, ItemType.Database)
+        GetSQLFormattedName(sDB, ItemType.TableName)
         sDB = "@" & sDB
         Dim sTable As String = voTable.TableName
-        GetSQLFormattedName(sTable, ItemType.Table)
-        GetSQLFormattedName(vsFieldName, ItemType.Field)
+        GetSQLFormattedName(sTable, ItemType.TableName)
+        GetSQLFormattedName(vsFieldName, ItemType.FieldName)
         ' The @db link goes after the field, for example SCOTT.EMP.ENAME@REMOTE.
         Return sOwner & sTable & "." & vsFieldName & sDB
     End Function

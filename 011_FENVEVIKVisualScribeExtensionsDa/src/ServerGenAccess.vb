@@ -314,7 +314,7 @@ Public Class ServerGenAccess
 
         ' AutoIncrement replaces the type chosen above with counter before NOT NULL is
         ' appended, so an auto-increment column that rejects nulls gives "counter NOT NULL".
-        If vnType = FieldInfoType.forGeneralDefinition Then
+        If vnType = FieldInfoType.CreationSyntax Then
             If voField.AutoIncrement Then lsInfo = "counter"
             If Not voField.AllowDBNull Then lsInfo &= " NOT NULL"
             If FieldDataType.DefaultValue(voField) <> "" Then
@@ -373,8 +373,8 @@ Public Class ServerGenAccess
     ''' </summary>
     Protected Overrides Function GetGroupByToken(ByVal voGroupByType As WhereClauseInfo.Field.GroupByType) As String
         Select Case voGroupByType
-            Case WhereClauseInfo.Field.GroupByType.gnStandardDeviation : Return "StDev"
-            Case WhereClauseInfo.Field.GroupByType.gnCountDistinct
+            Case WhereClauseInfo.Field.GroupByType.StdDev : Return "StDev"
+            Case WhereClauseInfo.Field.GroupByType.CountDistinct
                 Throw New System.ApplicationException("Count(distinct) is not supported by " & ServerTypeName())
             Case Else
                 Return MyBase.GetGroupByToken(voGroupByType)
@@ -402,7 +402,7 @@ Public Class ServerGenAccess
         Dim lsName As String
         'ACCESS has only one database
         lsName = voTable.TableName
-        GetSQLFormattedName(lsName, ItemType.iTable)
+        GetSQLFormattedName(lsName, ItemType.TableName)
         Return lsName
     End Function
     Private Sub pStripDBName(ByVal varyNames() As DBTable.DataTableName)

@@ -118,7 +118,7 @@ Public Class ServerGenMySQL
 
         ' These suffixes are added only for CREATE TABLE, in the order AUTO_INCREMENT, NOT NULL,
         ' DEFAULT.
-        If vnType = FieldInfoType.fitCreateTable Then
+        If vnType = FieldInfoType.CreationSyntax Then
             If voField.AutoIncrement Then
                 sType += " AUTO_INCREMENT"
             End If
@@ -173,12 +173,6 @@ Public Class ServerGenMySQL
     End Function
     Protected Overrides Function GetGroupByToken(ByVal voGroupByType As WhereClauseInfo.Field.GroupByType) As String
         Select Case voGroupByType
-            Case WhereClauseInfo.Field.GroupByType.gbByDay, _
-                    WhereClauseInfo.Field.GroupByType.gbByMonth, _
-                    WhereClauseInfo.Field.GroupByType.gbByYear
-                ' Day, month and year grouping is rejected by throwing an exception. The message
-                ' uses the base token text.
-                Throw New ApplicationException("'" & MyBase.GetGroupByToken(voGroupByType) & "' is not available for " & Me.ServerTypeName)
             Case Else
                 Return MyBase.GetGroupByToken(voGroupByType)
         End Select
@@ -205,11 +199,11 @@ Public Class ServerGenMySQL
         ' The database prefix appears only when it is non-empty. Each part is quoted separately,
         ' for example `my db`.orders.
         If sDBName <> "" Then
-            GetSQLFormattedName(sDBName, ItemType.itTable)
+            GetSQLFormattedName(sDBName, ItemType.TableName)
             sDBName = sDBName & "."
         End If
         Dim sTable As String = voTable.TableName
-        GetSQLFormattedName(sTable, ItemType.itTable)
+        GetSQLFormattedName(sTable, ItemType.TableName)
         Return sDBName & sTable
     End Function
 
@@ -217,8 +211,8 @@ Public Class ServerGenMySQL
         Dim sName As String = voColumn.ColumnName
         Dim sIndex As String = ""
         Dim sDefType As String = CStr(GenerateForInfo.GetTypes()(voColumn.DataType.ToString))
-        Dim sDefinition As String = GetFieldInfo(voColumn, sDefType, DBServerGenHandler.FieldInfoType.fitDataType)
-        GetSQLFormattedFieldName(sName, ItemType.itIndex)
+        Dim sDefinition As String = GetFieldInfo(voColumn, sDefType, DBServerGenHandler.FieldInfoType.TypeAndSize)
+        GetSQLFormattedFieldName(sName, ItemType.IndexName)
         ' Only the first word of the definition is compared. Option Compare Text makes "blob"
         ' match "BLOB".
         Select Case sDefinition.Split(New Char() {" "c})(0)
@@ -226,7 +220,7 @@ Public Class ServerGenMySQL
                 ' BLOB and TEXT index columns get a prefix length of 10.
                 sIndex = "(10)"
         End Select
-        GetSQLFormattedFieldName(sName, ItemType.itIndex)
+        GetSQLFormattedFieldName(sName, ItemType.IndexName)
         Return sName & sIndex
     End Function
 

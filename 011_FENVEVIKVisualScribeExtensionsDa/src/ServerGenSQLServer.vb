@@ -348,7 +348,7 @@ Public Class ServerGenSQLServer
 		' Only the full form adds IDENTITY, NOT NULL and DEFAULT, in that order. For example,
 		' seed 1 and step 1 on a non-null int give "int IDENTITY(1,1) NOT NULL". The default
 		' value is appended verbatim, so it must already be SQL text.
-		If vnType = FieldInfoType.FieldsFull Then
+		If vnType = FieldInfoType.CreationSyntax Then
 			' Deal with defaults etc.
 			If voField.AutoIncrement Then
 				fenvevikVal &= " IDENTITY(" & voField.AutoIncrementSeed & "," & voField.AutoIncrementStep & ")"
@@ -474,12 +474,12 @@ Public Class ServerGenSQLServer
 	''' <para>Returns the SQL Syntax representation of the grouped by type.</para>
 	''' </remarks>
 	Protected Overrides Function GetGroupByToken(ByVal voGroupByType As WhereClauseInfo.Field.GroupByType) As String
-		' DEV maps to StDev. VAR and STDEVP throw, and the message names them by the base
-		' class token.
+		' StdDev maps to StDev. VAR throws, and the message names it by the base class
+		' token.
 		Select Case voGroupByType
-			Case WhereClauseInfo.Field.GroupByType.DEV
+			Case WhereClauseInfo.Field.GroupByType.StdDev
 				Return "StDev"
-			Case WhereClauseInfo.Field.GroupByType.VAR, WhereClauseInfo.Field.GroupByType.STDEVP
+			Case WhereClauseInfo.Field.GroupByType.VAR
 				Throw New ApplicationException("'" & MyBase.GetGroupByToken(voGroupByType) & "' is not available for " & Me.ServerTypeName)
 			Case Else
 				Return MyBase.GetGroupByToken(voGroupByType)
@@ -571,7 +571,7 @@ Public Class ServerGenSQLServer
 		' Each part is bracketed separately, so a database and owner both given produce [My
 		' DB].dbo.Orders.
 		If lsDBName <> "" Then
-			fGetSQLFormattedName(lsDBName, ItemType.ADODB_Table)
+			fGetSQLFormattedName(lsDBName, ItemType.TableName)
 			lsDBName &= "."
 		End If
 
@@ -579,13 +579,13 @@ Public Class ServerGenSQLServer
 		' Once a database name is present, the owner and its dot are always written. An empty
 		' owner therefore gives Sales..Orders.
 		If lsOwner <> "" OrElse lsDBName <> "" Then
-			fGetSQLFormattedName(lsOwner, ItemType.ADODB_Table)
+			fGetSQLFormattedName(lsOwner, ItemType.TableName)
 			lsOwner &= "."
 			lsDBName &= lsOwner
 		End If
 
 		lsTableName = voTable.TableName
-		fGetSQLFormattedName(lsTableName, ItemType.ADODB_Table)
+		fGetSQLFormattedName(lsTableName, ItemType.TableName)
 
 		Return lsDBName & lsTableName
 

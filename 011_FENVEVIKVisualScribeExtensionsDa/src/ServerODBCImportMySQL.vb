@@ -7,7 +7,7 @@ Imports SystemHelper
 Imports FENVEVIK.VisualScribe.Extensions.FieldDataTypes
 Imports FENVEVIK.VisualScribe.ModelInfo
 Imports FENVEVIK.VisualScribe.Extensions.Database.Servers
-Imports FENVEVIK.VisualScribe.DBTable
+Imports FENVEVIK.VisualScribe.Extensions.Database.DBTable
 Imports FENVEVIK.VisualScribe.Extensions.DBTables
 
 Imports Microsoft.VisualBasic.Compatibility

@@ -3,7 +3,7 @@ Option Strict Off
 
 
 Imports System.Data.Odbc
-Imports FENVEVIK.VisualScribe.DBTable
+Imports FENVEVIK.VisualScribe.Extensions.Database.DBTable
 Imports FENVEVIK.VisualScribe.Util.DBUtil
 Imports FENVEVIK.VisualScribe.Util.MiscUtil
 

@@ -8,7 +8,7 @@ Public Class ServerTypeJet351
 
     Inherits ServerOLEDBImportAccess
     <System.ComponentModel.Description("Adds any unique key constraints specified in the database to the specified table.")> _
-    Protected Overloads Overrides Sub GetUniqueConstraints(ByVal voFromDB As DbConnection, ByVal voForTable As DataTable)
+    Protected Overloads Overrides Sub GetUniqueConstraints(ByVal voFromDB As System.Data.Common.DbConnection, ByVal voForTable As DataTable)
         Dim lcol As DataColumn
         Dim lcolKeyCols As System.Collections.ArrayList
         Dim lsKeyName As String

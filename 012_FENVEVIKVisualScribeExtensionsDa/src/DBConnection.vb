@@ -137,7 +137,7 @@ Public Class DBConnection
                 If oDesign.AutoConnect Then
                     ' The property's node value is the key into the shared connection list. A
                     ' Nothing result leaves the parser unconnected.
-                    Dim oConnectionItem As DBConnectionItem = moCon.ConnectionList.Item(voSourceElement.Node(voVarDef.Name, voVarDef.DefType))
+                    Dim oConnectionItem As DBConnectionItem = moCon.ConnectionList.ConnectionForNode(voSourceElement.Node(voVarDef.Name, voVarDef.DefType))
                     If Not oConnectionItem Is Nothing Then
                         ' The setter opens and closes the connection, so an unreachable server
                         ' throws here and is caught below.
@@ -161,7 +161,7 @@ Public Class DBConnection
         ' The open and close checks the string before it is kept. A failure throws and leaves
         ' the current connection unchanged. The DatabaseConnection setter then opens it once
         ' more.
-        Dim oCon As DbConnection = DBConnectionInfo.GetConnection(vsInitString)
+        Dim oCon As System.Data.Common.DbConnection = DBConnectionInfo.GetConnection(vsInitString)
         oCon.Open()
         oCon.Close()
         moCon.DatabaseConnection = oCon

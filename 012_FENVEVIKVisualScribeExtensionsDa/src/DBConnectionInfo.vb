@@ -17,7 +17,7 @@ Imports ADODB
 Public Class DBConnectionInfo
     Inherits ParserValueObject
 
-    Private moDB As DbConnection
+    Private moDB As System.Data.Common.DbConnection
     ''' <summary>
     ''' Shared, so all instances use one connection list, created on first use.
     ''' </summary>
@@ -30,16 +30,16 @@ Public Class DBConnectionInfo
         MyBase.New(voBelongsToElement, voPropertyVarDef)
 
         ' Restores the connection cached under "DB". It may be Nothing.
-        moDB = CType(CacheObject("DB"), DbConnection)
+        moDB = CType(CacheObject("DB"), System.Data.Common.DbConnection)
 
     End Sub
 
     <Description("Gets/sets the OLE DB Connection.")> _
-    Public Property DatabaseConnection() As DbConnection
+    Public Property DatabaseConnection() As System.Data.Common.DbConnection
         Get
             Return moDB
         End Get
-        Set(ByVal oValue As DbConnection)
+        Set(ByVal oValue As System.Data.Common.DbConnection)
             ' Opening first checks the connection before any state changes, so a failure keeps the
             ' previous one. The cached handler and provider name depend on the connection and are
             ' reset.
@@ -105,7 +105,7 @@ Public Class DBConnectionInfo
     <Description("Sets the DB Connection using a connection string.")> _
     Public Sub SetConnection(ByVal vsConString As String)
 
-        Dim oDB As DbConnection = GetConnection(vsConString)
+        Dim oDB As System.Data.Common.DbConnection = GetConnection(vsConString)
         oDB.Open()
         oDB.Close()
         moDB = oDB
@@ -127,9 +127,14 @@ Public Class DBConnectionInfo
     ''' Example: "Provider=MSDASQL;Data Source=Sales;User ID=u;Password=p" becomes
     ''' "Dsn=Sales;Uid=u;Pwd=p". The connection is created but not opened.
     ''' </summary>
-    Friend Shared Function GetConnection(ByVal vsConStr As String) As DbConnection
+    Friend Shared Function GetConnection(ByVal vsConStr As String) As System.Data.Common.DbConnection
         ' We assume the input parameter is an OLEDB connection string and
         ' if it is an ODBC DSN we need to convert it into an ODBC connection.
+
+        ' A plain ODBC string (Driver= or Dsn=, no Provider=) is an ODBC connection as it stands.
+        Dim oKeys As New DbConnectionStringBuilder(True)
+        oKeys.ConnectionString = vsConStr
+        If Not oKeys.ContainsKey("Provider") AndAlso (oKeys.ContainsKey("Driver") OrElse oKeys.ContainsKey("Dsn")) Then Return New OdbcConnection(vsConStr)
 
         Dim oOLEDBBuilder As OleDbConnectionStringBuilder = New OleDbConnectionStringBuilder(vsConStr)
         Dim oODBCBuilder As OdbcConnectionStringBuilder = New OdbcConnectionStringBuilder()

@@ -3,7 +3,7 @@ Option Explicit On
 Imports System.Data.OleDb
 Imports System.Data.SqlClient
 Imports System.Data.Common
-Imports DBTable
+Imports FENVEVIK.VisualScribe.Extensions.Database.DBTable
 Imports FENVEVIK.VisualScribe.Utility.Utility
 
 <System.ComponentModel.Description("The base class for any Implemented Database Server Type handler")> Public MustInherit Class DBServerImportHandler
@@ -108,36 +108,36 @@ Imports FENVEVIK.VisualScribe.Utility.Utility
     MustOverride Function ImportServerName() As String
 
     <System.ComponentModel.Description("Imports the specified table from the database into the existing Dataset provided.")> _
-    MustOverride Function ImportTable(<System.ComponentModel.Description("The database connection from which to import the table")> ByVal voFromDB As DbConnection, _
+    MustOverride Function ImportTable(<System.ComponentModel.Description("The database connection from which to import the table")> ByVal voFromDB As System.Data.Common.DbConnection, _
                                     <System.ComponentModel.Description("The name of the table to import")> ByVal voTableName As DBTable.DataTableName, _
                                     <System.ComponentModel.Description("The dataset to add the imported table to")> ByVal voToDataSet As DataSet) As DataTable
 
     <System.ComponentModel.Description("Returns a list of existing tables in the specified database as a string array of table names.")> _
-    MustOverride Function ExistingTables(<System.ComponentModel.Description("The database connection from which to provide the list of tables")> ByVal voFromDB As DbConnection) As DBTable.DataTableName()
+    MustOverride Function ExistingTables(<System.ComponentModel.Description("The database connection from which to provide the list of tables")> ByVal voFromDB As System.Data.Common.DbConnection) As DBTable.DataTableName()
 
     <System.ComponentModel.Description("Returns a list of existing views in the specified database as a string array of view names.")> _
-    MustOverride Function ExistingViews(<System.ComponentModel.Description("The database connection from which to provide the list of views")> ByVal voFromDB As DbConnection) As DBTable.DataTableName()
+    MustOverride Function ExistingViews(<System.ComponentModel.Description("The database connection from which to provide the list of views")> ByVal voFromDB As System.Data.Common.DbConnection) As DBTable.DataTableName()
 
     <System.ComponentModel.Description("Adds any unique key constraints specified in the database to the specified table.")> _
-    Protected MustOverride Sub GetUniqueConstraints(<System.ComponentModel.Description("The database from which to obtain unique key information")> ByVal voFromDB As DbConnection, _
+    Protected MustOverride Sub GetUniqueConstraints(<System.ComponentModel.Description("The database from which to obtain unique key information")> ByVal voFromDB As System.Data.Common.DbConnection, _
                                                     <System.ComponentModel.Description("The table for which to obtain unique key information")> ByVal voForTable As DataTable)
 
     <System.ComponentModel.Description("Adds any Primary key constraints specified in the database to the specified table.")> _
-    Protected MustOverride Sub GetPrimaryKeys(<System.ComponentModel.Description("The database from which to extract the Primary Key information.")> ByVal voFromDB As DbConnection, _
+    Protected MustOverride Sub GetPrimaryKeys(<System.ComponentModel.Description("The database from which to extract the Primary Key information.")> ByVal voFromDB As System.Data.Common.DbConnection, _
                                               <System.ComponentModel.Description("The table for which the Primary Key information is extracted.")> ByVal voForTable As DataTable)
 
     <System.ComponentModel.Description("Adds any foreign key constraints specified in the database to the specified table, which may be a member of a multi-table Dataset.  Returns all Foreign keys added.")> _
-    MustOverride Function GetForeignKeys(<System.ComponentModel.Description("The database connection from which to provide the foreign keys")> ByVal voFromDB As DbConnection, _
+    MustOverride Function GetForeignKeys(<System.ComponentModel.Description("The database connection from which to provide the foreign keys")> ByVal voFromDB As System.Data.Common.DbConnection, _
                             <System.ComponentModel.Description("The database table for which we require the foreign keys")> ByVal voForTable As DataTable) As ForeignKeyConstraint()
 
     <System.ComponentModel.Description("Adds any Indexes specified in the database to the specified table.")> _
-    MustOverride Sub GetIndexes(<System.ComponentModel.Description("The database connection from which to provide the foreign keys")> ByVal voFromDB As DbConnection, _
+    MustOverride Sub GetIndexes(<System.ComponentModel.Description("The database connection from which to provide the foreign keys")> ByVal voFromDB As System.Data.Common.DbConnection, _
                                 <System.ComponentModel.Description("The database table for which we require the foreign keys")> ByVal voForTable As DataTable)
 
     <System.ComponentModel.Description("The Generation Handler associated with this Import Handler")> _
     MustOverride Function RelatedGenHandler() As DBServerGenHandler
 
-    MustOverride Function DatabaseInfo(ByVal voFromDB As DbConnection) As DatabaseProperties
+    MustOverride Function DatabaseInfo(ByVal voFromDB As System.Data.Common.DbConnection) As DatabaseProperties
 
 #End Region
 
@@ -176,7 +176,7 @@ Imports FENVEVIK.VisualScribe.Utility.Utility
     End Function
 
     <System.ComponentModel.Description("Adds any unique key and Primary key constraints specified in the database to the specified table.")> _
-    Protected Sub GetConstraints(ByVal voFromDB As DbConnection, ByVal voForTable As DataTable)
+    Protected Sub GetConstraints(ByVal voFromDB As System.Data.Common.DbConnection, ByVal voForTable As DataTable)
         'Imports all constraints from the database
 
         GetPrimaryKeys(voFromDB, voForTable)
@@ -190,7 +190,7 @@ Imports FENVEVIK.VisualScribe.Utility.Utility
     End Sub
 
     <System.ComponentModel.Description("Returns the name of the Database from the OLE DB Connection provided")> _
-    Public Overridable Function DBConnectionName(<System.ComponentModel.Description("The OLE DB Connection to provide the name for")> ByVal voDBConnection As DbConnection, _
+    Public Overridable Function DBConnectionName(<System.ComponentModel.Description("The OLE DB Connection to provide the name for")> ByVal voDBConnection As System.Data.Common.DbConnection, _
                                                  <System.ComponentModel.Description("When true, provides a display name, otherwise an SQL name")> ByVal vbForDisplay As Boolean) As String
         'Blank field will be used to determine the name
 
@@ -214,7 +214,7 @@ Imports FENVEVIK.VisualScribe.Utility.Utility
     ''' voToDataSet. voDB is opened and closed here, so it must be passed in closed. When
     ''' vcolOnlyFields is given, only those columns are selected.
     ''' </summary>
-    Friend Function foGetTable(ByVal voDB As DbConnection, _
+    Friend Function foGetTable(ByVal voDB As System.Data.Common.DbConnection, _
                                 ByVal voBlankCmd As DbCommand, _
                                 ByVal voTableName As DBTable.DataTableName, _
                                 ByVal voToDataSet As DataSet, _
@@ -518,7 +518,7 @@ Imports FENVEVIK.VisualScribe.Utility.Utility
 
     End Function
 
-    Protected Overridable Sub PopulateDatabaseInfo(ByVal voFromDB As DbConnection, ByVal voInfo As DatabaseProperties)
+    Protected Overridable Sub PopulateDatabaseInfo(ByVal voFromDB As System.Data.Common.DbConnection, ByVal voInfo As DatabaseProperties)
 
         ' The Trim calls below would fail on a missing connection, so it is rejected first
         ' with a clear message.

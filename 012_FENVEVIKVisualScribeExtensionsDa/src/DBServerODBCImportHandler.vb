@@ -18,7 +18,7 @@ Partial Public MustInherit Class DBServerODBCImportHandler
     <Description("Imports the specified table from the database into the existing Dataset provided.")> _
     Public Overrides Function ImportTable( _
            <Description("The database connection from which to import the table")> _
-           ByVal voFromDB As DbConnection, _
+           ByVal voFromDB As System.Data.Common.DbConnection, _
            <Description("The name of the table to import")> _
            ByVal voTableName As DBTable.DataTableName, _
            <Description("The dataset to add the imported table to")> _
@@ -132,7 +132,7 @@ Partial Public MustInherit Class DBServerODBCImportHandler
     End Sub
 
 
-    Protected Sub GetIndexesTable(ByVal voFromDB As DbConnection, _
+    Protected Sub GetIndexesTable(ByVal voFromDB As System.Data.Common.DbConnection, _
                                         ByVal voForTable As DataTable)
         Dim loSchema As DataTable
         Dim thelper As DBTable.DataTableHelper
@@ -191,7 +191,7 @@ Partial Public MustInherit Class DBServerODBCImportHandler
         End If
     End Sub
 
-    Protected Overridable Function ProcessIndexesForIndexes(ByVal voDB As DbConnection, ByVal voIndexesView As DataView, _
+    Protected Overridable Function ProcessIndexesForIndexes(ByVal voDB As System.Data.Common.DbConnection, ByVal voIndexesView As DataView, _
                   ByVal voForTable As DataTable, Optional ByVal ConstraintNameColumn As String = "INDEX_NAME", _
               Optional ByVal ColumnNameColumn As String = "COLUMN_NAME") As DBTable.DataTableHelper.DBTableIndex()
         Dim lvcolIndexNames As Collection
@@ -257,7 +257,7 @@ Partial Public MustInherit Class DBServerODBCImportHandler
     End Function
 
 
-    Protected Overridable Function ProcessIndexesForPrimaryKey(ByVal voDB As DbConnection, ByVal voIndexesView As DataView, _
+    Protected Overridable Function ProcessIndexesForPrimaryKey(ByVal voDB As System.Data.Common.DbConnection, ByVal voIndexesView As DataView, _
                                            ByVal voForTable As DataTable, Optional ByVal ConstraintNameColumn As String = "INDEX_NAME", _
                                        Optional ByVal ColumnNameColumn As String = "COLUMN_NAME") As UniqueConstraint
         Dim lrnUniqueConstraint As UniqueConstraint
@@ -310,7 +310,7 @@ Partial Public MustInherit Class DBServerODBCImportHandler
     End Function
 
 
-    Protected Overridable Function ProcessIndexesForUniqueKeys(ByVal voDB As DbConnection, ByVal voIndexesView As DataView, _
+    Protected Overridable Function ProcessIndexesForUniqueKeys(ByVal voDB As System.Data.Common.DbConnection, ByVal voIndexesView As DataView, _
                                             ByVal voForTable As DataTable, Optional ByVal ConstraintNameColumn As String = "INDEX_NAME", _
                                         Optional ByVal ColumnNameColumn As String = "COLUMN_NAME") As UniqueConstraint()
         Dim lvcolIndexNames As Collection
@@ -369,7 +369,7 @@ Partial Public MustInherit Class DBServerODBCImportHandler
             "a string array of table names.")> _
     Public Overrides Function ExistingTables( _
     <Description("The database connection from which to provide the list of tables")> _
-    ByVal voFromDB As DbConnection) _
+    ByVal voFromDB As System.Data.Common.DbConnection) _
     As DBTable.DataTableName()
 #If Debug Then
         ' Debug builds break here on every call.
@@ -385,7 +385,7 @@ Partial Public MustInherit Class DBServerODBCImportHandler
             "a string array of view names.")> _
     Public Overrides Function ExistingViews( _
     <Description("The database connection from which to provide the list of views")> _
-    ByVal voFromDB As DbConnection) _
+    ByVal voFromDB As System.Data.Common.DbConnection) _
     As DBTable.DataTableName()
 #If Debug Then
         Stop
@@ -773,7 +773,7 @@ Partial Public MustInherit Class DBServerODBCImportHandler
 #Region " Exposed Properties "
 
 
-    Public Overrides Function DatabaseInfo(ByVal voFromDB As DbConnection) As DBServerImportHandler.DatabaseProperties
+    Public Overrides Function DatabaseInfo(ByVal voFromDB As System.Data.Common.DbConnection) As DBServerImportHandler.DatabaseProperties
         ' The properties are cached per connection object for the lifetime of the handler.
         ' Later calls return the stored properties without opening the connection again.
         If dicConnectionInfo.Contains(voFromDB) = False Then
@@ -792,7 +792,7 @@ Partial Public MustInherit Class DBServerODBCImportHandler
         Return DirectCast(dicConnectionInfo(voFromDB), DBServerImportHandler.DatabaseProperties)
     End Function
 
-    Protected Overrides Sub PopulateDatabaseInfo(ByVal voFromDB As DbConnection, ByVal voInfo As DBServerImportHandler.DatabaseProperties)
+    Protected Overrides Sub PopulateDatabaseInfo(ByVal voFromDB As System.Data.Common.DbConnection, ByVal voInfo As DBServerImportHandler.DatabaseProperties)
         MyBase.PopulateDatabaseInfo(voFromDB, voInfo)
         ' Driver is read while the connection opened in DatabaseInfo is still open. voInfo
         ' must be an ODBCDatabaseProperties, or the cast throws.

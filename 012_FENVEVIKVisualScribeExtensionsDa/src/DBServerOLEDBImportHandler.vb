@@ -1,4 +1,4 @@
-Imports FENVEVIK.VisualScribe.DBTable
+Imports FENVEVIK.VisualScribe.Extensions.Database.DBTable
 Imports FENVEVIK.VisualScribe.DBTables
 Imports FENVEVIK.VisualScribe.Generator.JIT
 

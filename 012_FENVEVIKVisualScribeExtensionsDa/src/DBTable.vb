@@ -510,7 +510,7 @@ Imports FENVEVIK.VisualScribe.Engine
         ' Slots 1 and 2 hold the left and right operands.
         Dim voTables(2) As DBTableInfo
         Dim voDBNameInfo As SimpleTextInfo = Nothing
-        Dim voTextParser As ParserBaseClass = CType(voFinder(FindObjectType.DataType, "SimpleText"), ParserBaseClass)
+        Dim voTextParser As ParserBaseClass = CType(voFinder(FindObjectType.fotParser, "SimpleText"), ParserBaseClass)
         Select Case vsOperator
             Case "+"
                 If CanCastDataFrom(voParser1) AndAlso CanCastDataFrom(voParser2) Then

@@ -40,11 +40,8 @@ Public Class DBTableDesignTimeSettings
 
     Protected Overrides Sub SaveToProperty()
 
-        ' Written as "1" or "0" so the Val test in the constructor reads it back. The sub-item is
-        ' updated before the base save runs.
+        ' Written as "1" or "0" so the Val test in the constructor reads it back.
         moShowTableName.Value("Value") = CType(IIf(mbShowTableName, "1", "0"), String)
-
-        MyBase.SaveToProperty()
 
     End Sub
 

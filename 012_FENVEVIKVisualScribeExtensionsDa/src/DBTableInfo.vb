@@ -127,7 +127,7 @@ Imports FENVEVIK.VisualScribe.Dialect.VB6
     <Description("Returns the item that specifies which database to generate for.")> _
     Public Overridable Function GenerateFor() As GenerateForInfo
         ' Throws an invalid cast if the referenced node's item is not a GenerateForInfo.
-        Return CType(GenerateForNodeRef.FindNodeRef()("DBSelection"), GenerateForInfo)
+        Return CType(GenerateForNodeRef.FindNodeRef().ValueObject("DBSelection"), GenerateForInfo)
     End Function
 
     <Description("Returns a node reference that refers to the item that specifies which database to generate for.")> _
@@ -137,7 +137,7 @@ Imports FENVEVIK.VisualScribe.Dialect.VB6
 
     <Description("Returns a database connection.")> _
     Public Overridable Function DBConnection() As DBConnectionInfo
-        Return CType(DBConnectionNodeRef.FindNodeRef()("OLEDBConnection"), DBConnectionInfo)
+        Return CType(DBConnectionNodeRef.FindNodeRef().ValueObject("OLEDBConnection"), DBConnectionInfo)
     End Function
 
     <Description("Returns a node reference to a database connection.")> _

@@ -32,7 +32,7 @@ Public Class DBTableSelectorDesignTimeSettings
         moAutoCheck = voPropertyVarDef.Configuration.SubItem("AUTOCHECK")
         ' Val turns text that does not start with a number into 0, which gives False. Any non-zero
         ' number, such as "2" or "-1", gives True.
-        Me.mbAutoCheck = Val(moAutoCheck("Value")) <> 0
+        Me.mbAutoCheck = Val(moAutoCheck.Value("Value")) <> 0
     End Sub
 
     '''<summary>Sets/gets value that indicates if an item should be automatically selected if only one item is present in the list.</summary>
@@ -50,7 +50,7 @@ Public Class DBTableSelectorDesignTimeSettings
     Protected Overrides Sub SaveToProperty()
         ' This writes "1" or "0", so reading it back through Val in the constructor gives the same
         ' flag.
-        Me.moAutoCheck("Value") = IIf(Me.mbAutoCheck, "1", "0")
+        Me.moAutoCheck.Value("Value") = IIf(Me.mbAutoCheck, "1", "0")
     End Sub
 #End Region
 
@@ -449,11 +449,11 @@ End Class
         Me.References.Add(loRef, "TABLESSOURCE")
 
         moAllFKs = voPropertyVarDef.Configuration.SubItem("RETAINFKS")
-        mbAllFKs = Val(moAllFKs("Value")) <> 0
+        mbAllFKs = Val(moAllFKs.Value("Value")) <> 0
 
         moDefaultUnSel = voPropertyVarDef.Configuration.SubItem("DEFAULTUNSELECTED")
         ' The same Val rule applies as for RETAINFKS: any non-zero leading number means True.
-        mbDefaultUnsel = Val(moDefaultUnSel("Value")) <> 0
+        mbDefaultUnsel = Val(moDefaultUnSel.Value("Value")) <> 0
 
     End Sub
 
@@ -481,8 +481,8 @@ End Class
 
 #Region "IImplemented Methods"
     Protected Overrides Sub SaveToProperty()
-        Me.moAllFKs("Value") = IIf(Me.mbAllFKs, "1", "0")
-        Me.moDefaultUnSel("Value") = IIf(Me.mbDefaultUnsel, "1", "0")
+        Me.moAllFKs.Value("Value") = IIf(Me.mbAllFKs, "1", "0")
+        Me.moDefaultUnSel.Value("Value") = IIf(Me.mbDefaultUnsel, "1", "0")
     End Sub
 #End Region
 End Class

@@ -211,7 +211,7 @@ Public Class DBTables
                 End Select
 
             Case OP_SET_DB
-                Dim loSetDBParser As ParserBaseClass = CType(voFinder(FindObjectType.Parser, "SimpleText"), ParserBaseClass)
+                Dim loSetDBParser As ParserBaseClass = CType(voFinder(FindObjectType.fotParser, "SimpleText"), ParserBaseClass)
 
                 Dim loTables1 As DBTablesInfo
                 Dim loSetDBObject As ElmeLia.SimpleTextInfo
@@ -299,7 +299,7 @@ Public Class DBTables
                 End Select
 
             Case OP_SET_GENFOR    '   Target 'GenerateFor' pointer to a specific DBSelection pointer
-                Dim loDBSelectionParser As ParserBaseClass = CType(voFinder(FindObjectType.Parser, "DBSelection"), ParserBaseClass)
+                Dim loDBSelectionParser As ParserBaseClass = CType(voFinder(FindObjectType.fotParser, "DBSelection"), ParserBaseClass)
                 Dim loTables1 As DBTablesInfo
                 Dim loGenerateFor As GenerateForInfo
 

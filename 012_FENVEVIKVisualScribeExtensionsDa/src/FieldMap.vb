@@ -371,7 +371,7 @@ Public Class FieldMap
 
                Case "NAME"
                    Dim fld As String = ldc.ColumnName
-                   moInfo.GenerateFor.ServerManager.GetSQLFormattedFieldName(fld)
+                   moInfo.GenerateFor.ServerManager.GetSQLFormattedFieldName(fld, DBServerGenHandler.ItemType.FieldName)
                    voScript.ScriptWrite(fld)
 
                Case "NAMEQUALIFIED"
@@ -396,7 +396,7 @@ Public Class FieldMap
 
                Case "FIELDDEF"
                    Dim fld As String = ldc.ColumnName
-                   moInfo.GenerateFor.ServerManager.GetSQLFormattedFieldName(fld)
+                   moInfo.GenerateFor.ServerManager.GetSQLFormattedFieldName(fld, DBServerGenHandler.ItemType.FieldName)
                    fld += " " & moInfo.GenerateFor.GetFieldInfo(ldc, DBServerGenHandler.FieldInfoType.CreationSyntax)
                    voScript.ScriptWrite(fld)
 

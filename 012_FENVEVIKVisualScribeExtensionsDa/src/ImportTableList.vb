@@ -139,7 +139,7 @@ Public Class ImportTableList
         '----- INSTANCE DATA MEMBERS -----
         Private mbIsPopulated As Boolean = False
         Private mbTables As Boolean
-        Private moCon As DbConnection
+        Private moCon As System.Data.Common.DbConnection
         Private maryTables(-1) As DBTable.DataTableName
 
         Public Event ArrayChanged(ByVal sender As Object, ByVal e As System.EventArgs)  'Informs objects acting on the array that the array has been changed
@@ -148,7 +148,7 @@ Public Class ImportTableList
         ' These methods handle cleanup in the event of a change of structure, and
         ' event of a "Clear" maneuver (implied or not)
         '
-        Private Sub New(ByVal voCon As DbConnection, ByVal vbTables As Boolean)
+        Private Sub New(ByVal voCon As System.Data.Common.DbConnection, ByVal vbTables As Boolean)
             mbTables = vbTables
             moCon = voCon
         End Sub
@@ -192,7 +192,7 @@ Public Class ImportTableList
             Return maryTables
         End Function
 
-        Public Shared Function GetListContainer(ByVal voCon As DbConnection, ByVal vbTables As Boolean) As ListContainer
+        Public Shared Function GetListContainer(ByVal voCon As System.Data.Common.DbConnection, ByVal vbTables As Boolean) As ListContainer
             Dim loLookList As Collection
             loLookList = CType(IIf(vbTables, mcolTables, mcolViews), Collection)
             If voCon Is Nothing Then

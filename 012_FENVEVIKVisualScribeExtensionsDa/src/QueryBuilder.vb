@@ -137,11 +137,11 @@ Public Class QueryBuilder
                 ' standalone "QueryResult" table inside a "Results" DataSet.
                 For Each f As WhereClauseInfo.Field In moInfo2.WhereData.AllVisibleFields()
                     oCol = New DataColumn
-                    If TypeOf f.Column Is WhereClauseInfo.ColumnInfoAll Then
+                    If TypeOf f.Col Is WhereClauseInfo.ColumnInfoAll Then
                         oCol.DataType = GetType(Integer)
                         oCol.AllowDBNull = False
-                    ElseIf TypeOf f.Column Is WhereClauseInfo.ColumnInfoSingle Then
-                        With CType(f.Column, WhereClauseInfo.ColumnInfoSingle)
+                    ElseIf TypeOf f.Col Is WhereClauseInfo.ColumnInfoSingle Then
+                        With CType(f.Col, WhereClauseInfo.ColumnInfoSingle)
                             oCol.ColumnName = .Column.ColumnName
                             oCol.AllowDBNull = .Column.AllowDBNull
                             oCol.DefaultValue = .Column.DefaultValue
@@ -151,10 +151,10 @@ Public Class QueryBuilder
                             osBase = .Column.ColumnName
                             oCol.DataType = .Column.DataType
                         End With
-                    ElseIf TypeOf f.Column Is WhereClauseInfo.ColumnInfoFreeText Then
+                    ElseIf TypeOf f.Col Is WhereClauseInfo.ColumnInfoFreeText Then
                         ' Free-text columns are named from the field alias and typed as
                         ' non-null String, limited to 255 characters.
-                        With CType(f.Column, WhereClauseInfo.ColumnInfoFreeText)
+                        With CType(f.Col, WhereClauseInfo.ColumnInfoFreeText)
                             oCol.ColumnName = f.FieldAlias
                             oCol.AllowDBNull = False
                             oCol.DataType = GetType(String)
@@ -162,7 +162,7 @@ Public Class QueryBuilder
                             osBase = oCol.ColumnName
                         End With
                     Else
-                        Throw New ApplicationException("Column type " & f.Column.GetType.ToString & " not yet implemented")
+                        Throw New ApplicationException("Column type " & f.Col.GetType.ToString & " not yet implemented")
                     End If
                     ' An alias overrides the base name for every column kind, so aliased
                     ' fields are named after the alias before the uniqueness check.
@@ -181,7 +181,7 @@ Public Class QueryBuilder
                                 ' all-column fields. The Catch absorbs that, so those columns
                                 ' keep the type already set above.
                                 Try
-                                    With CType(f.Column, WhereClauseInfo.ColumnInfoSingle)
+                                    With CType(f.Col, WhereClauseInfo.ColumnInfoSingle)
                                         If FieldDataType.RequiresPrecision(oCol) Then
                                             FieldDataType.Precision(oCol) = FieldDataType.Precision(.Column)
                                             FieldDataType.Scale(oCol) = FieldDataType.Scale(.Column)
@@ -328,7 +328,7 @@ Public Class QueryBuilder
                             Else
                                 Dim fkc As ForeignKeyConstraint = CType(colFKC.Item(1), ForeignKeyConstraint)
                                 Select Case True
-                                    Case fkc.IsFullInner()       ' Completely inner
+                                    Case ForeignKeyJoinExtensions.IsFullInner(fkc)       ' Completely inner
                                         voScript.ScriptWrite("INNER")
                                     Case ForeignKeyJoinExtensions.ChildIsInner(fkc)
                                         voScript.ScriptWrite("RIGHT")
@@ -391,33 +391,33 @@ Public Class QueryBuilder
                                             End Select
                                         Case "FIELDNAMERAW"
                                             'Removes scribe-style escaping, Used for those odd time when you want to use something wierd in SQL
-                                            voScript.ScriptWrite(.Column.FieldString(oInfo.GenerateFor.ServerManager, False))
+                                            voScript.ScriptWrite(.Col.FieldString(oInfo.GenerateFor.ServerManager, False))
                                         Case "FIELDNAMEQUALIFIED"
-                                            voScript.ScriptWrite(.Column.QualifiedSQLString(oInfo.GenerateFor.ServerManager))
+                                            voScript.ScriptWrite(.Col.QualifiedSQLString(oInfo.GenerateFor.ServerManager))
                                         Case "FIELDNAME"
                                             ' FIELDNAME returns the un-escaped name.
-                                            Dim fieldName = .Column.FieldString(oInfo.GenerateFor.ServerManager, True)
+                                            Dim fieldName = .Col.FieldString(oInfo.GenerateFor.ServerManager, True)
                                             voScript.ScriptWrite(fieldName)
                                         Case "GROUPBYNAME"
                                             'This reutrns the amalgamated field name 
-                                            voScript.ScriptWrite(oInfo.GenerateFor.ServerManager.GetGroupByName(.Column, .GroupBy))
+                                            voScript.ScriptWrite(oInfo.GenerateFor.ServerManager.GetGroupByName(.Col, .GroupBy))
                                         Case "FIELDTABLE"
                                             Select Case True
-                                                Case TypeOf .Column Is WhereClauseInfo.ColumnInfoTableBase
-                                                    Dim oTable As New DBTable.DataTableHelper((CType(.Column, WhereClauseInfo.ColumnInfoTableBase).Table))
+                                                Case TypeOf .Col Is WhereClauseInfo.ColumnInfoTableBase
+                                                    Dim oTable As New DBTable.DataTableHelper((CType(.Col, WhereClauseInfo.ColumnInfoTableBase).Table))
                                                     Dim osTable As String = oInfo.GenerateFor.ServerManager.GetSQLFormattedTableName(oTable)
                                                     voScript.ScriptWrite(osTable)
                                                 Case Else
-                                                    Throw New ApplicationException("Unable to generate .FIELDTABLE - The field " & .Column.EditFieldString & " is not associated with any Table")
+                                                    Throw New ApplicationException("Unable to generate .FIELDTABLE - The field " & .Col.EditFieldString & " is not associated with any Table")
                                             End Select
 
                                         Case "FIELDRAWTABLE" 'Raw table name from the database.
                                             Select Case True
-                                                Case TypeOf .Column Is WhereClauseInfo.ColumnInfoTableBase
-                                                    Dim osTable As String = CType(.Column, WhereClauseInfo.ColumnInfoTableBase).Table.TableName
+                                                Case TypeOf .Col Is WhereClauseInfo.ColumnInfoTableBase
+                                                    Dim osTable As String = CType(.Col, WhereClauseInfo.ColumnInfoTableBase).Table.TableName
                                                     voScript.ScriptWrite(osTable)
                                                 Case Else
-                                                    Throw New ApplicationException("Unable to generate .FIELDRAWTABLE - The field " & .Column.EditFieldString & " is not associated with any Table")
+                                                    Throw New ApplicationException("Unable to generate .FIELDRAWTABLE - The field " & .Col.EditFieldString & " is not associated with any Table")
                                             End Select
 
                                         Case Else

@@ -246,9 +246,9 @@ Public Class QueryBuilderInfo
     ' Remove any related fields from the 'Grid'
     Dim loDelete As New Collection
     For Each loField As WhereClauseInfo.Field In WhereData.GridRows
-      If TypeOf loField.UnsafeColumn Is WhereClauseInfo.ColumnInfoTableBase Then
+      If TypeOf loField.Col Is WhereClauseInfo.ColumnInfoTableBase Then
         ' Compared by reference, so only rows bound to this very DataTable instance are removed.
-        If CType(loField.UnsafeColumn, WhereClauseInfo.ColumnInfoTableBase).Table Is e.Table Then
+        If CType(loField.Col, WhereClauseInfo.ColumnInfoTableBase).Table Is e.Table Then
           loDelete.Add(loField)
         End If
       End If
@@ -344,7 +344,7 @@ Public Class QueryBuilderInfo
           If loFK.Table IsNot loFK.RelatedTable AndAlso loSelectedTables.Contains(loFK.Table) AndAlso loSelectedTables.Contains(loFK.RelatedTable) Then
             Dim loCol As Collection
 
-            If loFK.IsFullInner Then
+            If ForeignKeyJoinExtensions.IsFullInner(loFK) Then
               ' Inner joins are 'simple', since they don't place any restrictions on the order in which the
               ' rest of the tables appear in the SQL. Move these to the beginning of the SQL and treat them
               ' as if they were a single table (hence the use of the 'loDupRemaining' collection)
@@ -473,7 +473,7 @@ Public Class QueryBuilderInfo
               loTables.Add(loFK)
             Else
               ' Treat the join in reverse
-              Dim loNewFK As ForeignKeyConstraint = CreateReversedForeignKey(loFK)
+              Dim loNewFK As ForeignKeyConstraint = ForeignKeyJoinExtensions.CreateReversedForeignKey(loFK)
               loTables.Add(loNewFK)
               loOther = loFK.Table
             End If
@@ -525,7 +525,7 @@ Public Class QueryBuilderInfo
         ' already ordered or because it is outside this pass.
         Dim loNext As DataTable = CType(vcolRemainingTables(loAdd.TableName), DataTable)
         ' In the inner-only pass, only full-inner FKs are followed.
-        If Not vbInnerJoinOnly OrElse loFK.IsFullInner Then
+        If Not vbInnerJoinOnly OrElse ForeignKeyJoinExtensions.IsFullInner(loFK) Then
           Try
             ' redundant look at ordered collection
             Dim loNext2 As DataTable = CType(vcolOrderedTables(loAdd.TableName), DataTable)

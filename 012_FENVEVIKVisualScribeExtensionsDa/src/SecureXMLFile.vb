@@ -93,24 +93,8 @@ Friend Class SecureXMLFile
     ''' </summary>
     Private Function GetIV() As Byte()
 
-        ReDim GetIV(15)
-
-        GetIV(0) = 44
-        GetIV(1) = 76
-        GetIV(2) = 12
-        GetIV(3) = 111
-        GetIV(4) = 77
-        GetIV(5) = 55
-        GetIV(6) = 33
-        GetIV(7) = 93
-        GetIV(8) = 3
-        GetIV(9) = 50
-        GetIV(10) = 13
-        GetIV(11) = 32
-        GetIV(12) = 4
-        GetIV(13) = 24
-        GetIV(14) = 29
-        GetIV(15) = 83
+        ' Element assignments to GetIV(n) would call GetIV again, so the array is built whole.
+        Return New Byte() {44, 76, 12, 111, 77, 55, 33, 93, 3, 50, 13, 32, 4, 24, 29, 83}
 
     End Function
 

@@ -145,8 +145,8 @@ Friend Class TreeNodeOLEDBTables
         ' argument.
         For i = 1 To oElem.Template.Properties.Count
             voNode = oElem.PropertyNode(oElem.Template.Properties.Item(i).Name)
-            voDefCon = oElem.Document.Finder.Find(FindObjectType.Template, "OLEDBConnection")
-            voProp = oElem.Document.Finder.Find(FindObjectType.Template, voNode.NodeOfVarDef.DataType)
+            voDefCon = oElem.Document.Finder.Find(FindObjectType.fotParser, "OLEDBConnection")
+            voProp = oElem.Document.Finder.Find(FindObjectType.fotParser, voNode.NodeOfVarDef.DataType)
             If Not voProp Is Nothing Then
                 If voProp.NativeType = "OLEDBConnection" OrElse voDefCon.CanCastDataFrom(voProp) Then
                     voInfo = CType(voNode.ValueObject("OLEDBConnection"), DBConnectionInfo)

@@ -1274,7 +1274,7 @@ Public Class WhereClauseInfo
         End Sub
 
         <Description("Returns criteria for the specified criteria column.")> _
-        Public Function Item(<Description("The column number.")> ByVal vnCol As Int32) As Engine.FreeTextCollection
+        Public Function Item(<Description("The column number.")> ByVal vnCol As Int32) As FreeTextCollection
             ' A column with no criteria returns Nothing, which is why callers check for Nothing
             ' before reading Count.
             Return DirectCast(Dictionary.Item(vnCol), FreeTextCollection)

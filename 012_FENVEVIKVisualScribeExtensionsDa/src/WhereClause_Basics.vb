@@ -292,32 +292,32 @@ Friend Class WhereClause_Basics
                             Select Case vsFunction
 
                                 Case "FIELDNAME"
-                                    Dim sOut As String = moCurField.Field.FieldString(WhereInfo.GenerateFor.ServerManager, True)
+                                    Dim sOut As String = moCurField.Col.FieldString(WhereInfo.GenerateFor.ServerManager, True)
 
                                     voScript.ScriptWrite(sOut)
 
                                 Case "FIELDNAMEQUALIFIED"
-                                    voScript.ScriptWrite(moCurField.Field.QualifiedSQLString(WhereInfo.GenerateFor.ServerManager))
+                                    voScript.ScriptWrite(moCurField.Col.QualifiedSQLString(WhereInfo.GenerateFor.ServerManager))
 
                                 Case "FIELDNAMERAW"
-                                    voScript.ScriptWrite(moCurField.Field.FieldString(WhereInfo.GenerateFor.ServerManager, False))
+                                    voScript.ScriptWrite(moCurField.Col.FieldString(WhereInfo.GenerateFor.ServerManager, False))
 
                                 Case "FIELDTABLE"
                                     Select Case True
                                         ' Only table-based fields have a table; any other
                                         ' field kind stops generation with an error naming the
                                         ' field.
-                                        Case TypeOf moCurField.Field Is WhereClauseInfo.ColumnInfoTableBase
-                                            Dim oTableHelper As New DBTable.DataTableHelper(DirectCast(moCurField.Field, WhereClauseInfo.ColumnInfoTableBase).Table)
+                                        Case TypeOf moCurField.Col Is WhereClauseInfo.ColumnInfoTableBase
+                                            Dim oTableHelper As New DBTable.DataTableHelper(DirectCast(moCurField.Col, WhereClauseInfo.ColumnInfoTableBase).Table)
 
                                             voScript.ScriptWrite(WhereInfo.GenerateFor.ServerManager.GetSQLFormattedTableName(oTableHelper))
 
                                         Case Else
                                             Throw New ApplicationException("Unable to generate .FIELDTABLE - The field " & _
-                                                    moCurField.Field.EditFieldString & " is not associated with any Table")
+                                                    moCurField.Col.EditFieldString & " is not associated with any Table")
                                     End Select
                                 Case "FIELDHASTABLE"
-                                    voScript.ScriptWrite(TypeOf moCurField.Field Is WhereClauseInfo.ColumnInfoTableBase)
+                                    voScript.ScriptWrite(TypeOf moCurField.Col Is WhereClauseInfo.ColumnInfoTableBase)
 
                                 Case "FIELDCRITERIA"
                                     ' The criteria come from the current OR group's entry,
@@ -329,13 +329,13 @@ Friend Class WhereClause_Basics
 
                                 Case "FIELDRAWTABLE"
                                     Select Case True
-                                        Case TypeOf moCurField.Field Is WhereClauseInfo.ColumnInfoTableBase
-                                            voScript.ScriptWrite(DirectCast(moCurField.Field, WhereClauseInfo.ColumnInfoTableBase) _
+                                        Case TypeOf moCurField.Col Is WhereClauseInfo.ColumnInfoTableBase
+                                            voScript.ScriptWrite(DirectCast(moCurField.Col, WhereClauseInfo.ColumnInfoTableBase) _
                                                         .Table.TableName)
 
                                         Case Else
                                             Throw New ApplicationException("Unable to generate .FIELDRAWTABLE - The field " & _
-                                                         moCurField.Field.EditFieldString & " is not associated with any Table")
+                                                         moCurField.Col.EditFieldString & " is not associated with any Table")
                                     End Select
 
                                 Case Else
@@ -390,8 +390,8 @@ Friend Class WhereClause_Basics
                 Select Case True
                     ' Only single-column fields are removed; other field kinds never match a
                     ' key and stay out of this step.
-                    Case TypeOf oFld.Field Is WhereClauseInfo.ColumnInfoSingle
-                        With DirectCast(oFld.Field, WhereClauseInfo.ColumnInfoSingle)
+                    Case TypeOf oFld.Col Is WhereClauseInfo.ColumnInfoSingle
+                        With DirectCast(oFld.Col, WhereClauseInfo.ColumnInfoSingle)
                             ' Remove throws when the key is absent, as for a criteria column
                             ' outside the selected tables, so that case is ignored.
                             Try

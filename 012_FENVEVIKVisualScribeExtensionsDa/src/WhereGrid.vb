@@ -280,7 +280,7 @@ Friend Class WhereGrid
         For Each oField As WhereClauseInfo.Field In moInfo.GridRows
             nIndex += 1
             Dim oNewRow As DataRow = voSchemaTable.NewRow
-            oNewRow(0) = oField.a.QualifiedDisplayString()
+            oNewRow(0) = oField.Col.QualifiedDisplayString()
             oNewRow(1) = oField.FieldAlias
             Dim sGroupBy As String = WhereClauseInfo.Field.GroupByToString(oField.GroupBy)
             oNewRow(2) = sGroupBy
@@ -307,7 +307,7 @@ Friend Class WhereGrid
                 End If
             Next
             voSchemaTable.Rows.Add(oNewRow)
-            mcolRowLookup.Add(oField.a, oNewRow)
+            mcolRowLookup.Add(oField.Col, oNewRow)
         Next
         moGridTableRowAdd = moGridTable
     End Sub

@@ -15,7 +15,7 @@ Partial Class frmDatabaseTablesDefine
     Private components As System.ComponentModel.IContainer
 
     Friend WithEvents pnlBottom As System.Windows.Forms.Panel
-    Friend WithEvents ucEditTables As FENVEVIK.VisualScribe.Extensions.Database.TableList.ucTablesLayout
+    Friend WithEvents ucEditTables As FENVEVIK.VisualScribe.Extensions.Database.ucTablesLayout
     Friend WithEvents Panel1 As System.Windows.Forms.Panel
     Friend WithEvents cmdAdd As System.Windows.Forms.Button
     Friend WithEvents cmdCancel As System.Windows.Forms.Button
@@ -27,7 +27,7 @@ Partial Class frmDatabaseTablesDefine
     Friend WithEvents pnlSchema As System.Windows.Forms.Panel
     Friend WithEvents Splitter1 As System.Windows.Forms.Splitter
     Friend WithEvents Panel2 As System.Windows.Forms.Panel
-    Friend WithEvents ucTDisplay As FENVEVIK.VisualScribe.Extensions.Database.TableList.ucTableDisplay
+    Friend WithEvents ucTDisplay As FENVEVIK.VisualScribe.Extensions.Database.ucTableDisplay
     Friend WithEvents cmnuTable As System.Windows.Forms.ContextMenu
     Friend WithEvents mnuTableRemove As System.Windows.Forms.MenuItem
     Friend WithEvents cmnuFK As System.Windows.Forms.ContextMenu
@@ -70,7 +70,7 @@ Partial Class frmDatabaseTablesDefine
         Me.components = New System.ComponentModel.Container
         Dim resources As System.ComponentModel.ComponentResourceManager = _
          New System.ComponentModel.ComponentResourceManager(GetType(frmDatabaseTablesDefine))
-        Me.ucEditTables = New FENVEVIK.VisualScribe.Extensions.Database.TableList.ucTablesLayout
+        Me.ucEditTables = New FENVEVIK.VisualScribe.Extensions.Database.ucTablesLayout
         Me.pnlBottom = New System.Windows.Forms.Panel
         Me.cmdCancel = New System.Windows.Forms.Button
         Me.cmdOK = New System.Windows.Forms.Button
@@ -91,7 +91,7 @@ Partial Class frmDatabaseTablesDefine
         Me.Panel2 = New System.Windows.Forms.Panel
         Me.Splitter1 = New System.Windows.Forms.Splitter
         Me.pnlSchema = New System.Windows.Forms.Panel
-        Me.ucTDisplay = New FENVEVIK.VisualScribe.Extensions.Database.TableList.ucTableDisplay
+        Me.ucTDisplay = New FENVEVIK.VisualScribe.Extensions.Database.ucTableDisplay
         Me.pgTable = New System.Windows.Forms.PropertyGrid
         Me.tipAll = New System.Windows.Forms.ToolTip(Me.components)
         Me.cmnuTable = New System.Windows.Forms.ContextMenu

@@ -11,7 +11,7 @@ Friend Class frmDatabaseTablesDefine
     Private WithEvents moTables As TablesSelectionWithFKs
     Private moInfo As DBTablesInfo
     Private moNode As Engine.Node
-    Private moDB As DbConnection
+    Private moDB As System.Data.Common.DbConnection
     Private moDBInfo As DBConnectionInfo
     Private WithEvents mfrmAddTables As frmTablesAdd
     ''' <summary>
@@ -100,7 +100,7 @@ Friend Class frmDatabaseTablesDefine
             End If
 
             ochildNodeObj = Nothing
-            ochildNodeObj = moNode.NodeOfElement.Document.Finder.FindObjectByFullName(Engine.FindObjectType.ParserObject, ochildNode.DataType)
+            ochildNodeObj = moNode.NodeOfElement.Document.Finder.FindObjectByFullName(Engine.FindObjectType.fotParser, ochildNode.DataType)
             ' dummy is used only to test cast compatibility and to supply NativeType; nodes
             ' that fail the test are skipped.
             If ochildNodeObj Is Nothing OrElse Not CType(dummy, Engine.ParserBaseClass).CanCastDataFrom(ochildNodeObj) Then

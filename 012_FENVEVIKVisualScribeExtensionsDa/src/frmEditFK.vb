@@ -28,9 +28,9 @@ Friend Class frmEditFK
         If mbAllowOuter Then
             ' A key with neither side inner falls through to Left.
             Select Case True
-                Case moFK.ChildIsInner And moFK.ParentIsInner
+                Case ForeignKeyJoinExtensions.ChildIsInner(moFK) And ForeignKeyJoinExtensions.ParentIsInner(moFK)
                     optInner.Checked = True
-                Case moFK.ParentIsInner
+                Case ForeignKeyJoinExtensions.ParentIsInner(moFK)
                     optRight.Checked = True
                 Case Else
                     optLeft.Checked = True
@@ -204,8 +204,8 @@ Friend Class frmEditFK
             If Me.mbAllowOuter Then
                 ' Inner sets both flags, Left sets only ChildIsInner and Right sets only
                 ' ParentIsInner, the reverse of the mapping used when the dialog opens.
-                loFK.ChildIsInner = optInner.Checked Or optLeft.Checked
-                loFK.ParentIsInner = optInner.Checked Or optRight.Checked
+                ForeignKeyJoinExtensions.ChildIsInner(loFK) = optInner.Checked Or optLeft.Checked
+                ForeignKeyJoinExtensions.ParentIsInner(loFK) = optInner.Checked Or optRight.Checked
             End If
 
             moNewFK = loFK

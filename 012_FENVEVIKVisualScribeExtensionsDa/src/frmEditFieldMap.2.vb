@@ -111,7 +111,7 @@ Partial Public Class ucFieldMapDesignControl
         ' The table list is built once and reused for both combos and for any later Init on this
         ' instance.
         If mcolTypes Is Nothing Then
-            mcolTypes = ofunc.MatchingTypesCollection(moVarDef.VarDefinitions.Template, "DBTables", MatchTypeMethod.ContainingOnly, Nothing)
+            mcolTypes = ofunc.MatchingTypesCollection(moVarDef.VarDefinitions.Template, "DBTables", MatchTypeMethod.AbleToCast)
         End If
         For Each oVar In mcolTypes
             ' A field map's own definition is never offered as one of its tables.

@@ -168,6 +168,8 @@ Partial Class frmGetDBConnection
         '
         Me.imlLarge.ImageStream = CType(resources.GetObject("imlLarge.ImageStream"), System.Windows.Forms.ImageListStreamer)
         Me.imlLarge.TransparentColor = System.Drawing.Color.Transparent
+        ' The image stream is not shipped: two blank images stand in for it.
+        Me.imlLarge.Images.AddStrip(New System.Drawing.Bitmap(32, 16))
         Me.imlLarge.Images.SetKeyName(0, "")
         Me.imlLarge.Images.SetKeyName(1, "")
         '
@@ -175,6 +177,8 @@ Partial Class frmGetDBConnection
         '
         Me.imlIcons.ImageStream = CType(resources.GetObject("imlIcons.ImageStream"), System.Windows.Forms.ImageListStreamer)
         Me.imlIcons.TransparentColor = System.Drawing.Color.Transparent
+        ' The image stream is not shipped: two blank images stand in for it.
+        Me.imlIcons.Images.AddStrip(New System.Drawing.Bitmap(32, 16))
         Me.imlIcons.Images.SetKeyName(0, "")
         Me.imlIcons.Images.SetKeyName(1, "")
         '

@@ -112,7 +112,7 @@ Friend Class frmGetDBConnection
 
             ' The node is linked to the chosen item and the list saved only after the test open
             ' succeeded, so a failing connection is never recorded for the node.
-            moInfo.ConnectionList.Item(moForNode) = loDBItem
+            moInfo.ConnectionList.ConnectionForNode(moForNode) = loDBItem
             moInfo.ConnectionList.Save()
             poGetPreDefDBCon = loCon
 

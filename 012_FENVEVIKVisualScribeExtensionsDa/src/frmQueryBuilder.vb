@@ -105,7 +105,7 @@ Friend Class frmQueryBuilder
         For Each loNode As Node In loNodes
             If loNode.DataType <> "" Then
                 Dim loDefinition As ParserBaseClass = Nothing
-                loDefinition = CType(moElement.Document.Finder(FindObjectType.BFTClass, loNode.DataType), ParserBaseClass)
+                loDefinition = CType(moElement.Document.Finder(FindObjectType.fotParser, loNode.DataType), ParserBaseClass)
 
                 If Not loDefinition Is Nothing Then
                     ' Can we cast it to a DBConnection?

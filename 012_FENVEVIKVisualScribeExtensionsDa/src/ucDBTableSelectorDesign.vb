@@ -28,7 +28,7 @@ Public Class ucDBTableSelectorDesign
     Private moSettings As DBTableSelectorDesignTimeSettings
 
     <Description("Initialises the User Control with appropriate data.")> _
-      Public Sub Init(<Description("The Property Node that is to have its design time data edited.")> ByVal voVarDef As VarDefinition)
+      Public Sub Init(<Description("The Property Node that is to have its design time data edited.")> ByVal voVarDef As VarDefinition) Implements IDesignProperty.Init
         Me.ucTablesSource.SupportsInterface = GetType(DBTables)
         Me.ucTablesSource.Init(voVarDef)
         ' Assigned before chkAutoSelect is set, because that assignment raises CheckedChanged,

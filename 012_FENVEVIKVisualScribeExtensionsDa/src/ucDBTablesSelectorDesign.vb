@@ -32,7 +32,7 @@ Public Class ucDBTablesSelectorDesign
     End Sub
 
     <Description("Initialises the User Control with appropriate data.")> _
-      Public Sub Init(<Description("The Property Node that is to have its design time data edited.")> ByVal voVarDef As VarDefinition)
+      Public Sub Init(<Description("The Property Node that is to have its design time data edited.")> ByVal voVarDef As VarDefinition) Implements IDesignProperty.Init
         Me.ucTablesSource.SupportsInterface = GetType(DBTables)
         Me.ucTablesSource.Init(voVarDef)
         ' Must be assigned before the check boxes are set, because setting Checked raises

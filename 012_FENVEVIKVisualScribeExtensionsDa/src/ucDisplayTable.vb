@@ -38,7 +38,7 @@ Public Class ucDisplayTable
         End Property
     End Class
 
-    Private moMouseDownPos As Point
+    Private moMouseDownPos As Point = New Point(-1, -1)
     Private moDragPos As Point
 
     Private moTable As DataTable
@@ -606,6 +606,35 @@ Public Class ucDisplayTable
         Catch ex As Exception
             ShowError(ex, "")
         End Try
+    End Sub
+
+    ''' <summary>
+    ''' The four edge splitters share these: the press point is kept while the button is down, and
+    ''' an X of -1 marks no edge drag.
+    ''' </summary>
+    Private Sub SplitterR_MouseDown(ByVal sender As Object, ByVal e As MouseEventArgs)
+        moMouseDownPos = New Point(e.X, e.Y)
+    End Sub
+
+    Private Sub SplitterR_MouseUp(ByVal sender As Object, ByVal e As MouseEventArgs)
+        moMouseDownPos = New Point(-1, -1)
+    End Sub
+
+    ''' <summary>
+    ''' Moving the mouse with the header pressed drags the whole box. The grab point is kept in
+    ''' screen coordinates, as DroppedAt receives the drop point.
+    ''' </summary>
+    Private Sub lblName_MouseMove(ByVal sender As Object, ByVal e As MouseEventArgs)
+        If mbHeaderMouseDown AndAlso e.Button = MouseButtons.Left Then
+            mbHeaderMouseDown = False
+            moDragPos = lblName.PointToScreen(New Point(e.X, e.Y))
+            RaiseEvent evBeforeTableDrag(Me, EventArgs.Empty)
+            Try
+                DoDragDrop(Me, DragDropEffects.Move)
+            Finally
+                RaiseEvent evAfterTableDrag(Me, EventArgs.Empty)
+            End Try
+        End If
     End Sub
 
     Private Sub lblName_MouseDown(ByVal sender As Object, ByVal e As MouseEventArgs) Handles lblName.MouseDown

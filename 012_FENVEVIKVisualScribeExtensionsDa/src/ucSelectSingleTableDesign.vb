@@ -28,7 +28,7 @@ Public Class ucSelectSingleTableDesign
         lblCaption.Text = DisplayCaption()
     End Sub
 
-    Public Overridable Sub Init(ByVal voVarDef As VarDefinition)
+    Public Overridable Sub Init(ByVal voVarDef As VarDefinition) Implements IDesignProperty.Init
         moVar = voVarDef
         moConf = moVar.Configuration
         pPopulateList(moConf.SubItem(SubKeyName).Value("Key"))
@@ -47,7 +47,7 @@ Public Class ucSelectSingleTableDesign
         Dim loUtil As FENVEVIK.VisualScribe.Utility.Utility = New FENVEVIK.VisualScribe.Utility.Utility
 
         cmbItems.Items.Clear()
-        For Each loVar In loUtil.MatchingTypesCollection(moVar.VarDefinitions.Template, DataTypeToShow())
+        For Each loVar In loUtil.MatchingTypesCollection(moVar.VarDefinitions.Template, DataTypeToShow(), MatchTypeMethod.AbleToCast)
             ' The variable being configured is left out so it cannot select itself.
             If Not loVar Is moVar Then
                 lnIdx = cmbItems.Items.Add(New GenericListItem(loVar.Name, loVar))

@@ -29,7 +29,7 @@ Public Class ucTableDisplay
     ''' </summary>
     Protected Overridable Sub GetTableData(ByVal voNode As Node, ByRef roTable As DataTable)
         Dim oTblInfo As DBTableInfo
-        oTblInfo = CType(voNode.GetValue(""), DBTableInfo)
+        oTblInfo = CType(voNode.ValueObject(""), DBTableInfo)
         roTable = oTblInfo.Table
     End Sub
 

@@ -68,7 +68,7 @@ Partial Public Class ucTableListCheckBoxes
         Next
         lstItems.Items.Clear()
 
-        loMatchingFields = loUtil.MatchingTypesCollection(moVar.VarDefinitions.Template, DataTypeToShow, MatchTypeMethod.VBTypes, Nothing)
+        loMatchingFields = loUtil.MatchingTypesCollection(moVar.VarDefinitions.Template, DataTypeToShow, MatchTypeMethod.AbleToCast)
         For Each loItem In loMatchingFields
             If loItem IsNot moVar Then  'don't show yourself
                 'if exist in the collection then yes it is checked

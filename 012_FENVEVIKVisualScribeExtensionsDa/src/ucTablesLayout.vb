@@ -12,7 +12,7 @@ Friend Class ucTablesLayout
 #Region " Data Members "
 
     Private moTableList As TablesSelectionWithFKs
-    Private moDb As DbConnection
+    Private moDb As System.Data.Common.DbConnection
 
     Private WithEvents moTables As TablesCollection
     Private mcolCntrols As New Utility.LookupDictionary

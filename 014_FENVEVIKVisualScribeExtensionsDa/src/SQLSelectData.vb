@@ -186,7 +186,7 @@ Public Class SQLSelectData
 		<Description("The context in which the casting takes place.")> ByVal voCastingContext As Node)
 
 		'Obtain the Result Set from the data source, including query execution
-		Call GetResultSet(voCastingContext.Script, voCastingContext.NodeOfElement())
+		Call GetResultSet(Nothing, voCastingContext.NodeOfElement())
 	End Sub
 
 	<Description("Casts Data from the Native format to the type specified.")> _

@@ -15,7 +15,7 @@ Imports System.ComponentModel
 <Description("'SQL Select Statement' data type Value Object.")> _
 Public Class SQLSelectDataInfo : Inherits DBTableInfo
 
-    Private moDB As DBConnection
+    Private moDB As System.Data.Common.DbConnection
     Private msSQL As String
     Private moTable As DataTable
     Private moSourceText As SimpleTextInfo
