@@ -30,7 +30,7 @@ Public Class frmSplash
 #End Region
 
 #Region " Private Methods "
-    Private Sub frmSplash_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Activated
+    Private Sub frmSplash_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Activated, MyBase.Shown
         'Tick timer for splash screen duration
         Me.tmrClose.Enabled = True
     End Sub

@@ -523,4 +523,18 @@ Imports System.Windows.Forms.Design
         Me.pnlRightResize.SendToBack()
     End Sub
 
+    ''' <summary>
+    ''' A square button 3 pixels in from the top and bottom edges, placed 3 pixels left of
+    ''' rnButtonX; rnButtonX moves to its left edge for the next button.
+    ''' </summary>
+    Private Function poAddButton(ByVal vnType As ButtonType, ByRef rnButtonX As Integer) As DrawnButton
+        Dim oButton As New DrawnButton
+        Dim nSize As Integer = Math.Max(Me.Height - 6, 4)
+
+        rnButtonX -= nSize + 3
+        oButton.nType = vnType
+        oButton.Shape = New Rectangle(rnButtonX, 3, nSize, nSize)
+        Return oButton
+    End Function
+
 End Class

@@ -34,8 +34,9 @@ Friend Class clsDefaultOutputViewer
         Return mfrmDOConfig.ShowConfig(vfrmMDIParent, voItemConfig)
     End Function
 
-    Public Overrides Sub ExecuteResult(ByVal voGenRes As FENVEVIK.VisualScribe.Engine.GenerateResult, ByVal voDoc As FENVEVIK.VisualScribe.Engine.Document, ByVal voItemConfig As FENVEVIK.VisualScribe.Engine.CustomProperty, ByVal voGeneralConfig As FENVEVIK.VisualScribe.Engine.CustomProperty, ByVal vfrmMain As System.Windows.Forms.Form, ByVal voProductIdentity As FENVEVIK.VisualScribe.Overlay.IProductIdentity)
+    Public Overrides Sub ExecuteResult(ByVal voGenRes As FENVEVIK.VisualScribe.Engine.GenerateResult, ByVal voDoc As FENVEVIK.VisualScribe.Engine.Document, ByVal voItemConfig As FENVEVIK.VisualScribe.Engine.CustomProperty, ByVal voGeneralConfig As FENVEVIK.VisualScribe.Engine.CustomProperty, ByVal vfrmMain As System.Windows.Forms.Form)
         Dim vdoSave, vbSaveOnWarning As Boolean
+        Dim voProductIdentity As FENVEVIK.VisualScribe.Overlay.IProductIdentity = CType(vfrmMain, frmMain).ProductIdentity
 
         ' Val gives 0 for non-numeric text, so only a non-zero number turns this on. For
         ' example, "1" turns it on and "0" or "yes" leave it off.
@@ -44,7 +45,7 @@ Friend Class clsDefaultOutputViewer
 
         mfrmRes = New frmDefaultOutputViewer
         Try
-            mfrmRes.SetupResults(voGenRes, voDoc, False, vdoSave, vbSaveOnWarning, voGeneralConfig, voProductIdentity)
+            mfrmRes.SetupResults(voGenRes, voDoc, TrialMode(), vdoSave, vbSaveOnWarning, voGeneralConfig, voProductIdentity)
             mfrmRes.MdiParent = vfrmMain
             mfrmRes.Show()
         Catch ex As Exception

@@ -139,7 +139,7 @@ Friend Class clsElement
         Dim lbVisible As Boolean
         Dim loNewVarDef As VarDefinition
 
-        loTemplate = moTemplate.Templates.Library.Document.Finder.Item(FindObjectType.eTemplateType, moTemplate.TemplateType)
+        loTemplate = moTemplate.Templates.Library.Document.Finder.Item(FindObjectType.fotScriptTemplateType, moTemplate.TemplateType)
         moElemCont = CType(Activator.CreateInstance(Type.GetType(loTemplate.DisplayTypeName)), Control)
         moElemDisplay = moElemCont
 
@@ -430,7 +430,7 @@ Friend Class clsElement
         End Get
         Set(ByVal Value As enumElementSelection)
             moElemDisplay.Selection = Value
-            If Value = enumElementSelection.eNone Then
+            If Value = enumElementSelection.esNotSelected Then
                 ' With vbClearAll True no node can match, so every node is deselected; the key is
                 ' not used.
                 pSelectNodes(True, -1, True)
@@ -473,12 +473,12 @@ Friend Class clsElement
     Public Sub SelectNode(ByVal vbInput As Boolean, ByVal vsNodeKey As String)
         ' Selecting a node clears element selection, so the element and its nodes are never
         ' selected at the same time.
-        moElemDisplay.Selection = enumElementSelection.eNone
+        moElemDisplay.Selection = enumElementSelection.esNotSelected
         pSelectNodes(vbInput, vsNodeKey, False)
     End Sub
 
     Private Sub moElemNode_evSelect(ByVal sender As Object, ByVal e As ElementIOEventArgs) Handles moElemNode.evSelect
-        moElemDisplay.Selection = enumElementSelection.eNone
+        moElemDisplay.Selection = enumElementSelection.esNotSelected
         RaiseEvent evNodeClick(Me, e)
     End Sub
 

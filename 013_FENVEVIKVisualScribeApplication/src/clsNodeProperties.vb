@@ -40,7 +40,7 @@ Friend Class clsNodeProperties
                         DataType = "(Not defined)"
                         Exit Property
                     Else
-                        oDt = moElement.Document.Finder(Engine.FindObjectType.GlobalDatatype, sDt)
+                        oDt = moElement.Document.Finder(Engine.FindObjectType.fotParser, sDt)
                     End If
 
                     If Not oDt Is Nothing Then
@@ -48,7 +48,7 @@ Friend Class clsNodeProperties
                         Exit Property
                     End If
                 Else
-                    oDt = moElement.Template.Templates.Library.Document.Finder(Engine.FindObjectType.GlobalDatatype, moNode.DataType)
+                    oDt = moElement.Template.Templates.Library.Document.Finder(Engine.FindObjectType.fotParser, moNode.DataType)
                     If Not oDt Is Nothing Then
                         DataType = psGetDataType(oDt)
                         Exit Property

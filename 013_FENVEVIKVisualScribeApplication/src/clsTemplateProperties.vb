@@ -31,7 +31,7 @@ Friend Class clsTemplateProperties
             On Error Resume Next
             ' Any break in the lookup chain, or a Finder result that is not a
             ' TemplateTypeBaseClass, ends the getter with Nothing.
-            Return CType(moTemplate.Templates.Library.Document.Finder(Engine.FindObjectType.TemplateType, moTemplate.TemplateType), Engine.TemplateTypeBaseClass).DisplayName
+            Return CType(moTemplate.Templates.Library.Document.Finder(Engine.FindObjectType.fotScriptTemplateType, moTemplate.TemplateType), Engine.TemplateTypeBaseClass).DisplayName
         End Get
     End Property
 

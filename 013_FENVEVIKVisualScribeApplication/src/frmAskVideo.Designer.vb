@@ -36,6 +36,8 @@ Partial Class frmAskVideo
         'imlIcons
         '
         Me.imlIcons.ImageStream = CType(resources.GetObject("imlIcons.ImageStream"), System.Windows.Forms.ImageListStreamer)
+        ' The image stream is not shipped: its one icon is filled in here.
+        Me.imlIcons.Images.Add(System.Drawing.SystemIcons.Information)
         Me.imlIcons.TransparentColor = System.Drawing.Color.Transparent
         Me.imlIcons.Images.SetKeyName(0, "video.ico")
         '

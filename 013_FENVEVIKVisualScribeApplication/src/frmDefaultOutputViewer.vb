@@ -211,21 +211,21 @@ Friend Class frmDefaultOutputViewer
                 If mbAutoSave Then
                     If mbGotError Then
                         voTab.Status = "Unable to Auto Save " & moDoc.OutputMap.OutputName(vnScript) & " - Errors present"
-                        RaiseEvent StatusMessage(Me, New Engine.StatusMessageEventArgs(voTab.Status, Document.DocMessageType.ErrorMsg))
+                        RaiseEvent StatusMessage(Me, New Engine.StatusMessageEventArgs(voTab.Status, Document.DocMessageType.dmtError))
 
                     ElseIf (moRes.Script(vnScript).Warnings.Count > 0) And (Not mbSaveIfWarnings) Then
                         voTab.Status = "Unable to Auto Save the Script - Warnings are present"
-                        RaiseEvent StatusMessage(Me, New Engine.StatusMessageEventArgs(voTab.Status, Document.DocMessageType.ErrorMsg))
+                        RaiseEvent StatusMessage(Me, New Engine.StatusMessageEventArgs(voTab.Status, Document.DocMessageType.dmtError))
 
                     ElseIf lsSaveFileName = "" Then
                         voTab.Status = "Unable to Auto Save " & moDoc.OutputMap.OutputName(vnScript) & " - Filename not yet specified"
-                        RaiseEvent StatusMessage(Me, New Engine.StatusMessageEventArgs(voTab.Status, Document.DocMessageType.ErrorMsg))
+                        RaiseEvent StatusMessage(Me, New Engine.StatusMessageEventArgs(voTab.Status, Document.DocMessageType.dmtError))
 
                     Else
                         ' The success status and event are raised only if the save did not throw.
                         Call pSaveScript(vnScript)
                         voTab.Status = moDoc.OutputMap.OutputName(vnScript) & " Auto Saved to " & lsSaveFileName
-                        RaiseEvent StatusMessage(Me, New Engine.StatusMessageEventArgs(voTab.Status, Document.DocMessageType.InfoMsg))
+                        RaiseEvent StatusMessage(Me, New Engine.StatusMessageEventArgs(voTab.Status, Document.DocMessageType.dmtInfo))
                     End If
                 Else
                     voTab.Status = "Choose the Save button to the left to save this " & moDoc.OutputMap.OutputName(vnScript)
@@ -284,7 +284,7 @@ Friend Class frmDefaultOutputViewer
         Try
             oThisEditor = CType(mcolTabControl.Item(CStr(vnScript)), ucOutputViewerTab)
             oThisEditor.Status = "Saved to " & sFileName
-            RaiseEvent StatusMessage(Me, New Engine.StatusMessageEventArgs("Saved " & moDoc.OutputMap.OutputName(vnScript) & " to " & sFileName, Document.DocMessageType.InfoMsg))
+            RaiseEvent StatusMessage(Me, New Engine.StatusMessageEventArgs("Saved " & moDoc.OutputMap.OutputName(vnScript) & " to " & sFileName, Document.DocMessageType.dmtInfo))
         Catch
         End Try
 

@@ -39,11 +39,11 @@ Friend Class frmEditProperty
         mbAllowTemplateEdit = vbAllowTemplateEdit
         Me.cmdAdd.Visible = Me.mbAllowTemplateEdit
         ' Adding definitions is allowed only when the licence enables this mode.
-        Me.cmdAdd.Enabled = voElement.Document.LicenceInfo.IsEnabled(LicenceInfo.Mode.PropertyTypeM)
+        Me.cmdAdd.Enabled = voElement.Document.LicenceInfo.IsEnabled(LicenceInfo.Mode.EditLibraries)
 
         moElement = voElement
         moTemplate = moElement.Template()
-        moInitialSnapShot = voUndo.GetSnapShot(voElement, ProjectUndo.ElementSnapShotType.Start)
+        moInitialSnapShot = voUndo.GetSnapShot(voElement, ProjectUndo.ElementSnapShotType.WholeElement)
         moSnapShot = moInitialSnapShot
         mbDataChanged = False
         mbNotifyChanged = False
@@ -101,7 +101,7 @@ Friend Class frmEditProperty
         ' The current snapshot is validated, and a fresh Start snapshot is taken so that later
         ' edits form their own undo step.
         moSnapShot = moSnapShot.Validate(vsValText, moSnapShot Is moInitialSnapShot)
-        moSnapShot = moSnapShot.ProjectUndo.GetSnapShot(moElement, ProjectUndo.ElementSnapShotType.Start)
+        moSnapShot = moSnapShot.ProjectUndo.GetSnapShot(moElement, ProjectUndo.ElementSnapShotType.WholeElement)
     End Sub
 
     Private Sub pLoadPropertyControls()
@@ -376,7 +376,7 @@ Friend Class frmEditProperty
     ''' </summary>
     Private Sub moSnapShot_BeforeAutoRemove(ByVal sender As Object, ByVal e As System.EventArgs) Handles moSnapShot.BeforeAutoRemove
         Try
-            moSnapShot = moSnapShot.ProjectUndo.GetSnapShot(moElement, ProjectUndo.ElementSnapShotType.Start)
+            moSnapShot = moSnapShot.ProjectUndo.GetSnapShot(moElement, ProjectUndo.ElementSnapShotType.WholeElement)
         Catch Ex As Exception
             ShowError(Ex, "")
         End Try

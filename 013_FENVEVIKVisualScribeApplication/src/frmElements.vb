@@ -185,13 +185,13 @@ Friend Class frmElements
         msngYScale = loZoom.Scale * 20
 
         Select Case mnZoom
-            Case enumElementZoom.z50
+            Case enumElementZoom.ezZoom50
                 mnuViewZoom50.Checked = True
-            Case enumElementZoom.z75
+            Case enumElementZoom.ezZoom75
                 mnuViewZoom75.Checked = True
-            Case enumElementZoom.z100
+            Case enumElementZoom.ezZoom100
                 mnuViewZoom100.Checked = True
-            Case enumElementZoom.z150
+            Case enumElementZoom.ezZoom150
                 mnuViewZoom150.Checked = True
         End Select
         '- Do we need to reload controls?
@@ -431,7 +431,7 @@ Friend Class frmElements
                 '- add any of the old menu item for showing all elements
 
                 If moSelection.IsSingleSelect Then
-                    loTemplateType = CType(moDoc.Finder.Item(FindObjectType.foTemplateType, moSelection.SingleElem.Template.TemplateType), TemplateTypeBaseClass)
+                    loTemplateType = CType(moDoc.Finder.Item(FindObjectType.fotScriptTemplateType, moSelection.SingleElem.Template.TemplateType), TemplateTypeBaseClass)
                     If Not (loTemplateType Is Nothing) Then
                         Try
                             loCol = Nothing
@@ -527,7 +527,7 @@ Friend Class frmElements
 
                     ' The snapshot is taken before the list selection changes, so the change can
                     ' be undone.
-                    loSnapShot = moUndo.GetSnapShot(loRoot.Element, ProjectUndo.ElementSnapShotType.sstProperties)
+                    loSnapShot = moUndo.GetSnapShot(loRoot.Element, ProjectUndo.ElementSnapShotType.Properties)
                     If loRoot.Element Is moDoc.DocumentElement Then
                         lsDesc = "Editing of Project Property '" & loRoot.VarDef.Name & "'"
                     Else
@@ -585,7 +585,7 @@ Friend Class frmElements
                             AddHandler loItem.StatusMessage, AddressOf MenuClick_StatusMessage
                             ' Taken before MenuClick, so everything the click changes is undone as
                             ' one step.
-                            loSnapShot = moUndo.GetSnapShot(loRoot.Element, ProjectUndo.ElementSnapShotType.sstProperties)
+                            loSnapShot = moUndo.GetSnapShot(loRoot.Element, ProjectUndo.ElementSnapShotType.Properties)
                             loItem.MenuClick()
                             RemoveHandler loItem.StatusMessage, AddressOf MenuClick_StatusMessage
 
@@ -686,7 +686,7 @@ Friend Class frmElements
                 pSelectCorrectElement(e.ElementKey)
                 Try
                     loElemCont = CType(mcolControls.Item(e.ElementKey), clsElement)
-                    loElemCont.Selection = enumElementSelection.esFullSelect
+                    loElemCont.Selection = enumElementSelection.esSelected
                 Catch
                 End Try
             End If
@@ -726,7 +726,7 @@ Friend Class frmElements
             If vsSelectElemKey = loPos.Key Then
                 moSelection.SingleElem = moElements.Item(vsSelectElemKey)
             Else
-                loControl.Selection = enumElementSelection.esNoSelect
+                loControl.Selection = enumElementSelection.esNotSelected
             End If
         Next lnIndex
     End Sub
@@ -751,7 +751,7 @@ Friend Class frmElements
 
         ' Finder searches the whole document, so the key can also be the element that owns this
         ' canvas, which has no control here.
-        loElem = CType(moElements.Document.Finder().Item(FindObjectType.foElement, vsElementKey), Element)
+        loElem = CType(moElements.Document.Finder().Item(FindObjectType.fotElement, vsElementKey), Element)
         moElemVarDefSingleSelect = Nothing
 
         uWorkArea.SelectNode(vsElementKey, vbInput, vsNodeKey)
@@ -798,8 +798,8 @@ Friend Class frmElements
         Dim loElemTarget As Element
 
         Try
-            loElem = CType(moElements.Document.Finder.Item(FindObjectType.foElement, e.FromElementKey), Element)
-            loElemTarget = CType(moElements.Document.Finder.Item(FindObjectType.foElement, e.ElementKey), Element)
+            loElem = CType(moElements.Document.Finder.Item(FindObjectType.fotElement, e.FromElementKey), Element)
+            loElemTarget = CType(moElements.Document.Finder.Item(FindObjectType.fotElement, e.ElementKey), Element)
 
             If Not (loElem Is Nothing) And Not (loElemTarget Is Nothing) Then
 
@@ -978,7 +978,7 @@ Friend Class frmElements
                     ' two canvases is undone as one step.
                     moSnapShot = moUndo.GetSnapShot(moElements)
                     moSnapshotInfo = moSnapShot.Info
-                    moSnapShot = moUndo.GetSnapShot(moDoc.DocumentElement, ProjectUndo.ElementSnapShotType.sstDocument)
+                    moSnapShot = moUndo.GetSnapShot(moDoc.DocumentElement, ProjectUndo.ElementSnapShotType.WholeElement)
 
                     Try
                         ' DoDragDrop in moElemDisplay_evDrag offers Move alone when Ctrl was up at
@@ -1197,14 +1197,14 @@ Friend Class frmElements
             Dim lbCaseFound As Boolean = True
             Select Case lbCaseFound
                 Case sender Is mnuViewZoom150
-                    lnNewZoom = enumElementZoom.z150
+                    lnNewZoom = enumElementZoom.ezZoom150
                 Case sender Is mnuViewZoom75
-                    lnNewZoom = enumElementZoom.z75
+                    lnNewZoom = enumElementZoom.ezZoom75
                 Case sender Is mnuViewZoom50
-                    lnNewZoom = enumElementZoom.z50
+                    lnNewZoom = enumElementZoom.ezZoom50
                 Case Else
                     ' Any other sender falls back to 100%.
-                    lnNewZoom = enumElementZoom.z100
+                    lnNewZoom = enumElementZoom.ezZoom100
             End Select
             pNewZoom(lnNewZoom)
 
@@ -1350,17 +1350,17 @@ Friend Class frmElements
         loWorkElem = moSelection.SingleElem
 
         Select Case moElemVarDefSingleSelect.DefType
-            Case enumVarDefType.vdInput
+            Case enumVarDefType.vdtInput
                 loWorkElem.InputNode(moElemVarDefSingleSelect.Name) = Nothing
                 pDrawLines()
                 pValidateSnapShot(UNDO_REM_LINK, True)
-                pSelectNode(loWorkElem.Key, (moElemVarDefSingleSelect.DefType = enumVarDefType.vdInput), moElemVarDefSingleSelect.Key)
-            Case enumVarDefType.vdOutput
+                pSelectNode(loWorkElem.Key, (moElemVarDefSingleSelect.DefType = enumVarDefType.vdtInput), moElemVarDefSingleSelect.Key)
+            Case enumVarDefType.vdtOutput
                 If moSelection.SingleElem Is moElements.ParentElement Then
                     moElements.ElementOutputLink(moElemVarDefSingleSelect.Name) = Nothing
                     pDrawLines()
                     pValidateSnapShot(UNDO_REM_LINK, True)
-                    pSelectNode(loWorkElem.Key, (moElemVarDefSingleSelect.DefType = enumVarDefType.vdInput), moElemVarDefSingleSelect.Key)
+                    pSelectNode(loWorkElem.Key, (moElemVarDefSingleSelect.DefType = enumVarDefType.vdtInput), moElemVarDefSingleSelect.Key)
                 Else
 
                     loTargetElement = moSelection.SingleElem.NextElement
@@ -1384,7 +1384,7 @@ Friend Class frmElements
                     Loop
                     pDrawLines()
                     pValidateSnapShot(UNDO_REM_LINK, True)
-                    pSelectNode(loWorkElem.Key, (moElemVarDefSingleSelect.DefType = enumVarDefType.vdInput), moElemVarDefSingleSelect.Key)
+                    pSelectNode(loWorkElem.Key, (moElemVarDefSingleSelect.DefType = enumVarDefType.vdtInput), moElemVarDefSingleSelect.Key)
                 End If
         End Select
 
@@ -1413,7 +1413,7 @@ Friend Class frmElements
             If Not (moSelection.SingleElem Is Nothing) Then
                 Dim loElem As clsElement
                 loElem = CType(mcolControls.Item(moSelection.SingleElem.Key), clsElement)
-                txtRename.Font = loElem.DisplayControl.Font
+                txtRename.Font = CType(loElem.DisplayControl, Control).Font
                 ' Tag is cleared before Text is filled in, so TextChanged does not rename the
                 ' element with its own name. It is set again only after the old value is stored.
                 txtRename.Tag = Nothing
@@ -1552,7 +1552,7 @@ Friend Class frmElements
             If o Is Nothing Then Exit Sub  'The undo has no effect w.r.t. this form.
             Select Case e.SnapShot.Info.Type
 
-                Case SnapShotType.sdtProperty, SnapShotType.sdtInfo
+                Case SnapShotType.ElementProperties, SnapShotType.ElementName
                     'Do nothing
                 Case Else
                     Exit Sub 'We do not care about these types.
@@ -1764,9 +1764,9 @@ Friend Class frmElements
         For Each loCtrl In mcolControls
             loElem = moElements.Item(loCtrl.Key)
             If Not loElem Is Nothing AndAlso voSelection.Contains(loElem) Then
-                loCtrl.Selection = enumElementSelection.esFullSelect
+                loCtrl.Selection = enumElementSelection.esSelected
             Else
-                loCtrl.Selection = enumElementSelection.esNoSelect
+                loCtrl.Selection = enumElementSelection.esNotSelected
             End If
         Next
     End Sub

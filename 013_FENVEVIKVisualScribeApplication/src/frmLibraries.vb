@@ -24,7 +24,7 @@ Friend Class frmLibraries
 		SetFormIcon( Me, imlIcons, 1)
 
 		' Creating a library needs a write licence; browsing and removing do not.
-		cmdCreate.Enabled = voDoc.LicenceInfo.IsEnabled(Engine.LicenceInfo.Mode.Write)
+		cmdCreate.Enabled = voDoc.LicenceInfo.IsEnabled(Engine.LicenceInfo.Mode.EditLibraries)
 
 		dlgFileFind.Filter = voIdentity.ProductName & " Libraries (*.vslib)|*.vslib|All files|*.*"
 		dlgSave.Filter = dlgFileFind.Filter
@@ -152,7 +152,8 @@ Friend Class frmLibraries
 
 		' Reached when the name is unregistered or the user agreed to replace it, so an existing
 		' registration of this name is overwritten.
-		oReg.Register(sRegName, vsFile)
+		oReg.AddLibrary(sRegName, vsFile)
+		RaiseEvent evLibraryAdded(sRegName)
 
 		MsgBox("Library '" & sRegName & "' successfully registered", MsgBoxStyle.OkOnly, Nothing)
 

@@ -149,6 +149,8 @@ Partial Class frmMain
         'imlToolbar
         '
         Me.imlToolbar.ImageStream = CType(resources.GetObject("imlToolbar.ImageStream"), System.Windows.Forms.ImageListStreamer)
+        ' The image stream is not shipped: eleven blank images stand in for it.
+        Me.imlToolbar.Images.AddStrip(New System.Drawing.Bitmap(176, 16))
         Me.imlToolbar.TransparentColor = System.Drawing.Color.Transparent
         Me.imlToolbar.Images.SetKeyName(0, "")
         Me.imlToolbar.Images.SetKeyName(1, "")
@@ -542,6 +544,9 @@ Partial Class frmMain
         'imlStatusBar
         '
         Me.imlStatusBar.ImageStream = CType(resources.GetObject("imlStatusBar.ImageStream"), System.Windows.Forms.ImageListStreamer)
+        ' The image stream is not shipped: the four message icons (none, information, warning,
+        ' error) that the message list indexes are filled in here.
+        Me.imlStatusBar.Images.AddRange(New System.Drawing.Image() {New System.Drawing.Bitmap(16, 16), System.Drawing.SystemIcons.Information.ToBitmap, System.Drawing.SystemIcons.Warning.ToBitmap, System.Drawing.SystemIcons.Error.ToBitmap})
         Me.imlStatusBar.TransparentColor = System.Drawing.Color.Transparent
         Me.imlStatusBar.Images.SetKeyName(0, "")
         Me.imlStatusBar.Images.SetKeyName(1, "")

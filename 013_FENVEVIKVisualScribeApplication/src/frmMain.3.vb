@@ -17,8 +17,6 @@ Partial Friend Class frmMain
 
     Private WithEvents moRootElement As RootElement
 
-    Private Property SendTo As String
-
 #End Region
 
     Public Sub ShowMainForm(ByVal voOverlay As Overlay.IProductIdentity, Optional ByVal vsOpenFile As String = "")
@@ -42,6 +40,12 @@ Partial Friend Class frmMain
         ' This blocks until the main window closes.
         Me.ShowDialog()
     End Sub
+
+    Friend ReadOnly Property ProductIdentity() As Overlay.IProductIdentity
+        Get
+            Return moProductIdentity
+        End Get
+    End Property
 
     Private Sub pInitForm()
         Try
@@ -69,6 +73,7 @@ Partial Friend Class frmMain
 
             pDoTrialSplash()
             pAutoLoadDoc()
+            If moAppSettings.ShowGettingStarted Then pShowGettingStarted()
 
             frmAV = New frmAskVideo
             ' The prompt appears only while the setting is on. Returning False turns it off and
@@ -82,7 +87,7 @@ Partial Friend Class frmMain
 
         Catch oEx As Exception
             ' After a startup failure, any half-loaded document is closed.
-            pAddMessageToList(oEx.Message, Document.DocMessageType.Critical)
+            pAddMessageToList(oEx.Message, Document.DocMessageType.dmtError)
             ShowError(oEx, "")
             Try
                 FileClose()
@@ -118,6 +123,7 @@ Partial Friend Class frmMain
     End Sub
 
     Private Sub pDoSplash()
+        moProductIdentity.SplashScreen()
     End Sub
 
     Private Sub pDoAppSettings()
@@ -177,8 +183,8 @@ Partial Friend Class frmMain
 
         Dim mcolHelpAssemblies As New Collection
         ' Finder items are indexed from 1.
-        For I As Integer = 1 To voDoc.Finder.Count(FindObjectType.Library)
-            Dim mc As ParserBaseClass = voDoc.Finder.Item(FindObjectType.Library, I)
+        For I As Integer = 1 To voDoc.Finder.Count(FindObjectType.fotParser)
+            Dim mc As ParserBaseClass = voDoc.Finder.Item(FindObjectType.fotParser, I)
             Try
                 ' Keying by assembly location means several libraries from one assembly give a
                 ' single entry. The duplicate Add throws and is ignored.
@@ -318,7 +324,7 @@ Partial Friend Class frmMain
             If msOpenFile <> "" Then
                 ' These calls let the message list repaint before the blocking load starts.
                 System.Windows.Forms.Application.DoEvents()
-                pAddMessageToList("Loading " & msOpenFile & "...", Document.DocMessageType.Info)
+                pAddMessageToList("Loading " & msOpenFile & "...", Document.DocMessageType.dmtInfo)
                 System.Windows.Forms.Application.DoEvents()
                 org = Me.Cursor
                 Me.Cursor = Cursors.WaitCursor
@@ -474,11 +480,11 @@ Partial Friend Class frmMain
                 oLib = voDoc.Libraries().Add(sLibToLoad, False)
                 pAddMessageToList _
                 ("Library '" & oLib.Name & "' automatically added to the new project.", _
-                Document.DocMessageType.Info)
+                Document.DocMessageType.dmtInfo)
             Catch ex As Exception
                 pAddMessageToList _
                         ("Error attempting to add library '" & sLibToLoad & "': " & ex.Message, _
-                        Document.DocMessageType.Error)
+                        Document.DocMessageType.dmtError)
             End Try
         Next
     End Sub

@@ -61,7 +61,7 @@ Partial Friend Class frmMain
 
             Me.Text = System.IO.Path.GetFileName(vsFile) & " - " & moProductIdentity.ProductName
             pInitListsAndMenus()
-            pAddMessageToList("Project " & vsFile & " opened", Document.DocMessageType.InfoMessage)
+            pAddMessageToList("Project " & vsFile & " opened", Document.DocMessageType.dmtInfo)
             pShowRootElement()
             pPopulateHelpMenus(moDoc)
         End If
@@ -74,7 +74,7 @@ Partial Friend Class frmMain
 
 
         ' Template management is enabled only under a Professional licence.
-        mnuProjectTemplateManage.Enabled = moDoc.LicenceInfo.IsEnabled(LicenceInfo.Mode.Professional)
+        mnuProjectTemplateManage.Enabled = moDoc.LicenceInfo.IsEnabled(LicenceInfo.Mode.EditLibraries)
 
 
     End Sub
@@ -88,7 +88,7 @@ Partial Friend Class frmMain
             Dim ofrm As Form = Me.MdiChildren(i)
             If TypeOf ofrm Is frmElements Then
                 Dim ofrmElem As frmElements = ofrm
-                Dim oelem As Element = moDoc.Finder.Item(FindObjectType.eElement, ofrmElem.ElementKey)
+                Dim oelem As Element = moDoc.Finder.Item(FindObjectType.fotElement, ofrmElem.ElementKey)
                 If oelem Is Nothing Then
                     ' The root element form is never closed here, even when Finder cannot
                     ' locate its key.
@@ -121,7 +121,7 @@ Partial Friend Class frmMain
                     Dim vousnap As ProjectSnapShot
                     ' The snapshot is taken before SelectItem changes the value, so undo can
                     ' go back to the earlier selection.
-                    vousnap = moUndo.GetSnapShot(voidentifier.Element, ProjectUndo.ElementSnapShotType.ElementOnly)
+                    vousnap = moUndo.GetSnapShot(voidentifier.Element, ProjectUndo.ElementSnapShotType.WholeElement)
                     Dim vsMsg As String
                     If voidentifier.Element Is moDoc.DocumentElement Then
                         vsMsg = "Editing of Project Property '" & voidentifier.VarDef.Name & "'"
@@ -183,7 +183,7 @@ Partial Friend Class frmMain
                         Dim vousnap As ProjectSnapShot
                         ' The snapshot is taken before MenuClick, so the undo entry holds the
                         ' state from before the edit.
-                        vousnap = moUndo.GetSnapShot(voControlIdentifier.Element, ProjectUndo.ElementSnapShotType.ElementOnly)
+                        vousnap = moUndo.GetSnapShot(voControlIdentifier.Element, ProjectUndo.ElementSnapShotType.WholeElement)
                         voMeny.MenuClick()
                         ' The handler is removed again right after MenuClick, so the control
                         ' only reports status messages for the length of this click.
@@ -433,6 +433,9 @@ Partial Friend Class frmMain
             mfrmRootElement.Close()
         End If
         ' The root window shows the sub-elements stored under the key "".
+        ' Enabled before the form is made: the MDI menu takes copies of the menus for the child,
+        ' and under Mono later changes do not reach the copies.
+        pEnableMenus()
         mfrmRootElement = poGetElementForm(moDoc.DocumentElement.SubElements(""))
         mfrmRootElement.WindowState = FormWindowState.Maximized
         mfrmRootElement.Show()
@@ -441,9 +444,8 @@ Partial Friend Class frmMain
         If SendTo = "" Then
             Dim voMeth As ProcessResult = poDefaultViewer()
             SendTo = voMeth.DisplayName
-            pAddMessageToList("Generated Scripts automatically set to be sent to " & voMeth.DisplayName, Document.DocMessageType.InfoMessage)
+            pAddMessageToList("Generated Scripts automatically set to be sent to " & voMeth.DisplayName, Document.DocMessageType.dmtInfo)
         End If
-        pEnableMenus()
     End Sub
 
     Private Sub pTickCurSendTo(ByVal mnuSendTo As MenuItem)
@@ -642,7 +644,7 @@ Partial Friend Class frmMain
     Private Sub frmEditTemplate_TemplateNameChanged(ByVal sender As Object)
         Dim ofrmLib As frmEditTemplate = CType(sender, frmEditTemplate)
         Try
-            ucLibList.RefreshBranch(NodeType.eTemplate, ofrmLib.oScriptTemplate.Templates.Library.Name, ofrmLib.oScriptTemplate.Key)
+            ucLibList.RefreshBranch(NodeType.Template, ofrmLib.oScriptTemplate.Templates.Library.Name, ofrmLib.oScriptTemplate.Key)
             prgNode.Refresh()
         Catch ex As Exception
             ShowError(ex, "")
@@ -670,7 +672,7 @@ Partial Friend Class frmMain
 
 
         Catch ex As Exception
-            pAddMessageToList(ex.Message, Document.DocMessageType.ErrorMessage)
+            pAddMessageToList(ex.Message, Document.DocMessageType.dmtError)
             ShowError(ex, "")
 
 

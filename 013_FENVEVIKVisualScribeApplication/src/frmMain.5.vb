@@ -77,18 +77,18 @@ Partial Friend Class frmMain
         loNewNode = trvMessages.Nodes.Add(vsMessage)
         ' Any other type leaves index 0.
         Select Case vnType
-            Case Engine.Document.DocMessageType.MessageError
+            Case Engine.Document.DocMessageType.dmtError
                 lnIconIndex = 3
-            Case Engine.Document.DocMessageType.MessageInfo
+            Case Engine.Document.DocMessageType.dmtInfo
                 lnIconIndex = 1
-            Case Engine.Document.DocMessageType.MessageWarning
+            Case Engine.Document.DocMessageType.dmtWarning
                 lnIconIndex = 2
         End Select
         loNewNode.ImageIndex = lnIconIndex
         picStatus.Image = imlStatusBar.Images(lnIconIndex)
         ' Flashing depends on the enum order. Only a non-info type above the current flash level
         ' restarts the flash, so a warning does not replace a flash already running for an error.
-        If vnType <> Engine.Document.DocMessageType.MessageInfo AndAlso mnFlashImage < vnType Then
+        If vnType <> Engine.Document.DocMessageType.dmtInfo AndAlso mnFlashImage < vnType Then
             mnFlashImage = vnType
             mnFlashCount = 10
             tmrFlash.Enabled = True
@@ -110,13 +110,13 @@ Partial Friend Class frmMain
 
     Private Function oGetMessageStatusIcon(ByVal vnType As Engine.Document.DocMessageType) As Icon
         Select Case vnType
-            Case Engine.Document.DocMessageType.MessageError
+            Case Engine.Document.DocMessageType.dmtError
                 ' Returns a new icon on every call; the caller owns it. Unknown types return
                 ' Nothing.
                 Return New Icon(SystemIcons.Error, 16, 16)
-            Case Engine.Document.DocMessageType.MessageInfo
+            Case Engine.Document.DocMessageType.dmtInfo
                 Return New Icon(SystemIcons.Information, 16, 16)
-            Case Engine.Document.DocMessageType.MessageWarning
+            Case Engine.Document.DocMessageType.dmtWarning
                 Return New Icon(SystemIcons.Warning, 16, 16)
             Case Else
                 Return Nothing
@@ -195,7 +195,7 @@ Partial Friend Class frmMain
         Dim loElement As Engine.Element
 
         For Each lsKey In vsKeys
-            loElement = CType(moDoc.Finder(Engine.FindObjectType.ScriptElement, lsKey), Engine.Element)
+            loElement = CType(moDoc.Finder(Engine.FindObjectType.fotElement, lsKey), Engine.Element)
             If Not loElement Is Nothing Then
                 loCol.Add(New clsElementProperties(loElement))
                 If loScriptTemplate Is Nothing Then loScriptTemplate = loElement.Template
@@ -231,7 +231,7 @@ Partial Friend Class frmMain
 
         loCursor = loForm.Cursor
         CType(sender, Form).Cursor = System.Windows.Forms.Cursors.AppStarting
-        loElement = CType(moDoc.Finder(Engine.FindObjectType.ScriptElement, e.ElementKey), Engine.Element)
+        loElement = CType(moDoc.Finder(Engine.FindObjectType.fotElement, e.ElementKey), Engine.Element)
         pDisplaySelectedNode(loElement.Node(e.SelectedVarDef.Name, e.SelectedVarDef.DefType))
         loForm.Cursor = loCursor
 
@@ -251,7 +251,7 @@ Partial Friend Class frmMain
     Private Sub frmElements_evElemAdded(ByVal sender As Object, ByVal e As Engine.ElementEventArgs)
         Try
             Dim loElement As Engine.Element
-            loElement = CType(moDoc.Finder(Engine.FindObjectType.ScriptElement, e.ElementKey), Engine.Element)
+            loElement = CType(moDoc.Finder(Engine.FindObjectType.fotElement, e.ElementKey), Engine.Element)
 
             Dim frm As Form
             Dim frmTmpl As frmEditTemplate
@@ -278,7 +278,7 @@ Partial Friend Class frmMain
 
         Try
             For Each lsKey As String In e.ElementKeys
-                Dim loElement As Engine.Element = CType(Me.moDoc.Finder(FENVEVIK.VisualScribe.Engine.FindObjectType.ScriptElement, lsKey), Engine.Element)
+                Dim loElement As Engine.Element = CType(Me.moDoc.Finder(FENVEVIK.VisualScribe.Engine.FindObjectType.fotElement, lsKey), Engine.Element)
 
                 If loElement Is Nothing Then
                     Throw New System.ApplicationException("Select an element before attempting to Generate Script")
@@ -384,8 +384,7 @@ Partial Friend Class frmMain
                                moDoc, _
                                poProcessResultItemConfig(proc), _
                                poProcessResultGeneralConfig(), _
-                               Me, _
-                               moProductIdentity)
+                               Me)
 
         Catch ex As System.Exception
             LogAndThrow(ex)
@@ -501,7 +500,7 @@ Partial Friend Class frmMain
         Dim loMenu As New clsCustomMenu()
         Dim loParserBase As Engine.ParserBaseClass
 
-        loParserBase = CType(moDoc.Finder(Engine.FindObjectType.DataType, voPropDef.DataType), Engine.ParserBaseClass)
+        loParserBase = CType(moDoc.Finder(Engine.FindObjectType.fotParser, voPropDef.DataType), Engine.ParserBaseClass)
 
         If loParserBase Is Nothing Then Exit Sub
         Dim lsError As String = ""
@@ -554,7 +553,7 @@ Partial Friend Class frmMain
                 'Get the parser object from the node
                 Dim loParserObj As Engine.ParserValueObject = loNode.ValueObject
                 Dim loParserBase As Engine.ParserBaseClass = _
-                    CType(voElement.Document.Finder(Engine.FindObjectType.DataType, loNode.DataType), Engine.ParserBaseClass)
+                    CType(voElement.Document.Finder(Engine.FindObjectType.fotParser, loNode.DataType), Engine.ParserBaseClass)
 
                 If loParserBase Is Nothing Then
                     Err.Raise(-2147221504, , "Invalid Data type")
@@ -615,14 +614,14 @@ Partial Friend Class frmMain
 
         mfrmLibraries.ShowLibraries(moDoc, Me, ucLibList.ImageList, moUndo)
         ' Refreshes the library collection branch so added or removed libraries appear.
-        ucLibList.RefreshBranch(Utility.TreeNodeTag.NodeType.LibCollection, "", "")
+        ucLibList.RefreshBranch(Utility.TreeNodeTag.NodeType.Libraries, "", "")
     End Sub
 
     Private Sub ucLibList_evItemSelected(ByVal sender As Object, ByVal vnNodeType As Utility.TreeNodeTag.NodeType) Handles ucLibList.evItemSelected
         Select Case vnNodeType
-            Case Utility.TreeNodeTag.NodeType.Element, _
+            Case Utility.TreeNodeTag.NodeType.Library, _
                  Utility.TreeNodeTag.NodeType.Template, _
-                 Utility.TreeNodeTag.NodeType.SubTemplate
+                 Utility.TreeNodeTag.NodeType.PropertyDef
                 prgNode.Visible = True
             Case Else
                 prgNode.Visible = False
@@ -680,7 +679,7 @@ Partial Friend Class frmMain
                 loSnap = moUndo.GetSnapShot(e.Template.Templates.Library)
                 e.Template.Templates().Remove(e.Template.Key)
                 loSnap.Validate(lsUndoText)
-                ucLibList.RefreshBranch(Utility.TreeNodeTag.NodeType.LibName, lsLib, "")
+                ucLibList.RefreshBranch(Utility.TreeNodeTag.NodeType.Library, lsLib, "")
             End If
 
         Catch loEx As System.Exception

@@ -69,7 +69,7 @@ Partial Friend Class frmMain
                             ' Renaming clears the whole undo history, as the prompt warns, so no
                             ' earlier snapshot is rolled back across the rename.
                             moUndo.Clear()
-                            ucLibList.RefreshBranch(TreeNodeTag.NodeType.nActNodeLibrary, lsLibName, "")
+                            ucLibList.RefreshBranch(TreeNodeTag.NodeType.Library, lsLibName, "")
                         End If
 
                     Else
@@ -93,7 +93,7 @@ Partial Friend Class frmMain
                             loSnapshot = moUndo.GetSnapShot(voLibrary.Document)
                             voLibrary.Document.Libraries.Remove(voLibrary.Name)
                             loSnapshot.Validate(lsMessage, False)
-                            ucLibList.RefreshBranch(TreeNodeTag.NodeType.nActNodeLibraries, "", "")
+                            ucLibList.RefreshBranch(TreeNodeTag.NodeType.Libraries, "", "")
                         End If
                     End If
 
@@ -130,6 +130,7 @@ Partial Friend Class frmMain
                 loDoc = moDoc
             End If
 
+            AddHandler loLibraries.evLibraryAdded, AddressOf frmLibraries_evLibraryAdded
             loLibraries.AddReferences(loDoc, Me, ucLibList.ImageList(), moProductIdentity)
 
             ' Assigning the same object again makes the grid reload the values it shows.
@@ -154,7 +155,7 @@ Partial Friend Class frmMain
 
     Private Sub mfrmLibraries_LibrariesChanged(ByVal sender As Object) Handles mfrmLibraries.LibrariesChanged
         Try
-            ucLibList.RefreshBranch(TreeNodeTag.NodeType.nActNodeLibraries, "", "")
+            ucLibList.RefreshBranch(TreeNodeTag.NodeType.Libraries, "", "")
         Catch obEx As Exception
             ShowError(obEx, "")
         End Try
@@ -168,7 +169,7 @@ Partial Friend Class frmMain
             Select Case True
                 ' Library property edits refresh the library tree, so it shows the edited values.
                 Case TypeOf prgNode.SelectedObject Is clsLibraryProperties
-                    ucLibList.RefreshBranch(TreeNodeTag.NodeType.nActNodeLibraries, "", "")
+                    ucLibList.RefreshBranch(TreeNodeTag.NodeType.Libraries, "", "")
             End Select
         Catch obEx As Exception
             ShowError(obEx, "")
@@ -274,7 +275,7 @@ Partial Friend Class frmMain
     Private Sub moUndo_SnapShotRolledBack(ByVal sender As Object, ByVal e As FENVEVIK.VisualScribe.Engine.UndoEventArgs) Handles moUndo.SnapShotRolledBack
         Try
             Select Case e.SnapShot.Info.Type
-                Case SnapShotType.Library, SnapShotType.AddRemoveTemplate, SnapShotType.Project
+                Case SnapShotType.Library, SnapShotType.Template, SnapShotType.Document
                     ' Rolling back library, template or project snapshots flags the templates to
                     ' be initialised again.
                     mbReinitTemplates = True
@@ -735,7 +736,7 @@ Partial Friend Class frmMain
         If moElemProperties Is Nothing Then
             moSnapShotElemName = Nothing
         Else
-            moSnapShotElemName = moUndo.GetSnapShot(moElemProperties, ProjectUndo.ElementSnapShotType.eNameOnly)
+            moSnapShotElemName = moUndo.GetSnapShot(moElemProperties, ProjectUndo.ElementSnapShotType.Name)
         End If
     End Sub
 
@@ -781,7 +782,7 @@ Partial Friend Class frmMain
         ' The current name snapshot becomes an undo step, then a fresh one is taken so the next
         ' rename can be undone on its own.
         moSnapShotElemName.Validate("Editing of Element Name", False)
-        moSnapShotElemName = moUndo.GetSnapShot(moElemProperties, ProjectUndo.ElementSnapShotType.eNameOnly)
+        moSnapShotElemName = moUndo.GetSnapShot(moElemProperties, ProjectUndo.ElementSnapShotType.Name)
     End Sub
 
     ''' <summary>

@@ -232,6 +232,44 @@ Public Class frmManageTemplates
         End Set
     End Property
 
+    ''' <summary>
+    ''' Copies (cmdCreate) or moves (cmdMove) the templates selected in the source list into the
+    ''' destination library, then shows both lists again with the new templates selected.
+    ''' </summary>
+    Private Sub cmdAction_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+        Dim roSource As Library = Nothing
+        Dim roDest As Library = Nothing
+        Dim roItem As ListViewItem
+        Dim roNew As ScriptTemplate
+        Dim roNewKeys As New Collection
+
+        Try
+            If cmbDest.SelectedItem Is Nothing Then
+                Throw New ApplicationException("Choose the Destination Library first")
+            End If
+            roSource = DirectCast(DirectCast(cmbSource.SelectedItem, GenericListItem).Value, Library)
+            roDest = DirectCast(DirectCast(cmbDest.SelectedItem, GenericListItem).Value, Library)
+
+            For Each roItem In lvSource.SelectedItems
+                If sender Is cmdMove Then
+                    roNew = roDest.Templates().MoveFrom(DirectCast(roItem.Tag, ScriptTemplate))
+                Else
+                    roNew = roDest.Templates().CopyTemplate(DirectCast(roItem.Tag, ScriptTemplate))
+                End If
+                roNewKeys.Add(roNew.Key, roNew.Key)
+                mbChanged = True
+            Next
+        Catch ex As Exception
+            Call modError.ShowError(ex, "")
+        Finally
+            If Not roDest Is Nothing Then
+                Call pPopulateTemplates(lvSource, roSource)
+                Call pPopulateTemplates(lvDest, roDest)
+                poGetSelected(lvDest) = roNewKeys
+            End If
+        End Try
+    End Sub
+
     Private Sub cmdClose_Click(ByVal sender As Object, _
                                ByVal e As System.EventArgs) Handles cmdClose.Click
         Me.Close()

@@ -18,7 +18,7 @@ Friend Class PropertyListItem
     Public Sub New(ByVal voVarDef As VarDefinition)
         moVar = voVarDef
         Dim oType As ParserBaseClass
-        oType = moVar.VarDefinitions.Template.Templates.Library.Document.Finder.Item(FindObjectType.PROGRAMADDITION, voVarDef.DataType)
+        oType = moVar.VarDefinitions.Template.Templates.Library.Document.Finder.Item(FindObjectType.fotParser, voVarDef.DataType)
         If oType Is Nothing Then
             ' If the type lookup fails, the raw type name is shown with a suffix, for example "Foo
             ' (not found)".

@@ -62,7 +62,7 @@ Friend Module modMainGUI
 
         Dim voBaseClass As ParserBaseClass
 
-        voBaseClass = voVar.VarDefinitions.Template.Templates.Library.Document().Finder().Item(FindObjectType.BaseClass, voVar.DataType)
+        voBaseClass = voVar.VarDefinitions.Template.Templates.Library.Document().Finder().Item(FindObjectType.fotParser, voVar.DataType)
 
         ' Both checks raise instead of returning Nothing, so callers get an error for an unknown
         ' data type or one with no editor.
@@ -160,7 +160,8 @@ Friend Module modMainGUI
     End Sub
     Friend Sub RemoveControlFromParent(ByVal voControl As Control, Optional ByVal vbAndDispose As Boolean = True)
 
-        Utility.Utility.RemoveControlAndLoseFocus(voControl, vbAndDispose)
+        Utility.Utility.RemoveControlAndLoseFocus(voControl)
+        If vbAndDispose Then voControl.Dispose()
 
     End Sub
 
@@ -187,6 +188,24 @@ Friend Module modMainGUI
         voNew.Name = "oScriptEdit" & vnIndex
 
         Return voNew
+    End Function
+
+    ''' <summary>
+    ''' Adds a definition named vsPrefix and the first free number above the count (PREDEF1,
+    ''' PREDEF2 ...) and gives it vsDescription.
+    ''' </summary>
+    Friend Function AddNewVarDef(ByVal voVarDefs As VarDefinitions, ByVal vsPrefix As String, ByVal vsDescription As String) As VarDefinition
+        Dim lnNumber As Integer = voVarDefs.Count
+
+        Do
+            lnNumber += 1
+            Try
+                AddNewVarDef = voVarDefs.Add(vsPrefix & lnNumber)
+                Exit Do
+            Catch ex As System.Data.DuplicateNameException
+            End Try
+        Loop
+        AddNewVarDef.Description = vsDescription
     End Function
 
     Friend Sub SetFormIcon(ByVal vfrmIcon As Form, ByVal vimlIcons As ImageList, ByVal vnIndex As Integer)

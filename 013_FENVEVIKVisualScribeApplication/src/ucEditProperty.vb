@@ -194,7 +194,7 @@ Friend Class ucEditProperty
         If loPropDef.DataType <> lsDataType Then
             loPropDef.DataType = lsDataType
         End If
-        Dim loParser As ParserBaseClass = Me.moTemplate.Templates.Library.Document.Finder.Item(FindObjectType.DataType, lsDataType)
+        Dim loParser As ParserBaseClass = Me.moTemplate.Templates.Library.Document.Finder.Item(FindObjectType.fotParser, lsDataType)
 
         If Not loParser Is Nothing Then
             Dim lsDataTypeDesign As String = loParser.DesignDataTypeName
@@ -239,7 +239,7 @@ Friend Class ucEditProperty
     Private Sub pAddLinkedLabel(ByVal voVarDef As VarDefinition)
         Dim loLabel As New ucEditLinked
         ' The edit button is shown only in Developer licence mode.
-        loLabel.ShowEditButton = Me.moDoc.LicenceInfo.IsEnabled(LicenceInfo.Mode.Developer)
+        loLabel.ShowEditButton = Me.moDoc.LicenceInfo.IsEnabled(LicenceInfo.Mode.EditLibraries)
         loLabel.Tag = voVarDef
         AddHandler loLabel.evEditClick, AddressOf SourceVarDef_EditClick
         loLabel.Visible = True
@@ -812,7 +812,7 @@ Friend Class ucEditProperty
             Dim lsType As String = Me.ucSelDataType.SelectedType
 
             If lsType <> "" Then
-                Dim loParser As ParserBaseClass = Me.moDoc.Finder.Item(FindObjectType.DataType, lsType)
+                Dim loParser As ParserBaseClass = Me.moDoc.Finder.Item(FindObjectType.fotParser, lsType)
                 If Me.msType <> lsType Then
                     Me.msType = lsType
                     RaiseEvent evDataTypeChanged(Me, EventArgs.Empty)

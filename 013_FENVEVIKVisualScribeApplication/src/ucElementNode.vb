@@ -187,9 +187,9 @@ Friend Class ucElementNode
         Dim oColors As IElementColors
         If mbSelected Then
             ' IIf evaluates both branches, so both colour objects are always created.
-            oColors = IIf(ColorDepth() = SystemColorDepth.IsColor256, New ElementColorsSelected256, New ElementColorsSelected)
+            oColors = IIf(Utility.Utility.ColorDepth() = SystemColorDepth.Color256, New ElementColorsSelected256, New ElementColorsSelected)
         Else
-            oColors = IIf(ColorDepth() = SystemColorDepth.IsColor256, New ElementColors256, New ElementColors)
+            oColors = IIf(Utility.Utility.ColorDepth() = SystemColorDepth.Color256, New ElementColors256, New ElementColors)
         End If
 
         ' Outer polygons
@@ -205,7 +205,7 @@ Friend Class ucElementNode
         With oColors
             brush = New Drawing2D.LinearGradientBrush(New Point(0, 0), New Point(Me.Width, Me.Height), .ShadeDarkColor, .ShadeLightColor)
             g.FillRectangle(brush, New Rectangle(0, 0, Me.Width, Me.Height))
-            g.DrawLines(New Pen(.DarkColor, 1), borderPoints)
+            g.DrawLines(New Pen(.ShadeDarkColor, 1), borderPoints)
             g.DrawLines(New Pen(.LightColor, 1), borderPoints2)
         End With
         oColors = Nothing
@@ -218,9 +218,9 @@ Friend Class ucElementNode
         Dim er As Rectangle
         Dim oColors As IElementColors
         If mbSelected Then
-            oColors = IIf(ColorDepth() = SystemColorDepth.IsColor256, New ElementColorsSelected256, New ElementColorsSelected)
+            oColors = IIf(Utility.Utility.ColorDepth() = SystemColorDepth.Color256, New ElementColorsSelected256, New ElementColorsSelected)
         Else
-            oColors = IIf(ColorDepth() = SystemColorDepth.IsColor256, New ElementColors256, New ElementColors)
+            oColors = IIf(Utility.Utility.ColorDepth() = SystemColorDepth.Color256, New ElementColors256, New ElementColors)
         End If
 
         ' One pixel smaller than the control so the ellipse edge stays inside the client area.
@@ -257,7 +257,7 @@ Friend Class ucElementNode
             g.FillRectangle(notUsed, rect1)
 
 
-            Dim p1 As New Pen(.DarkColor, 1)
+            Dim p1 As New Pen(.ShadeDarkColor, 1)
             Dim p2 As New Pen(.LightColor, 1)
 
             ' Dark lines on the right and bottom and light on the left and top bevel the squared

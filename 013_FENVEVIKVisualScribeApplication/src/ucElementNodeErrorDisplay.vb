@@ -23,8 +23,8 @@ Public Class ucElementNodeErrorDisplay
                 Me.lblElement.Text = moEx.Element.Name
                 Dim lsType As String
                 Select Case moEx.VarDef.DefType
-                    Case enumVarDefType.Input : lsType = "Input"
-                    Case enumVarDefType.Output
+                    Case enumVarDefType.vdtInput : lsType = "Input"
+                    Case enumVarDefType.vdtOutput
                         ' An output node is labelled "Output" only when the template exposes its
                         ' key outside; otherwise it shows as "Internal".
                         If moEx.VarDef.VarDefinitions.Template.OutputIsVisibleExternally(moEx.VarDef.Key) Then
@@ -47,7 +47,7 @@ Public Class ucElementNodeErrorDisplay
 
 #Region "  IUserProperty Interface  "
 
-    Public Event DataChanged() Implements Utility.IUserProperty.DataChanged
+    Public Event DataChanged(ByVal sender As Object, ByVal e As EventArgs) Implements Utility.IUserProperty.DataChanged
 
 
     Public Sub Init(ByVal voVar As Engine.VarDefinition) Implements Utility.IUserProperty.Init
@@ -61,12 +61,12 @@ Public Class ucElementNodeErrorDisplay
 
 #Region "  UserControl Sizing  "
 
-    Public Function PreferredHeight() As Integer
+    Public Function PreferredHeight() As Integer Implements IUserProperty.PreferredHeight
         ' Height follows the designer panel.
         Return Me.pnlShow.Height
     End Function
 
-    Public Function PreferredWidth() As Integer
+    Public Function PreferredWidth() As Integer Implements IUserProperty.PreferredWidth
         Return 160
     End Function
 #End Region

@@ -102,7 +102,7 @@ Friend Class ucLibraryList
 		pPopulateList()
         ' The licence mode gates the editing menus, and mbEditLibs is read again on each
         ' right-click for copy and property-definition items.
-        mbEditLibs = moDoc.LicenceInfo().IsEnabled(FENVEVIK.VisualScribe.Engine.LicenceInfo.Mode.OutputDevAlpha)
+        mbEditLibs = moDoc.LicenceInfo().IsEnabled(FENVEVIK.VisualScribe.Engine.LicenceInfo.Mode.EditLibraries)
         mnuLibNew.Enabled = mbEditLibs
         mnuTmpEdit.Enabled = mbEditLibs
         mnuTmpDelete.Enabled = mbEditLibs
@@ -366,7 +366,7 @@ Friend Class ucLibraryList
 		voPropNode.SelectedImageIndex = voPropNode.ImageIndex
 		' The data type's parser names the editor type, which is created by reflection. Any
 		' failure leaves voAction as Nothing and the row shows as a plain node.
-		Dim voAuto As Engine.ParserBaseClass = CType(voProp.NodeOfElement.Document.Finder.Item(Engine.FindObjectType.DataTypes, voProp.NodeOfVarDef.DataType), Engine.ParserBaseClass)
+		Dim voAuto As Engine.ParserBaseClass = CType(voProp.NodeOfElement.Document.Finder.Item(Engine.FindObjectType.fotParser, voProp.NodeOfVarDef.DataType), Engine.ParserBaseClass)
 		voAction = Nothing
 		If voAuto IsNot Nothing Then
 			Try
@@ -543,7 +543,7 @@ Friend Class ucLibraryList
 		' An empty data type, or one the Finder cannot resolve, shows "(Not Defined)". Otherwise a
 		' name "Width" with parser display name "Number" reads "Width (Number)".
 		If voVarDef.DataType <> "" Then
-            Dim voParser As Engine.ParserBaseClass = CType(moDoc.Finder.Item(FENVEVIK.VisualScribe.Engine.FindObjectType.DataTypes, voVarDef.DataType), Engine.ParserBaseClass)
+            Dim voParser As Engine.ParserBaseClass = CType(moDoc.Finder.Item(FENVEVIK.VisualScribe.Engine.FindObjectType.fotParser, voVarDef.DataType), Engine.ParserBaseClass)
 			If voParser IsNot Nothing Then
 				tmpDataType = "(" & voParser.DisplayName & ")"
 			End If
@@ -584,7 +584,7 @@ Friend Class ucLibraryList
             If DisplayContainersOnly Then
                 ' Requires every template's type to be registered with the Finder. An unknown type
                 ' gives Nothing, and reading IsContainer then throws.
-                bDisplay = CType(voTemplate.Templates.Library.Document.Finder.Item(Engine.FindObjectType.Template, voTemplate.TemplateType), Engine.TemplateTypeBaseClass).IsContainer
+                bDisplay = CType(voTemplate.Templates.Library.Document.Finder.Item(Engine.FindObjectType.fotScriptTemplateType, voTemplate.TemplateType), Engine.TemplateTypeBaseClass).IsContainer
             Else
                 bDisplay = True
             End If
@@ -617,7 +617,7 @@ Friend Class ucLibraryList
 	''' </summary>
 	Private Sub pInitTemplateNode(ByVal voTempNode As TreeNode, ByVal voTemp As FENVEVIK.VisualScribe.Engine.ScriptTemplate)
 		Dim nIconType As FENVEVIK.VisualScribe.Utility.TreeIcons.ImageIndex = FENVEVIK.VisualScribe.Utility.TreeIcons.ImageIndex.Template
-        If CType(moDoc.Finder.Item(FENVEVIK.VisualScribe.Engine.FindObjectType.Template, voTemp.TemplateType), Engine.TemplateTypeBaseClass).IsContainer Then nIconType = FENVEVIK.VisualScribe.Utility.TreeIcons.ImageIndex.Template
+        If CType(moDoc.Finder.Item(FENVEVIK.VisualScribe.Engine.FindObjectType.fotScriptTemplateType, voTemp.TemplateType), Engine.TemplateTypeBaseClass).IsContainer Then nIconType = FENVEVIK.VisualScribe.Utility.TreeIcons.ImageIndex.Template
 
 		voTempNode.ImageIndex = nIconType
 		voTempNode.SelectedImageIndex = nIconType
@@ -799,7 +799,7 @@ Friend Class ucLibraryList
 				toolHelp.SetToolTip(Me.trvTempByLib, tmpToolTip)
 			Case FENVEVIK.VisualScribe.Utility.TreeNodeTag.NodeType.PropertyDef
 				tmpToolTip = moSelectedPropDef.Name & ": " & moSelectedPropDef.Description
-                Dim voAuto As Engine.ParserBaseClass = CType(moDoc.Finder.Item(FENVEVIK.VisualScribe.Engine.FindObjectType.DataTypes, moSelectedPropDef.DataType), Engine.ParserBaseClass)
+                Dim voAuto As Engine.ParserBaseClass = CType(moDoc.Finder.Item(FENVEVIK.VisualScribe.Engine.FindObjectType.fotParser, moSelectedPropDef.DataType), Engine.ParserBaseClass)
                 If voAuto IsNot Nothing Then
 					tmpToolTip = tmpToolTip & vbCrLf & "Data Type: " & voAuto.DisplayName
 				End If
@@ -927,8 +927,8 @@ Friend Class ucLibraryList
         Dim nCount, nCounter As Integer
         vmnuMain.Clear()
         With moDoc.Finder()
-            For nCounter = 1 To .Count(FENVEVIK.VisualScribe.Engine.FindObjectType.Template)
-                oTemplateType = CType(.Item(FENVEVIK.VisualScribe.Engine.FindObjectType.Template, nCounter), Engine.TemplateTypeBaseClass)
+            For nCounter = 1 To .Count(FENVEVIK.VisualScribe.Engine.FindObjectType.fotScriptTemplateType)
+                oTemplateType = CType(.Item(FENVEVIK.VisualScribe.Engine.FindObjectType.fotScriptTemplateType, nCounter), Engine.TemplateTypeBaseClass)
                 mnu = New MenuItem(oTemplateType.DisplayName, AddressOf mnuLibNewTemplate_Click)
                 vmnuMain.Add(mnu)
             Next

@@ -43,6 +43,99 @@ Friend Class ucWorkArea
     Private lblBR As Label
     Private moTopLeft As Point
 
+    ''' <summary>
+    ''' Space left round the frame, in which the parent's nodes and the margin shading sit.
+    ''' </summary>
+    Private Const FRAME_MARGIN As Integer = 30
+
+    Public Sub New()
+        MyBase.New()
+        InitializeComponent()
+
+        mcolInputs = New Collection
+        mcolOutputs = New Collection
+        mcolLines = New Collection
+        moZoom = New clsZoom(enumElementZoom.ezZoom100)
+        ' Element positions are kept relative to the frame, which starts one margin in from the
+        ' canvas origin; the elements start one more margin inside it.
+        moTopLeft = New Point(-2 * FRAME_MARGIN, -2 * FRAME_MARGIN)
+        moBackColor = Color.Transparent
+        pSetUpLabel(lblBR)
+        AddHandler Me.MouseLeave, AddressOf ucWorkArea_MouseLeave
+        AddHandler Me.MouseUp, AddressOf ucWorkArea_MouseUp
+        AddHandler Me.MouseMove, AddressOf ucWorkArea_MouseMove
+    End Sub
+
+    ''' <summary>
+    ''' Sizes the frame round every element control (at least the visible width), puts the
+    ''' parent's nodes on its edges and lblBR past its far corner, so AutoScroll reaches all of it.
+    ''' </summary>
+    Private Sub pRecalibrate()
+        Dim loElem As clsElement
+        Dim lnRight As Integer = 0
+        Dim lnBottom As Integer = 0
+
+        If Not mcolControls Is Nothing Then
+            For Each loElem In mcolControls
+                lnRight = Math.Max(lnRight, loElem.Location.X + loElem.Size.Width)
+                lnBottom = Math.Max(lnBottom, loElem.Location.Y + loElem.Size.Height)
+            Next
+        End If
+
+        moLoc = New Point(Me.DisplayRectangle.X + FRAME_MARGIN, Me.DisplayRectangle.Y + FRAME_MARGIN)
+        moSize = New Size(Math.Max(lnRight + 2 * FRAME_MARGIN, Me.ClientSize.Width - 2 * FRAME_MARGIN), _
+                          Math.Max(lnBottom + 2 * FRAME_MARGIN, Me.ClientSize.Height - 2 * FRAME_MARGIN))
+        moBorder = New Rectangle(moLoc, moSize)
+        lblBR.Location = New Point(moLoc.X + moSize.Width + FRAME_MARGIN, moLoc.Y + moSize.Height + FRAME_MARGIN)
+        pPositionIO()
+    End Sub
+
+    ''' <summary>
+    ''' Scrolls one step towards any edge that the screen point vnX, vnY is within a margin of.
+    ''' </summary>
+    Private Sub pAutoScrollAdjust(ByVal vnX As Integer, ByVal vnY As Integer)
+        Dim loPt As Point = Me.PointToClient(New Point(vnX, vnY))
+        Dim lnDX As Integer = 0
+        Dim lnDY As Integer = 0
+
+        If loPt.X < FRAME_MARGIN Then lnDX = -FRAME_MARGIN
+        If loPt.X > Me.ClientSize.Width - FRAME_MARGIN Then lnDX = FRAME_MARGIN
+        If loPt.Y < FRAME_MARGIN Then lnDY = -FRAME_MARGIN
+        If loPt.Y > Me.ClientSize.Height - FRAME_MARGIN Then lnDY = FRAME_MARGIN
+        If lnDX <> 0 OrElse lnDY <> 0 Then
+            Me.AutoScrollPosition = New Point(-Me.AutoScrollPosition.X + lnDX, -Me.AutoScrollPosition.Y + lnDY)
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' A press on a connector line selects it and the node it feeds (the right button then offers
+    ''' its removal); a left press elsewhere starts the rubber band.
+    ''' </summary>
+    Protected Overrides Sub OnMouseDown(ByVal e As System.Windows.Forms.MouseEventArgs)
+        Dim loLine As LineCoords
+        Dim loDefs As VarDefinitions
+
+        moSelectedLine = Nothing
+        For Each loLine In mcolLines
+            If loLine.TestHit(New Point(e.X, e.Y), Me.DisplayRectangle.Location) Then
+                moSelectedLine = loLine
+                Exit For
+            End If
+        Next
+        mbMouseDown = (moSelectedLine Is Nothing AndAlso e.Button = MouseButtons.Left)
+        moMouseDownPt = New Point(e.X, e.Y)
+        MyBase.OnMouseDown(e)
+
+        If Not moSelectedLine Is Nothing Then
+            With moSelectedLine
+                loDefs = IIf(.FeedsInput, .FeedsElement.Template.Inputs, .FeedsElement.Template.Outputs)
+                RaiseEvent evNodeSelect(Me, New ElementIOEventArgs(.FeedsElement.Key, .FeedsInput, loDefs.Item(.FeedsNode).Key))
+            End With
+            Me.Invalidate()
+            If e.Button = MouseButtons.Right Then cmnRightClickLine.Show(Me, New Point(e.X, e.Y))
+        End If
+    End Sub
+
     Private Sub pSetUpLabel(ByRef rlblSetup As Label)
         rlblSetup = New Label()
         rlblSetup.AutoSize = True
