@@ -286,6 +286,56 @@ Public Class ServerODBCImportMySQL
       Next
       Return loTable
    End Function
+
+   ' GetSchema is not implemented by every ODBC runtime (Mono throws), so the tables, views,
+   ' columns, data types and indexes are read from information_schema; the database is the
+   ' table's DBName, or the connected one when that is empty.
+   Private Function pdtQuery(ByVal voDB As System.Data.Common.DbConnection, ByVal vsSQL As String, ByVal ParamArray vaValues() As Object) As DataTable
+      Dim loCommand As New System.Data.Odbc.OdbcCommand(vsSQL, CType(voDB, System.Data.Odbc.OdbcConnection))
+      For Each loValue As Object In vaValues
+         loCommand.Parameters.AddWithValue("p" & loCommand.Parameters.Count, loValue)
+      Next
+      Dim loRes As New DataTable
+      Call New System.Data.Odbc.OdbcDataAdapter(loCommand).Fill(loRes)
+      Return loRes
+   End Function
+
+   Protected Overrides Function PopulateTablesViews(ByVal voFromDB As System.Data.Odbc.OdbcConnection, ByVal vbTables As Boolean) As DataTableName()
+      Dim loRes As New ArrayList
+      For Each loRow As DataRow In pdtQuery(voFromDB, "select table_schema TABLE_CAT, '' TABLE_SCHEM, table_name TABLE_NAME from information_schema.tables where table_schema=database() and table_type=? order by table_name", _
+                                            IIf(vbTables, "BASE TABLE", "VIEW")).Rows
+         loRes.Add(TableSchemaToTableName(loRow))
+      Next
+      Return CType(loRes.ToArray(GetType(DataTableName)), DataTableName())
+   End Function
+
+   Protected Overrides Function GetDataTypesSchema(ByVal voDB As System.Data.Odbc.OdbcConnection) As DataTable
+      Dim loTypes As New DataSet
+      loTypes.ReadXml(Me.GetType.Assembly.GetManifestResourceStream(Me.GetType.Namespace & ".MySQLDataTypes.xml"))
+      Return loTypes.Tables(0)
+   End Function
+
+   ' The columns in the layout of the ODBC Columns schema; DATA_TYPE is the SQL type of the type name.
+   Protected Overrides Function GetTableSchema(ByVal voDB As System.Data.Odbc.OdbcConnection, ByVal voTableName As DataTableName) As DataTable
+      Dim loColumns As DataTable = pdtQuery(voDB, "select column_name COLUMN_NAME, data_type TYPE_NAME, 0 DATA_TYPE, coalesce(character_maximum_length, numeric_precision) COLUMN_SIZE, " & _
+                                            "numeric_scale DECIMAL_DIGITS, is_nullable IS_NULLABLE from information_schema.columns " & _
+                                            "where table_schema=coalesce(nullif(?,''),database()) and table_name=? order by ordinal_position", voTableName.DBName, voTableName.TableName)
+      Dim loTypes As DataTable = GetDataTypesSchema(voDB)
+      For Each loRow As DataRow In loColumns.Rows
+         For Each loType As DataRow In loTypes.Select("TypeName='" & CStr(loRow("TYPE_NAME")) & "'")
+            loRow("DATA_TYPE") = loType("SQLType")
+            If loRow("COLUMN_SIZE") Is DBNull.Value Then loRow("COLUMN_SIZE") = loType("ColumnSize")
+         Next
+      Next
+      Return loColumns
+   End Function
+
+   Protected Overrides Sub GetIndexesTable(ByVal voFromDB As System.Data.Common.DbConnection, ByVal voForTable As DataTable)
+      Dim loTable As New DBTable.DataTableHelper(voForTable)
+      moIndexes = pdtQuery(voFromDB, "select non_unique NON_UNIQUE, index_name INDEX_NAME, column_name COLUMN_NAME, seq_in_index ORDINAL_POSITION from information_schema.statistics " & _
+                                     "where table_schema=coalesce(nullif(?,''),database()) and table_name=? order by index_name, seq_in_index", loTable.DBName, loTable.TableName)
+   End Sub
+
    Protected Overrides Sub CorrectType(ByRef roType As System.Type, ByRef rnPrecision As Integer, ByRef rnScale As Integer, ByRef rnColSize As Integer, ByRef rsOrigType As String, ByVal voSchemaRow As System.Data.DataRow)
       ' The base correction runs first; only the original type name is changed afterwards.
       MyBase.CorrectType(roType, rnPrecision, rnScale, rnColSize, rsOrigType, voSchemaRow)

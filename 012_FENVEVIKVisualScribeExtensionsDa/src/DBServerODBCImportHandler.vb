@@ -132,7 +132,7 @@ Partial Public MustInherit Class DBServerODBCImportHandler
     End Sub
 
 
-    Protected Sub GetIndexesTable(ByVal voFromDB As System.Data.Common.DbConnection, _
+    Protected Overridable Sub GetIndexesTable(ByVal voFromDB As System.Data.Common.DbConnection, _
                                         ByVal voForTable As DataTable)
         Dim loSchema As DataTable
         Dim thelper As DBTable.DataTableHelper

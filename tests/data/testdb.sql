@@ -14,6 +14,7 @@ CREATE TABLE orders (
   customer_id INT NOT NULL,
   ordered DATE NOT NULL,
   amount DECIMAL(10,2) NOT NULL DEFAULT 0,
+  INDEX ix_orders_ordered (ordered),
   CONSTRAINT fk_orders_customer FOREIGN KEY (customer_id) REFERENCES customer (customer_id)
 ) ENGINE=InnoDB;
 INSERT INTO customer (name, email) VALUES ('Ann', 'ann@example.org'), ('Bob', NULL);
