@@ -205,7 +205,7 @@ Friend Class WhereClause_Basics
                                     ' Each field holds one criteria entry per OR group,
                                     ' indexed like mnOrCount; an empty entry means the field
                                     ' takes no part in this group and is skipped.
-                                    If moCurField.Criteria.Item(mnOrCount).Count <> 0 Then
+                                    If moCurField.Criteria.Item(mnOrCount) IsNot Nothing AndAlso moCurField.Criteria.Item(mnOrCount).Count <> 0 Then
                                         ' Remember fields with criteria so we can work out which is the last
                                         mcolAndFields.Add(moCurField)
                                     End If

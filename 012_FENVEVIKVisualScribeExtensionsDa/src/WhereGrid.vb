@@ -184,7 +184,10 @@ Friend Class WhereGrid
         Try
             oRow = moGridTable.NewRow()
             oRow(0) = voNewColumn.QualifiedDisplayString()
+            ' Mono keeps the new-row line as a pending row of the view, which hides the added row.
+            AllowUserToAddRows = False
             moGridTable.Rows.Add(oRow)
+            AllowUserToAddRows = True
             mcolRowLookup.Add(voNewColumn, oRow)
         Catch ex As Exception
             LogAndThrow(ex)

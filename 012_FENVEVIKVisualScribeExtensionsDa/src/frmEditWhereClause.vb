@@ -18,8 +18,6 @@ Friend Class frmEditWhereClause
         loCancel.Text = "Cancel"
         loCancel.DialogResult = DialogResult.Cancel
         loCancel.SetBounds(531, 6, 75, 23)
-        loOK.Anchor = AnchorStyles.Top Or AnchorStyles.Right
-        loCancel.Anchor = loOK.Anchor
         loButtons.Controls.AddRange(New Control() {loOK, loCancel})
         lstFields.Dock = DockStyle.Left
         lstFields.Width = 160
@@ -28,6 +26,8 @@ Friend Class frmEditWhereClause
         AcceptButton = loOK
         CancelButton = loCancel
         ClientSize = New Size(612, 320)
+        loOK.Anchor = AnchorStyles.Top Or AnchorStyles.Right
+        loCancel.Anchor = loOK.Anchor
         StartPosition = FormStartPosition.CenterParent
     End Sub
 

@@ -1052,6 +1052,6 @@ Friend Class frmQueryBuilder
     End Sub
 
     Private Sub cmdRefreshSQL_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdRefreshSQL.Click
-
+        pShowSQL()
     End Sub
 End Class

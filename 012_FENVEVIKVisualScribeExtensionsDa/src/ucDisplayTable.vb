@@ -384,7 +384,7 @@ Public Class ucDisplayTable
 
 
     Private Function pnItemHeight() As Integer
-        Return 15
+        Return lvFields.GetItemRect(lvFields.TopItem.Index).Height
     End Function
 
 
