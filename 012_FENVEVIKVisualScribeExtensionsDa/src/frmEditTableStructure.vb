@@ -11,7 +11,7 @@ Friend Class frmEditTableStructure
     Public Sub New()
         Dim loButtons As New Panel
         loButtons.Dock = DockStyle.Bottom
-        loButtons.Height = 36
+        loButtons.Size = New Size(612, 36)
         cmdOK.Text = "OK"
         cmdOK.DialogResult = DialogResult.OK
         cmdCancel.Text = "Cancel"

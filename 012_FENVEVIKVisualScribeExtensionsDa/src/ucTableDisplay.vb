@@ -74,7 +74,7 @@ Public Class ucTableDisplay
                 .Item(DataGridSchema.ColumnIDs.PrimaryKey.ToString).Width = 45
                 ' The fixed columns total 170; for example, 416 - 175 gives the name column 241,
                 ' and a grid 200 wide would give 25, raised to the 80 floor.
-                .Item(DataGridSchema.ColumnIDs.ColumnName.ToString).Width = dgTable.Width() - 175
+                .Item(DataGridSchema.ColumnIDs.ColumnName.ToString).Width = Math.Max(dgTable.Width() - 175, 80)
                 If .Item(DataGridSchema.ColumnIDs.ColumnName.ToString).Width < 80 Then
                     .Item(DataGridSchema.ColumnIDs.ColumnName.ToString).Width = 80
                 End If
