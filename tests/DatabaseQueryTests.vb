@@ -11,12 +11,13 @@ Public Class DatabaseQueryTests
     Private Shared ReadOnly msConStr As String = If(Environment.GetEnvironmentVariable("VS_TEST_ODBC"), _
         "Driver={MariaDB Unicode};Server=127.0.0.1;Port=3306;Database=vstest;Uid=vstest;Pwd=vstest;")
 
-    Private moDoc As New Document
+    Private moDoc As Document
     Private moTemplate As ScriptTemplate
     Private moElem As Element
 
     Public Sub New()
         EnsureTrialInstalled()
+        moDoc = New Document
         moDoc.InitNew("")
         moTemplate = moDoc.Libraries.Add("Sample").Templates.Add("Standard Template")
         For Each lsProp As String In {"DB:OLEDBConnection", "G:DBSelection", "T:DBTables", "C:DBTable", "O:DBTable", "SQL:GenText", "QB:QueryBuilder", "W:DBWhereClause", "FS:DBFieldSelection", "FM:DBFieldMap"}
