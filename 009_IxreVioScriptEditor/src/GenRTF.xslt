@@ -8,7 +8,7 @@
   <output method="text"/>
 
   <template match="/">
-    <text>{\rtf1\ansi\deff0{\fonttbl{\f0\fmodern Courier New;}}{\colortbl;\red0\green0\blue0;\red0\green0\blue255;\red255\green0\blue255;\red169\green169\blue169;}\pard\f0\fs16 </text>
+    <text>{\rtf1\ansi\deff0{\fonttbl{\f0\fmodern Courier New;}}{\colortbl;\red0\green0\blue0;\red0\green0\blue255;\red255\green0\blue255;\red169\green169\blue169;}\pard\f0\fs17 </text>
     <apply-templates select="*/*"/>
     <text>}</text>
   </template>
@@ -34,15 +34,15 @@
     <choose>
       <when test="ancestor::TOKEN[@Name='_COMMENT']"><apply-templates select="SCRIPT"/></when>
       <otherwise>
-        <text>{\cf4 \u9702?}</text>
+        <text>{\cf4 \fs16 \u9702?}</text>
         <apply-templates select="SCRIPT"/>
-        <text>{\cf4 \u8226?}</text>
+        <text>{\cf4 \fs16 \u8226?}</text>
       </otherwise>
     </choose>
   </template>
 
   <template match="TOKEN" mode="n">
-    <text>{</text><call-template name="cf"/><text>\u9643?}{</text><call-template name="cf"/>
+    <text>{</text><call-template name="cf"/><text>\fs16 \u9643?}{</text><call-template name="cf"/>
     <call-template name="esc"><with-param name="s" select="@Name"/></call-template>
     <text>}</text>
     <for-each select="SCRIPT">
@@ -50,7 +50,7 @@
       <apply-templates select="."/>
       <text>{</text><for-each select=".."><call-template name="cf"/></for-each><text>\fs20 \u8250?}</text>
     </for-each>
-    <text>{</text><call-template name="cf"/><text>\u9642?}</text>
+    <text>{</text><call-template name="cf"/><text>\fs16 \u9642?}</text>
   </template>
 
   <!-- Colour of the current node: comment, built-in, token or plain text. -->
@@ -58,14 +58,9 @@
     <text>\cf</text>
     <choose>
       <when test="ancestor-or-self::TOKEN[@Name='_COMMENT']">4</when>
-      <when test="self::TOKEN">
-        <choose>
-          <when test="@Name=''">2</when>
-          <!-- BUILT-INS -->
-          <otherwise>2</otherwise>
-        </choose>
-      </when>
-      <otherwise>1</otherwise>
+      <when test="not(self::TOKEN)">1</when>
+      <!-- BUILT-INS -->
+      <otherwise>2</otherwise>
     </choose>
     <text> </text>
   </template>

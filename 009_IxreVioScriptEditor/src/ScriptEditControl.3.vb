@@ -56,8 +56,8 @@ Partial Public Class ScriptEditControl
         oDoc.AppendChild(oXMLt)
         'NEEDED TO ADD TO A DOC TO determine Node values (eg InnerText)
         oXslCompiledTransform.Transform(oDoc, New Xml.Xsl.XsltArgumentList, oWriter)
-        'Pass the resulting RTF to the control
-        voRTF.Rtf = oWriter.ToString
+        'Pass the resulting RTF to the control (RTF is read as ASCII, so other characters go as \uN?)
+        voRTF.Rtf = Regex.Replace(oWriter.ToString, "[^\x00-\x7F]", Function(m) "\u" & AscW(m.Value) & "?")
 
         'Tag positions will have been embedded as ascii text between !@TAG ...... @!
         'Clear the previous set of markers 
@@ -397,7 +397,7 @@ Partial Public Class ScriptEditControl
         rtfDummy = New RichTextBox
         ' The copy takes the position and highlight changes GetBlock makes. voRTF gets the copy's
         ' Rtf back at the end, so the text and selection return but underline markers are lost.
-        rtfDummy.Rtf = voRTF.Rtf
+        rtfDummy.Rtf = sMonoRtf(voRTF.Rtf, voRTF.Text)
 
         rtfDummy.SelectionStart = voRTF.SelectionStart
         rtfDummy.SelectionLength = voRTF.SelectionLength
@@ -496,7 +496,7 @@ Partial Public Class ScriptEditControl
 
                         ' The comment is copied into its own box and turned back from comment
                         ' format before recursing, so its content is read like any other script.
-                        rtfLocal.Rtf = rtfDummy.SelectedRtf
+                        rtfLocal.Rtf = sMonoRtf(rtfDummy.SelectedRtf, rtfDummy.SelectedText)
                         rtfLocal.SelectionStart = 0
                         rtfLocal.SelectionLength = rtfLocal.Text.Length
 
@@ -526,7 +526,7 @@ Partial Public Class ScriptEditControl
 
         Next
 
-        voRTF.Rtf = rtfDummy.Rtf
+        voRTF.Rtf = sMonoRtf(rtfDummy.Rtf, rtfDummy.Text)
 
         'Check whether script nesting has been done correctly (validation procedure) - rbValid will be set as 
         'required in recursed calls to getXML
@@ -714,7 +714,9 @@ Partial Public Class ScriptEditControl
                 rtfScript.SelectionLength = oCol(1).EndPos - rtfScript.SelectionStart - 1
             End If
 
-
+            ' Colouring the old name as one run first keeps Mono's RichTextBox from breaking its
+            ' painting when a name typed in several runs is deleted.
+            rtfScript.SelectionColor = TokenColour
             rtfScript.SelectedText = ""
 
 

@@ -23,7 +23,8 @@ Partial Public Class ScriptEditControl
     Dim strNext As String
     Dim strPrevious As String
     ' Enable the copy/paste buttons. The enabling may be overridden below
-    idData = Clipboard.GetDataObject()
+    ' Mono gives Nothing for a clipboard that was never set: read that as an empty one.
+    idData = If(Clipboard.GetDataObject(), New DataObject)
     ' With no text on the clipboard this gives Nothing, which compares equal to "" below.
     strClipboard = CStr(idData.GetData(DataFormats.Text))
 
@@ -37,7 +38,8 @@ Partial Public Class ScriptEditControl
     If rtfScript.SelectionLength > 0 Then
       If mcolHighlightedBlock IsNot Nothing Then
         EnableToolbarButton(True, chkComment1)
-        If rtfScript.SelectionColor.Equals(CommentColour) Then
+        ' By value: a colour read back from RTF under Mono is not the named colour.
+        If rtfScript.SelectionColor.ToArgb = CommentColour.ToArgb Then
           PushToolbarButton(True, chkComment1)
         Else
           PushToolbarButton(False, chkComment1)
@@ -66,7 +68,7 @@ Partial Public Class ScriptEditControl
           Else
             EnableToolbarButton(True, chkComment1)
           End If
-          If rtfScript.SelectionColor.Equals(CommentColour) Then
+          If rtfScript.SelectionColor.ToArgb = CommentColour.ToArgb Then
             PushToolbarButton(True, chkComment1)
           Else
             PushToolbarButton(False, chkComment1)
@@ -107,7 +109,7 @@ Partial Public Class ScriptEditControl
           If (mcolHighlightedBlock Is Nothing) Then
             ' No buttons are enabled for multiple selection on 
             ' different lines
-            If rtfScript.SelectionColor.Equals(CommentColour) Then
+            If rtfScript.SelectionColor.ToArgb = CommentColour.ToArgb Then
               EnableToolbarButton(True, chkComment1)
               PushToolbarButton(True, chkComment1)
             Else
@@ -227,6 +229,7 @@ Partial Public Class ScriptEditControl
                             ByRef roPos As SCROLLINFO)
 
     Dim oPos As SCROLLINFO
+    On Error Resume Next ' no user32 under Mono: the scroll position is then not read
 
     If voRTF Is rtfScript Then
       ' Set up the scroll position structure
@@ -251,6 +254,7 @@ Partial Public Class ScriptEditControl
                             ByRef roPos As SCROLLINFO)
 
     Dim oPos As SCROLLINFO
+    On Error Resume Next ' no user32 under Mono: the scroll position is then not restored
 
     If voRTF Is rtfScript Then
       oPos = roPos
@@ -289,7 +293,7 @@ Partial Public Class ScriptEditControl
       voRTF = rtfScript
     End If
     ' Work with a copy to avoid flicker
-    rtfTemp.Rtf = voRTF.Rtf
+    rtfTemp.Rtf = sMonoRtf(voRTF.Rtf, voRTF.Text)
     rtfTemp.SelectionStart = voRTF.SelectionStart
     rtfTemp.SelectionLength = voRTF.SelectionLength
 
@@ -390,7 +394,7 @@ Partial Public Class ScriptEditControl
       rtfTemp.SelectionLength = lSelLen
     End If
     ' Put the text back
-    voRTF.Rtf = rtfTemp.Rtf
+    voRTF.Rtf = sMonoRtf(rtfTemp.Rtf, rtfTemp.Text)
     voRTF.SelectionStart = rtfTemp.SelectionStart
     voRTF.SelectionLength = rtfTemp.SelectionLength
 
@@ -630,7 +634,7 @@ Partial Public Class ScriptEditControl
     ' Initialise the temporary Richtext box
     objTemp = New RichTextBox
     ' Put the text into it
-    objTemp.Rtf = voRTF.Rtf
+    objTemp.Rtf = sMonoRtf(voRTF.Rtf, voRTF.Text)
     ' Set the selection start and length to the correct values
     objTemp.SelectionStart = voRTF.SelectionStart
     objTemp.SelectionLength = voRTF.SelectionLength
@@ -717,7 +721,7 @@ Partial Public Class ScriptEditControl
 
     ' Now I have marked the highlighted line
     ' Replace the text
-    voRTF.Rtf = objTemp.Rtf
+    voRTF.Rtf = sMonoRtf(objTemp.Rtf, objTemp.Text)
 
     ' and reset the active selection start and length
     voRTF.SelectionStart = objTemp.SelectionStart

@@ -136,6 +136,7 @@ Partial Public Class ScriptEditControl
                         End If
                     Else
                         RaiseEvent IllegalCutCopyAttempted()
+                        e.Handled = True
 
                     End If
 
@@ -161,6 +162,7 @@ Partial Public Class ScriptEditControl
                         End If
                     Else
                         RaiseEvent IllegalCutCopyAttempted()
+                        e.Handled = True
 
                     End If
 
@@ -291,11 +293,11 @@ Partial Public Class ScriptEditControl
                         ' Only allow moves or backspace as the first char in a token with red marks or formatting
                         If bType = ItemType.itToken Then
                             ' if movement key not pressed or a character
-                            If bMovementKey(KeyWithoutModifiers) = False And KeyWithoutModifiers <> Keys.OemPeriod _
+                            If Not (bMovementKey(KeyWithoutModifiers) = False And KeyWithoutModifiers <> Keys.OemPeriod _
                                     And KeyWithoutModifiers <> Keys.Delete And KeyWithoutModifiers <> Keys.Back _
                                     And bValid = False _
-                                    And ((ModifierKeys And Keys.Control) <> Keys.Control Or KeyWithoutModifiers <> Keys.Space) Then
-                                ' do nothing, i.e. remove keystroke
+                                    And ((ModifierKeys And Keys.Control) <> Keys.Control Or KeyWithoutModifiers <> Keys.Space)) Then
+                                ' do nothing: a move, full stop, delete, backspace, name character or Ctrl+Space is kept; any other keystroke is removed below
                             ElseIf (ModifierKeys And Keys.Shift) = Keys.Shift AndAlso vKeyCode >= Keys.A AndAlso vKeyCode <= Keys.Z Then
                                 ' Shift things like __ don't come out quite right otherwise
                             Else
@@ -305,11 +307,12 @@ Partial Public Class ScriptEditControl
                             End If
 
 
-                        Else
-                            ' Back, Escape, Space, full stop, Decimal, Up and Down always pass
-                            ' outside a token. Other keys pass only if bCharValid accepts them, or
-                            ' if they are Shift plus a letter.
-                            bValid = (bCharValid("", KeyWithoutModifiers))
+                        End If
+                    Else
+                            ' While the drop-down list is shown, Back, Escape, Space, full stop,
+                            ' Decimal, Up and Down always pass. Other keys pass only if bCharValid
+                            ' accepts them, or if they are Shift plus a letter.
+                            Dim bValid As Boolean = (bCharValid("", KeyWithoutModifiers))
 
                             Select Case KeyWithoutModifiers
                                 Case Keys.Back, Keys.Escape, Keys.Space, Keys.OemPeriod, Keys.Decimal, Keys.Up, Keys.Down
@@ -327,8 +330,6 @@ Partial Public Class ScriptEditControl
 
                                     End If
                             End Select
-
-                        End If
 
                     End If ' Not mbFormVisible
 
@@ -488,7 +489,8 @@ Partial Public Class ScriptEditControl
                 End If
 
                 ' Now adjust font colour etc. based on status within non-highlighted select text actions
-                If e.KeyChar = " " And (ModifierKeys And Keys.Control) = Keys.Control And mbFormVisible = False And rtfScript.SelectionLength = 0 Then
+                ' Mono gives Ctrl+Space as character 0.
+                If (e.KeyChar = " " Or e.KeyChar = ChrW(0)) And (ModifierKeys And Keys.Control) = Keys.Control And mbFormVisible = False And rtfScript.SelectionLength = 0 Then
 
                     bType = BlockType(rtfScript.SelectionStart, rtfScript)
 
@@ -564,19 +566,19 @@ Partial Public Class ScriptEditControl
                         bType = Me.BlockType(rtfScript.SelectionStart, rtfScript, abType)
                         Select Case bType
                             Case ItemType.itComment
-                                rtfScript.SelectionColor = CommentColour
+                                pSetCaretColour(CommentColour)
                             Case ItemType.itPlainText
-                                rtfScript.SelectionColor = PlainTextColour
+                                pSetCaretColour(PlainTextColour)
                             Case ItemType.itToken
                                 If abType Then
-                                    rtfScript.SelectionColor = CommentColour
+                                    pSetCaretColour(CommentColour)
                                 Else
                                     ' Text typed inside a built-in token keeps BuiltInColour, so
                                     ' the token does not flip back to TokenColour.
                                     If rtfScript.SelectionColor.Equals(BuiltInColour) Then
-                                        rtfScript.SelectionColor = BuiltInColour
+                                        pSetCaretColour(BuiltInColour)
                                     Else
-                                        rtfScript.SelectionColor = TokenColour
+                                        pSetCaretColour(TokenColour)
                                     End If
                                 End If
                         End Select
@@ -620,6 +622,26 @@ Partial Public Class ScriptEditControl
             mbFormVisible = False
         End If
 
+    End Sub
+
+    ''' <summary>
+    ''' Takes the list item picked with the mouse, as Space takes the selected one.
+    ''' </summary>
+    Friend Sub PickListItem()
+        If mfrmCurrent.TreeView1.SelectedNode.Text = "." Then
+            DisplaySubList()
+        Else
+            CompleteToken()
+            rtfScript.SelectionStart += 1
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Sets the colour of the text typed at the caret. Only a change is set: Mono's RichTextBox, given
+    ''' the same colour again at the caret, leaves text that breaks its painting once deleted.
+    ''' </summary>
+    Private Sub pSetCaretColour(ByVal voColour As Color)
+        If rtfScript.SelectionColor.ToArgb <> voColour.ToArgb Then rtfScript.SelectionColor = voColour
     End Sub
 
     Private Sub rtfScript_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles rtfScript.KeyUp

@@ -120,7 +120,7 @@ Partial Public Class ScriptEditControl
         ' saved position and length are reapplied afterwards, since the selection is not kept
         ' across the Rtf assignment.
         Dim vfrmDummyForm As New RichTextBox
-        vfrmDummyForm.Rtf = voRTF.Rtf
+        vfrmDummyForm.Rtf = sMonoRtf(voRTF.Rtf, voRTF.Text)
         vfrmDummyForm.SelectionStart = vlPosition
         vfrmDummyForm.SelectionLength = vlLength
         If voBlock IsNot Nothing Then
@@ -141,7 +141,7 @@ Partial Public Class ScriptEditControl
                 vfrmDummyForm.SelectionColor = TokenColour
             End If
         Next vlCntr
-        voRTF.Rtf = vfrmDummyForm.Rtf
+        voRTF.Rtf = sMonoRtf(vfrmDummyForm.Rtf, vfrmDummyForm.Text)
         voRTF.SelectionStart = vlPosition
         voRTF.SelectionLength = vlLength
 
@@ -220,7 +220,7 @@ Partial Public Class ScriptEditControl
         Dim vbClipRTBInitialised As Boolean
 
         Dim veClipboardData As System.Windows.Forms.IDataObject
-        veClipboardData = Clipboard.GetDataObject()
+        veClipboardData = If(Clipboard.GetDataObject(), New DataObject) ' Mono: Nothing when never set
 
         Dim vClipRTB As New RichTextBox
         veClipType = ItemType.itPlainText
@@ -252,12 +252,12 @@ Partial Public Class ScriptEditControl
                     vClipRTB.SelectionStart = 0
                     vClipRTB.SelectionLength = Len(vClipRTB.Text)
                     vClipRTB.SelectionColor = PlainTextColour
-                    rtfScript.SelectedRtf = vClipRTB.Rtf
+                    rtfScript.SelectedRtf = sMonoRtf(vClipRTB.Rtf, vClipRTB.Text)
                 End If
             End If
 
         Else
-            vClipRTB.Rtf = veClipboardData.GetData(DataFormats.Rtf)
+            vClipRTB.Rtf = sMonoRtf(veClipboardData.GetData(DataFormats.Rtf), veClipboardData.GetData(DataFormats.UnicodeText))
             vClipRTB.SelectionStart = 0
             vClipRTB.SelectionLength = Len(vClipRTB.Text)
             ' The snapshot is taken before the highlight is removed and the paste made, so undo
@@ -276,14 +276,15 @@ Partial Public Class ScriptEditControl
                         If veClipType = ItemType.itComment Or vbDelimBlock Then
                             If Not vClipRTB.SelectionColor.Equals(CommentColour) Then
                                 vClipRTB.SelectionColor = CommentColour
-                                rtfScript.SelectedRtf = vClipRTB.SelectedRtf
+                                rtfScript.SelectedRtf = sMonoRtf(vClipRTB.SelectedRtf, vClipRTB.SelectedText)
                             End If
                         ElseIf ContainsCommentDelims(vClipRTB.Text) Then
-                            rtfScript.Paste()
+                            ' The clip as read above: Mono's own paste would read its unmended RTF.
+                            rtfScript.SelectedRtf = sMonoRtf(vClipRTB.SelectedRtf, vClipRTB.SelectedText)
                         Else
                             Call pCommentSection(vClipRTB, False, True)
                             vClipRTB.SelectAll()
-                            rtfScript.SelectedRtf = vClipRTB.SelectedRtf
+                            rtfScript.SelectedRtf = sMonoRtf(vClipRTB.SelectedRtf, vClipRTB.SelectedText)
                         End If
                     End If
                 End If
@@ -308,7 +309,7 @@ Partial Public Class ScriptEditControl
                         vClipRTB.SelectionColor = c
                     End If
                 End If
-                rtfScript.SelectedRtf = vClipRTB.SelectedRtf
+                rtfScript.SelectedRtf = sMonoRtf(vClipRTB.SelectedRtf, vClipRTB.SelectedText)
             End If
         End If
 

@@ -65,7 +65,7 @@ Partial Public Class ScriptEditControl
         Public Sub New(ByVal voRTF As RichTextBox, ByVal voHighlightedBlock As Collection)
             ' The whole RTF is stored, so each record holds a full copy of the text and
             ' formatting.
-            RTFText = voRTF.Rtf
+            RTFText = sMonoRtf(voRTF.Rtf, voRTF.Text)
             SelStart = voRTF.SelectionStart
             SelLength = voRTF.SelectionLength
             ' The record holds the collection passed in, not a copy. Later changes to that

@@ -40,7 +40,7 @@ Public Class Search
 
             ' Copies the selection as RTF and then sets the whole search text to a regular style
             ' in the replace box's font.
-            mfrmSearchForm.SearchText.Rtf = mseSearch.InternalControl.SelectedRtf
+            mfrmSearchForm.SearchText.Rtf = sMonoRtf(mseSearch.InternalControl.SelectedRtf, mseSearch.InternalControl.SelectedText)
             mfrmSearchForm.SearchText.SelectionStart = 0
             mfrmSearchForm.SearchText.SelectionLength = Len(mfrmSearchForm.SearchText.Text)
             mfrmSearchForm.SearchText.SelectionFont = New Font(mfrmSearchForm.ReplaceText.Font, FontStyle.Regular)
@@ -441,7 +441,8 @@ Public Class Search
                 nPos = pSearch()
                 If nPos = 0 Then
                     MsgBox("The specified region has been searched.", MsgBoxStyle.OkOnly, "Visual Scribe")
-
+                    ' No match is selected now, so the next press must search again, not replace.
+                    pResetSearch()
                 End If
                 mfrmSearchForm.Focus()
 

@@ -115,12 +115,14 @@ Friend Class frmList : Inherits System.Windows.Forms.Form
     Public Function ItemCount() As Integer
         Return TreeView1.Nodes.Count
     End Function
-    Private Sub lstItems_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub lstItems_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles TreeView1.NodeMouseClick
         On Error Resume Next
         'User clicked our mouse down on the
         'list - set the focus back to the
-        'edit control:
+        'edit control, which takes the clicked item:
+        TreeView1.SelectedNode = CType(e, TreeNodeMouseClickEventArgs).Node
         mucEdit.Focus()
+        mucEdit.PickListItem()
     End Sub
 
 

@@ -73,7 +73,7 @@ Public Class frmSearch
         RaiseEvent ResetSearch()
     End Sub
 
-    Private Sub SearchText_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub SearchText_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SearchText.TextChanged
         RaiseEvent ResetSearch()
     End Sub
 

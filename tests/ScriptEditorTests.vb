@@ -1,0 +1,141 @@
+Imports System.Reflection
+Imports IxreVio.ScriptEditor
+
+''' <summary>
+''' The script editor (009) on a form, as a script is edited in it (M10). Keystrokes that need
+''' the keyboard's own state (Ctrl+Space) cannot be sent here; the mouse and the "." key are.
+''' </summary>
+Public Class ScriptEditorTests
+    Implements IDisposable
+
+    Private ReadOnly moForm As New Form
+    Private ReadOnly moEdit As New ScriptEditControl
+
+    Public Sub New()
+        moEdit.Dock = DockStyle.Fill
+        moForm.Controls.Add(moEdit)
+        moForm.Show()
+        Application.DoEvents()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        moForm.Close()
+        moForm.Dispose()
+    End Sub
+
+    Private ReadOnly Property Box() As RichTextBox
+        Get
+            Return moEdit.InternalControl
+        End Get
+    End Property
+
+    Private Sub SetScript(ByVal vsXml As String)
+        Dim oDoc As New Xml.XmlDocument
+        oDoc.LoadXml(vsXml)
+        moEdit.oText = oDoc.DocumentElement
+    End Sub
+
+    ' Selects as the mouse does: the control updates its buttons on the mouse-up.
+    Private Sub MouseSelect(ByVal vnStart As Integer, ByVal vnLength As Integer)
+        Box.Select(vnStart, vnLength)
+        Raise(Box, "OnMouseUp", New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0))
+    End Sub
+
+    Private Shared Sub Raise(ByVal voControl As Control, ByVal vsOn As String, ByVal voArgs As EventArgs)
+        voControl.GetType().GetMethod(vsOn, BindingFlags.NonPublic Or BindingFlags.Instance, Nothing, New Type() {voArgs.GetType()}, Nothing).Invoke(voControl, New Object() {voArgs})
+        Application.DoEvents()
+    End Sub
+
+    Private Shared Function OpenForm(ByVal vsTypeName As String) As Form
+        For Each oForm As Form In Application.OpenForms
+            If oForm.GetType().Name = vsTypeName AndAlso oForm.Visible Then Return oForm
+        Next
+        Return Nothing
+    End Function
+
+    <Fact>
+    Public Sub OTextRoundTripKeepsTokenArgumentsAndComment()
+        Const SCRIPT As String = "<SCRIPT><T>If </T><TOKEN Name=""IF""><SCRIPT><TOKEN Name=""ME.NAME"" /></SCRIPT>" &
+            "<SCRIPT><T>a{b}\</T><CR /><TAB /><T spc=""2"">c</T></SCRIPT></TOKEN><TOKEN Name=""_COMMENT""><SCRIPT>" &
+            "<T>note </T><TOKEN Name=""X"" /></SCRIPT></TOKEN><CR /><T>end</T></SCRIPT>"
+        SetScript(SCRIPT)
+
+        Assert.Equal(SCRIPT, moEdit.oText.OuterXml)
+        Assert.Equal(SCRIPT, moEdit.oText.OuterXml)
+    End Sub
+
+    <Fact>
+    Public Sub TokenInsertedAtCaretBecomesTokenNode()
+        SetScript("<SCRIPT><T>A </T></SCRIPT>")
+        Box.Select(2, 0)
+
+        moEdit.Token()
+        Box.SelectedText = "IF"
+
+        Assert.Equal("<SCRIPT><T>A </T><TOKEN Name=""IF"" /></SCRIPT>", moEdit.oText.OuterXml)
+    End Sub
+
+    <Fact>
+    Public Sub CommentThenUncommentSelection()
+        SetScript("<SCRIPT><T>a bcd e</T></SCRIPT>")
+
+        MouseSelect(2, 3)
+        moEdit.Comment(Box)
+        Assert.Equal("<SCRIPT><T>a </T><TOKEN Name=""_COMMENT""><SCRIPT><T>bcd</T></SCRIPT></TOKEN><T spc=""1"">e</T></SCRIPT>", moEdit.oText.OuterXml)
+
+        MouseSelect(3, 3)
+        moEdit.Comment(Box)
+        Assert.Equal("<SCRIPT><T>a bcd e</T></SCRIPT>", moEdit.oText.OuterXml)
+    End Sub
+
+    <Fact>
+    Public Sub FindNextThenReplaceAll()
+        SetScript("<SCRIPT><T>one two one</T></SCRIPT>")
+        Box.Select(0, 0)
+        CType(moEdit.Controls.Find("Search", True)(0), Button).PerformClick()
+        Dim oSearch As Form = OpenForm("frmSearch")
+        Dim oFind As Button = CType(oSearch.Controls.Find("Find", True)(0), Button)
+        oSearch.Controls.Find("SearchText", True)(0).Text = "one"
+        oSearch.Controls.Find("ReplaceText", True)(0).Text = "1"
+
+        oFind.PerformClick()
+        Assert.Equal(0, Box.SelectionStart)
+        oFind.PerformClick()
+        Assert.Equal(8, Box.SelectionStart)
+        Assert.Equal(3, Box.SelectionLength)
+
+        ' Replace All reports its count in a message box: close it as it opens.
+        Dim oTimer As New Timer With {.Interval = 200, .Enabled = True}
+        AddHandler oTimer.Tick, Sub()
+                                    Dim oBox As Form = OpenForm("MessageBoxForm")
+                                    If oBox IsNot Nothing Then oBox.Close()
+                                End Sub
+        CType(oSearch.Controls.Find("ReplaceAll", True)(0), Button).PerformClick()
+        oTimer.Dispose()
+        oSearch.Close()
+
+        Assert.Equal("<SCRIPT><T>1 two 1</T></SCRIPT>", moEdit.oText.OuterXml)
+    End Sub
+
+    <Fact>
+    Public Sub FullStopListsSubItemsAndMousePickCompletesToken()
+        Dim oMe As New DropDownItems
+        oMe.Add(New DropDownItem("NAME"))
+        oMe.Add(New DropDownItem("VALUE"))
+        Dim oTop As New DropDownItems
+        oTop.Add(New DropDownItem("IF", "", DropDownType.ddtBuiltInItem))
+        oTop.Add(New DropDownItem("ME", "", DropDownType.ddtBuiltInItem, oMe))
+        oTop.Add(New DropDownItem("Customer"))
+        moEdit.DropDowns = oTop
+        SetScript("<SCRIPT><TOKEN Name=""ME."" /></SCRIPT>")
+        Box.Select(4, 0)
+
+        Raise(Box, "OnKeyUp", New KeyEventArgs(Keys.OemPeriod))
+        Dim oList As TreeView = CType(OpenForm("frmList").Controls(0), TreeView)
+        Assert.Equal(New String() {"NAME", "VALUE"}, oList.Nodes.Cast(Of TreeNode).Select(Function(n) n.Text).ToArray())
+
+        Raise(oList, "OnNodeMouseClick", New TreeNodeMouseClickEventArgs(oList.Nodes(1), MouseButtons.Left, 1, 0, 0))
+        Assert.Equal("<SCRIPT><TOKEN Name=""ME.VALUE"" /></SCRIPT>", moEdit.oText.OuterXml)
+    End Sub
+
+End Class
