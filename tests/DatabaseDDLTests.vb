@@ -66,13 +66,15 @@ Public Class DatabaseDDLTests
         Dim loDB As Object = loTables.DBConnection
         loTables.Tables = loDB.ImportTables(loDB.ImportHandler.ExistingTables(loDB.DatabaseConnection))
         loTables.Save()
+        Dim lsScript As String = psGenerate(loElem)
+        Assert.Matches("^-- vstest on 127\.0\.0\.1, server version \d+\.\d+", lsScript)
         Assert.Equal(String.Join(vbCrLf, {"CREATE TABLE vstest.customer (", _
             "  `customer_id` int AUTO_INCREMENT NOT NULL,", "  name varchar(50) NOT NULL,", "  email varchar(100),", _
             "  PRIMARY KEY (`customer_id`),", "  UNIQUE KEY `ix_customer_name` (name)", ");", _
             "CREATE TABLE vstest.orders (", _
             "  `order_id` int AUTO_INCREMENT NOT NULL,", "  `customer_id` int NOT NULL,", "  ordered date NOT NULL,", "  amount decimal(10, 2) NOT NULL DEFAULT 0.00,", _
             "  PRIMARY KEY (`order_id`),", "  INDEX `ix_orders_ordered` (ordered),", _
-            "  CONSTRAINT `fk_orders_customer` FOREIGN KEY (`customer_id`) REFERENCES vstest.customer (`customer_id`)", ");", ""}), psGenerate(loElem))
+            "  CONSTRAINT `fk_orders_customer` FOREIGN KEY (`customer_id`) REFERENCES vstest.customer (`customer_id`)", ");", ""}), lsScript.Substring(lsScript.IndexOf(vbCrLf) + 2))
     End Sub
 
     <Fact>
