@@ -334,4 +334,14 @@ Friend Class CustomMenuItem
     Public Sub New(ByVal voIdentifier As Object)
         Identifier = voIdentifier
     End Sub
+
+    ''' <summary>
+    ''' Menus merge copies of their items; a copy stays a CustomMenuItem with the same Identifier,
+    ''' so its click still finds what it acts on.
+    ''' </summary>
+    Public Overrides Function CloneMenu() As MenuItem
+        Dim loCopy As New CustomMenuItem(Identifier)
+        loCopy.CloneMenu(Me)
+        Return loCopy
+    End Function
 End Class

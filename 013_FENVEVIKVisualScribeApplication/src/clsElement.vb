@@ -413,6 +413,8 @@ Friend Class clsElement
         End Get
         Set(ByVal Value As enumElementZoom)
             moElemDisplay.Zoom = Value
+            ' Nodes are 12 pixels at 100%, as the work area's own nodes.
+            mnNodeSize = CShort(New clsZoom(Value).Scale * 12)
         End Set
     End Property
 

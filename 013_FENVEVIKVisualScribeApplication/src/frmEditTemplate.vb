@@ -12,7 +12,7 @@ Friend Class frmEditTemplate
 
     Public Event TemplateNameChanged(ByVal sender As Object)
 
-    Private moTemplate As ScriptTemplate
+    Private WithEvents moTemplate As ScriptTemplate
     Private mimlIcons As ImageList
     Private WithEvents moUndo As ProjectUndo
     Private WithEvents moSnapShot As ProjectSnapShot
@@ -244,7 +244,7 @@ Friend Class frmEditTemplate
             lsEditor = IIf(vnType = enumVarDefType.vdtInput, loType.InputTypeEditorTypeName, loType.OutputCalcEditorTypeName)
             If lsEditor = "" Then Exit Sub
             loEditor = CType(Activator.CreateInstance(oGetType(lsEditor)), Control)
-            CType(loEditor, IDataTypeDesign).Init(moTemplate, voDefs.Item(vlstDefs.SelectedIndex + 1).Key, vnType)
+            CType(loEditor, IDataTypeDesign).Init(moTemplate, voDefs.Item(vlstDefs.SelectedIndex + 1).Name, vnType)
             AddHandler CType(loEditor, IDataTypeDesign).DataChanged, AddressOf Design_DataChanged
             loEditor.Dock = DockStyle.Fill
             vpnlDesign.Controls.Add(loEditor)
@@ -333,6 +333,14 @@ Friend Class frmEditTemplate
         End Try
     End Sub
 
+    ''' <summary>
+    ''' A template deleted from its library (or moved to another) takes its editor with it.
+    ''' </summary>
+    Private Sub moTemplate_BeforeDelete(ByVal sender As Object, ByVal e As System.EventArgs) Handles moTemplate.BeforeDelete
+        mbScriptsChanged = False
+        Me.Close()
+    End Sub
+
     Private Sub moSnapShot_BeforeAutoRemove(ByVal sender As Object, ByVal e As System.EventArgs) Handles moSnapShot.BeforeAutoRemove
         moSnapShot = moUndo.GetSnapShot(moTemplate)
     End Sub
@@ -344,6 +352,7 @@ Friend Class frmEditTemplate
             ShowError(ex, "")
         End Try
         moUndo = Nothing
+        moSnapShot = Nothing
     End Sub
 
 End Class

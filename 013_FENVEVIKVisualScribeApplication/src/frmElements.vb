@@ -1311,7 +1311,45 @@ Friend Class frmElements
         End If
     End Sub
 
+    ''' <summary>
+    ''' Cut and Copy keep the selected elements (of any work area) for Paste, which moves or copies
+    ''' them into this one, as dragging them here without or with Ctrl does.
+    ''' </summary>
+    Private Shared moClipboard As ElemSelection
+    Private Shared mfrmCutFrom As frmElements
+
+    Private Sub mnuEditCutCopy_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuEditCut.Click, mnuEditCopy.Click
+        moClipboard = New ElemSelection
+        For Each loElem As Element In moSelection
+            moClipboard.Add(loElem)
+        Next
+        mfrmCutFrom = CType(IIf(sender Is mnuEditCut, Me, Nothing), frmElements)
+    End Sub
+
+    Private Sub mnuEditPaste_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuEditPaste.Click
+        Try
+            If moClipboard Is Nothing OrElse moClipboard.Count = 0 Then Exit Sub
+            moSnapShot = moUndo.GetSnapShot(moDoc.DocumentElement, ProjectUndo.ElementSnapShotType.WholeElement)
+            If mfrmCutFrom Is Nothing Then
+                pcolCopyElements(moClipboard)
+            Else
+                moElements.MoveTo(moClipboard)
+                If Not mfrmCutFrom Is Me Then mfrmCutFrom.RefreshForm()
+                moClipboard = Nothing
+            End If
+            RefreshForm()
+            pValidateSnapShot("Pasting of Elements", True)
+        Catch ex As Exception
+            ShowError(ex, "")
+        End Try
+    End Sub
+
     Private Sub frmElements_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles MyBase.KeyDown
+        ' The menu merge removes this form's Edit menu; where its shortcuts then do not reach it
+        ' (Mono), they are passed on here.
+        For Each loItem As MenuItem In MenuItem7.MenuItems
+            If CInt(loItem.Shortcut) = CInt(e.KeyData) Then loItem.PerformClick()
+        Next
         ProcessKey(e.KeyCode)
     End Sub
 
@@ -1708,7 +1746,7 @@ Friend Class frmElements
             ShowError(ex, "")
         End Try
     End Sub
-    Private Sub uWorkArea_evDelConnectorLine(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles uWorkArea.evDelConnectorLine
+    Private Sub uWorkArea_evDelConnectorLine(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles uWorkArea.evDelConnectorLine, mnuLineRemove.Click
         Try
             pDeleteConnectorLine()
         Catch ex As Exception

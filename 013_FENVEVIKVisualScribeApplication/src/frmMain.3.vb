@@ -73,7 +73,6 @@ Partial Friend Class frmMain
 
             pDoTrialSplash()
             pAutoLoadDoc()
-            If moAppSettings.ShowGettingStarted Then pShowGettingStarted()
 
             frmAV = New frmAskVideo
             ' The prompt appears only while the setting is on. Returning False turns it off and
@@ -463,10 +462,10 @@ Partial Friend Class frmMain
             moDoc.InitNew("")
             moRootElement = moDoc.DocumentElement
             pAddAutoLoadLibraries(moDoc)
+            pPopulateHelpMenus(moDoc)
             pShowRootElement()
             Me.Text = "Untitled - " & moProductIdentity.ProductName
             pInitListsAndMenus()
-            pPopulateHelpMenus(moDoc)
         End If
     End Sub
 

@@ -62,8 +62,8 @@ Partial Friend Class frmMain
             Me.Text = System.IO.Path.GetFileName(vsFile) & " - " & moProductIdentity.ProductName
             pInitListsAndMenus()
             pAddMessageToList("Project " & vsFile & " opened", Document.DocMessageType.dmtInfo)
-            pShowRootElement()
             pPopulateHelpMenus(moDoc)
+            pShowRootElement()
         End If
     End Sub
 #End Region

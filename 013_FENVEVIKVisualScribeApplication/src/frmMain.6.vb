@@ -633,8 +633,6 @@ Partial Friend Class frmMain
 
     Private Sub ToolStrip_ButtonDropDown(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsbUndo.DropDownOpened, tsbProperties.DropDownOpened
         Try
-            modMainGUI.MsgBox("asdf", MsgBoxStyle.OkOnly, Nothing)
-
             Select Case True
                 Case sender Is tsbProperties
                     pShowCustomMenu()
@@ -687,9 +685,11 @@ Partial Friend Class frmMain
     Private Sub moUndo_ValidCountChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles moUndo.ValidCountChanged
         Try
             ' DefaultUndo is read only when ValidCount is above zero.
+            ' Read back, Enabled is also False while a dialog disables this form (Mono), so the
+            ' count decides.
             tsbUndo.Enabled = (moUndo.ValidCount > 0)
-            momnuUndoNew.Enabled = tsbUndo.Enabled 'added to right-click menu
-            If tsbUndo.Enabled Then
+            momnuUndoNew.Enabled = (moUndo.ValidCount > 0) 'added to right-click menu
+            If moUndo.ValidCount > 0 Then
                 Dim lsAction As String
                 lsAction = moUndo.DefaultUndo.ActionName
                 momnuUndoNew.Text = "&Undo " & lsAction 'added to right-click menu

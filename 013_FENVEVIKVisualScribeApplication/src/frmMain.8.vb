@@ -2,22 +2,15 @@ Imports FENVEVIK.VisualScribe.Engine
 
 ''' <summary>
 ''' The main window's menu commands that nothing else handles: Exit, the Help menu, template
-''' management, the Send To ticks, the status bar flash and closing the window.
+''' management, the Send To ticks and the status bar flash.
 ''' </summary>
 Partial Friend Class frmMain
     Inherits FENVEVIK.VisualScribe.Utility.PositionSavableForm
 
     ''' <summary>
-    ''' Closing the window closes the project first, which asks to save; a refused close keeps both.
+    ''' Closing the window first raises Closing on its MDI children, so the project window asks to
+    ''' save (mfrmRootElement_Closing) and its Cancel keeps the main window open.
     ''' </summary>
-    Private Sub frmMain_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
-        Try
-            e.Cancel = Not FileClose()
-        Catch ex As Exception
-            ShowError(ex, "")
-        End Try
-    End Sub
-
     Private Sub mnuFileExit_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuFileExit.Click
         Me.Close()
     End Sub
@@ -52,7 +45,9 @@ Partial Friend Class frmMain
 
     Private Sub mnuHelpShowGettingStarted_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuHelpShowGettingStarted.Click
         Try
+            ' The tick goes on the item clicked too: under Mono the menu shown is a copy (see mnuGenSendTo_Popup).
             mnuHelpShowGettingStarted.Checked = Not mnuHelpShowGettingStarted.Checked
+            CType(sender, MenuItem).Checked = mnuHelpShowGettingStarted.Checked
             moAppSettings.ShowGettingStarted = mnuHelpShowGettingStarted.Checked
             clsSettingsManager.Save(moAppSettings)
         Catch ex As Exception
@@ -170,6 +165,44 @@ Partial Friend Class frmMain
         Catch ex As Exception
             ShowError(ex, "")
         End Try
+    End Sub
+
+    ''' <summary>
+    ''' Getting Started opens once, when the window is first shown and the setting asks for it
+    ''' (Shown too: Mono drops the activation that comes while the start-up load disables the window).
+    ''' </summary>
+    Private Sub frmMain_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Activated, MyBase.Shown
+        If mbFirstActivation Then
+            mbFirstActivation = False
+            If moAppSettings.ShowGettingStarted Then pShowGettingStarted()
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Only the generation of chosen elements reports its progress; the bar is painted at once, as
+    ''' generating holds the window.
+    ''' </summary>
+    Private Sub moDoc_PercentGenerated(ByVal sender As Object, ByVal e As PercentDoneArgs) Handles moDoc.PercentGenerated
+        On Error Resume Next
+        prgGen.Value = e.PercentDone
+        prgGen.Refresh()
+    End Sub
+
+    ''' <summary>
+    ''' A project property's new value shows in the property grid, and in the data pane when it is
+    ''' the property shown there.
+    ''' </summary>
+    Private Sub moRootElement_PropertyNodeValueChanged(ByVal sender As Object, ByVal e As Element.NodeEventArgs) Handles moRootElement.PropertyNodeValueChanged
+        On Error Resume Next
+        Dim loShown As clsNodeProperties = TryCast(prgNode.SelectedObject, clsNodeProperties)
+        prgNode.Refresh()
+        If loShown IsNot Nothing AndAlso loShown.Node.NodeOfElement Is moRootElement AndAlso loShown.Node.NodeOfVarDef.Name = e.PropertyName Then
+            pShowData(moRootElement, loShown.Node.NodeOfVarDef)
+        End If
+    End Sub
+
+    Private Sub lblStatus_BackColorChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles lblStatus.BackColorChanged
+        pSetStatusBarColor()
     End Sub
 
     Private Sub frmLibraries_evLibraryAdded(ByVal vsLibraryName As String)

@@ -127,7 +127,7 @@ Friend Class ucLibraryList
                         Dim loLib As FENVEVIK.VisualScribe.Engine.Library = CType(loNode.Tag, FENVEVIK.VisualScribe.Engine.Library)
                         ' The internal library's node keeps its "Project" label.
                         If loLib IsNot moDoc.Libraries.InternalLibrary Then
-                            loNode.Text = loLib.Name
+                            loNode.Text = loLib.DisplayName
                         End If
                         If DisplayTemplates Then
                             pCleanUpTemplates()
