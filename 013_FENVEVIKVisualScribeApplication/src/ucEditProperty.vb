@@ -762,7 +762,8 @@ Friend Class ucEditProperty
         Dim loVarDef As VarDefinition
         Try
             loVarDef = Me.poGetCurProperty
-            If loVarDef.Name <> Me.txtPropertyName.Text Then
+            ' With no property shown there is no name to check (a closing form validates every box).
+            If loVarDef IsNot Nothing AndAlso loVarDef.Name <> Me.txtPropertyName.Text Then
                 loVarDef.Name = Me.txtPropertyName.Text
                 RaiseEvent evPropertyNameChanged(Me, EventArgs.Empty)
                 RaiseEvent evPropertyEdited(Me, New PropertiesEditedArgs("Editing " & psTemplateDesc(Me.moTemplate)))
