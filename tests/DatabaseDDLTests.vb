@@ -52,11 +52,7 @@ Public Class DatabaseDDLTests
     End Function
 
     Private Function psGenerate(ByVal voElement As Element) As String
-        Dim lcolElements As New Collection
-        lcolElements.Add(voElement)
-        Dim loResult As GenerateResult = moDoc.Generate(lcolElements)
-        If loResult.ScriptError IsNot Nothing Then Return "ERROR: " & loResult.ScriptError.ErrorString
-        Return loResult.Script(1).Script
+        Return GeneratedText(moDoc, voElement)
     End Function
 
     <Fact>

@@ -89,11 +89,7 @@ Public Class DatabaseQueryTests
     End Function
 
     Private Function psGenerate() As String
-        Dim lcolElements As New Collection
-        lcolElements.Add(moElem)
-        Dim loResult As GenerateResult = moDoc.Generate(lcolElements)
-        If loResult.ScriptError IsNot Nothing Then Return "ERROR: " & loResult.ScriptError.ErrorString
-        Return loResult.Script(1).Script
+        Return GeneratedText(moDoc, moElem)
     End Function
 
     Private Shared Function psT(ByVal vsText As String) As String

@@ -62,11 +62,7 @@ Public Class ElmeLiaTests
     Private Const ITEMS_ABC As String = "<ITEMS><ITEM Display=""Ay"" ItemValue=""a""/><ITEM Display=""Be"" ItemValue=""b""/><ITEM Display=""Ce"" ItemValue=""c""/></ITEMS>"
 
     Private Function psGenerate(ByVal voElement As Element) As String
-        Dim lcolElements As New Collection
-        lcolElements.Add(voElement)
-        Dim loResult As GenerateResult = moDoc.Generate(lcolElements)
-        If loResult.ScriptError IsNot Nothing Then Return "ERROR: " & loResult.ScriptError.ErrorString
-        Return loResult.Script(1).Script
+        Return GeneratedText(moDoc, voElement)
     End Function
 
     ' A: output O = P <op> Q (Standard Template output calculation) of type vsType, P of type vsPType

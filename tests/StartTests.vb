@@ -43,10 +43,7 @@ Public Class LauncherInFreshCopy
     Inherits MarshalByRefObject
 
     Public Shared Function Create() As LauncherInFreshCopy
-        Dim loSetup As New AppDomainSetup
-        loSetup.ApplicationBase = NewCopy()
-        Dim loDomain As AppDomain = AppDomain.CreateDomain("start", Nothing, loSetup)
-        Return CType(loDomain.CreateInstanceAndUnwrap(GetType(LauncherInFreshCopy).Assembly.FullName, GetType(LauncherInFreshCopy).FullName), LauncherInFreshCopy)
+        Return InNewCopy(Of LauncherInFreshCopy)()
     End Function
 
     Public Function StartAndReadMessages() As String

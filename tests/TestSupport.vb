@@ -25,6 +25,16 @@ Friend Module RunFolderCopy
         Return lsDir
     End Function
 
+    ''' <summary>
+    ''' Creates the object in its own application domain whose base is a fresh copy of the run folder.
+    ''' </summary>
+    Public Function InNewCopy(Of T As MarshalByRefObject)() As T
+        Dim loSetup As New AppDomainSetup
+        loSetup.ApplicationBase = NewCopy()
+        Dim loDomain As AppDomain = AppDomain.CreateDomain(GetType(T).Name, Nothing, loSetup)
+        Return CType(loDomain.CreateInstanceAndUnwrap(GetType(T).Assembly.FullName, GetType(T).FullName), T)
+    End Function
+
     Public Sub Run(ByVal vsDir As String, ByVal vsExe As String, ByVal vsArgs As String)
         Dim loInfo As New ProcessStartInfo(IO.Path.Combine(vsDir, vsExe), vsArgs)
         loInfo.WorkingDirectory = vsDir
@@ -65,10 +75,7 @@ Public Class InFreshCopy
     Inherits MarshalByRefObject
 
     Public Shared Function Create() As InFreshCopy
-        Dim loSetup As New AppDomainSetup
-        loSetup.ApplicationBase = NewCopy()
-        Dim loDomain As AppDomain = AppDomain.CreateDomain("copy", Nothing, loSetup)
-        Return CType(loDomain.CreateInstanceAndUnwrap(GetType(InFreshCopy).Assembly.FullName, GetType(InFreshCopy).FullName), InFreshCopy)
+        Return InNewCopy(Of InFreshCopy)()
     End Function
 
     Public Function NewDocumentError() As String
@@ -86,3 +93,18 @@ Public Class InFreshCopy
     End Function
 
 End Class
+
+Friend Module Generation
+
+    ''' <summary>
+    ''' The text of output 1 when the element generates, or the script error behind "ERROR: ".
+    ''' </summary>
+    Public Function GeneratedText(ByVal voDoc As FENVEVIK.VisualScribe.Engine.Document, ByVal voElement As FENVEVIK.VisualScribe.Engine.Element) As String
+        Dim lcolElements As New Collection
+        lcolElements.Add(voElement)
+        Dim loResult As FENVEVIK.VisualScribe.Engine.GenerateResult = voDoc.Generate(lcolElements)
+        If loResult.ScriptError IsNot Nothing Then Return "ERROR: " & loResult.ScriptError.ErrorString
+        Return loResult.Script(1).Script
+    End Function
+
+End Module
