@@ -77,12 +77,21 @@ Public Class DatabaseDDLTests
     Public Sub ManualTable_StructureEditorGivesItsFieldDefinitions()
         Dim loElem As Element = poElement("<TOKEN Name=""T.TABLES""><SCRIPT><TOKEN Name=""T.TABLE.NAME""/><T>(</T><TOKEN Name=""T.TABLE.FIELDS""><SCRIPT><TOKEN Name=""T.TABLE.FIELD.FIELDDEF""/><T>; </T></SCRIPT></TOKEN><T>)</T></SCRIPT></TOKEN>", "T", "DBTables")
         Dim loTables As Object = loElem.PropertyNode("T").ValueObject("")
-        Dim loDesign As Object = Activator.CreateInstance(CObj(loTables).GetType.Assembly.GetType("FENVEVIK.VisualScribe.Extensions.Database.ucTableDesign"))
+        Dim loSet As New DataSet
+        loSet.Tables.Add(ptTypedInStructureEditor(loTables).Clone())
+        loTables.Tables = loSet
+        loTables.Save()
+        Assert.Equal("note(`note_id` int AUTO_INCREMENT NOT NULL; body varchar(200) DEFAULT 'x'; )", psGenerate(loElem))
+    End Sub
+
+    ' The table "note" as typed into the structure editor (ucTableDesign), cell by cell as the grid
+    ' enters them (its ColumnChanged fills in length and column ID).
+    Private Function ptTypedInStructureEditor(ByVal voPlugInObject As Object) As DataTable
+        Dim loDesign As Object = Activator.CreateInstance(CObj(voPlugInObject).GetType.Assembly.GetType("FENVEVIK.VisualScribe.Extensions.Database.ucTableDesign"))
         Try
             loDesign.Init(Nothing, New DataTable("NewTable"))
             Dim loFlags As Reflection.BindingFlags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
             Dim loSchema As DataTable = CObj(loDesign.GetType.GetProperty("dgTable", loFlags).GetValue(loDesign)).Table
-            ' Cell by cell, as the grid enters them (its ColumnChanged fills in length and column ID).
             For Each loCells As Object() In {New Object() {"note_id", "System.Int32", "AllowNulls", False, "Identity", True}, New Object() {"body", "System.String", "Length", 200, "Default", "'x'"}}
                 Dim loRow As DataRow = loSchema.NewRow
                 loRow("ColumnName") = loCells(0)
@@ -92,14 +101,20 @@ Public Class DatabaseDDLTests
                 loSchema.Rows.Add(loRow)
             Next
             CType(loDesign.GetType.GetProperty("txtTableName", loFlags).GetValue(loDesign), TextBox).Text = "note"
-            Dim loSet As New DataSet
-            loSet.Tables.Add(loDesign.Table().Clone())
-            loTables.Tables = loSet
-            loTables.Save()
-            Assert.Equal("note(`note_id` int AUTO_INCREMENT NOT NULL; body varchar(200) DEFAULT 'x'; )", psGenerate(loElem))
+            Return loDesign.Table()
         Finally
             loDesign.Dispose()
         End Try
+    End Function
+
+    <Fact>
+    Public Sub DesignTimeTable_GeneratesTheTableSetInTheTemplate()
+        Dim loElem As Element = poElement("<TOKEN Name=""T.NAME""/><T>(</T><TOKEN Name=""T.FIELDS""><SCRIPT><TOKEN Name=""T.FIELD.FIELDDEF""/><T>; </T></SCRIPT></TOKEN><T>)</T>", "T", "DBTableDT")
+        ' As the template editor's Edit Schema button stores the structure editor's table.
+        Dim loSettings As Object = moLib.Templates.Item(moLib.Templates.Count).Properties.Item("T").DesignTimeSettings
+        loSettings.Table = ptTypedInStructureEditor(loSettings)
+        loSettings.Save()
+        Assert.Equal("note(`note_id` int AUTO_INCREMENT NOT NULL; body varchar(200) DEFAULT 'x'; )", psGenerate(loElem))
     End Sub
 
     <Fact>

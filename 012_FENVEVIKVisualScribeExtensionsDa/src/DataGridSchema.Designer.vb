@@ -1,5 +1,5 @@
 Partial Class DataGridSchema
-    Inherits DataGridView
+    Inherits BoundDataGridView
 
     Private components As System.ComponentModel.IContainer
 

@@ -6,7 +6,7 @@ Imports System.Text.RegularExpressions
 Imports System.Windows.Forms
 
 Partial Class DataGridSchema
-    Inherits DataGridView
+    Inherits BoundDataGridView
 
     ''' <summary>
     ''' The order of these members must match the order of the columns created in

@@ -1,5 +1,5 @@
 Partial Class WhereGrid
-    Inherits System.Windows.Forms.DataGridView
+    Inherits BoundDataGridView
 
     'UserControl overrides dispose to clean up the component list.
     Protected Overloads Overrides Sub Dispose(ByVal disposing As Boolean)

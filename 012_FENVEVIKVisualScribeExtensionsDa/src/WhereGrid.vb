@@ -3,7 +3,7 @@ Imports System.Windows.Forms
 Imports FENVEVIK.VisualScribe.Utility
 
 Friend Class WhereGrid
-    Inherits System.Windows.Forms.DataGridView
+    Inherits BoundDataGridView
 
     Private Const GROUP_BY As String = "Group By"
     Public Sub New()
