@@ -32,6 +32,7 @@ Friend Class DataGridDBType
     Private Sub pInit()
         ' GetArray builds a new list on every call, so no two columns or callers share items.
         Dim aryTypes As ArrayList = GetArray()
+        MyBase.CellTemplate = New DataGridDBTypeCell
         MyBase.DataSource = aryTypes
         ' Value on a type item is Type.ToString, so Byte() is stored as "System.Byte[]".
         MyBase.ValueMember = "Value"
@@ -124,6 +125,28 @@ Friend Class DataGridDBType
         aryTypes.Add(New DataGridComboBoxTypeItem("unsignedint", GetType(UInt32)))
         aryTypes.Add(New DataGridComboBoxTypeItem("varchar", GetType(String)))
         Return aryTypes
+    End Function
+End Class
+
+''' <summary>
+''' The cell of DataGridDBType. Mono's combo cell neither shows the display name of a stored type
+''' name nor stores the type name of a picked display name; this cell does both from the type list,
+''' as the combo cell does under .NET.
+''' </summary>
+Friend Class DataGridDBTypeCell
+    Inherits DataGridViewComboBoxCell
+
+    Private Shared ReadOnly mcolDisplayByName As Collection = DataGridDBType.GetTypeNames
+    Private Shared ReadOnly mcolTypeByDisplay As Collection = DataGridDBType.GetDisplayTypes
+
+    Protected Overrides Function GetFormattedValue(ByVal value As Object, ByVal rowIndex As Integer, ByRef cellStyle As DataGridViewCellStyle, ByVal valueTypeConverter As System.ComponentModel.TypeConverter, ByVal formattedValueTypeConverter As System.ComponentModel.TypeConverter, ByVal context As DataGridViewDataErrorContexts) As Object
+        If TypeOf value Is String AndAlso mcolDisplayByName.Contains(CStr(value)) Then Return mcolDisplayByName.Item(CStr(value))
+        Return MyBase.GetFormattedValue(value, rowIndex, cellStyle, valueTypeConverter, formattedValueTypeConverter, context)
+    End Function
+
+    Public Overrides Function ParseFormattedValue(ByVal formattedValue As Object, ByVal cellStyle As DataGridViewCellStyle, ByVal formattedValueTypeConverter As System.ComponentModel.TypeConverter, ByVal valueTypeConverter As System.ComponentModel.TypeConverter) As Object
+        If TypeOf formattedValue Is String AndAlso mcolTypeByDisplay.Contains(CStr(formattedValue)) Then Return mcolTypeByDisplay.Item(CStr(formattedValue)).ToString
+        Return MyBase.ParseFormattedValue(formattedValue, cellStyle, formattedValueTypeConverter, valueTypeConverter)
     End Function
 End Class
 
