@@ -6,9 +6,6 @@ Imports FENVEVIK.VisualScribe.Engine
 ''' </summary>
 Public Class DatabaseDDLTests
 
-    Private Shared ReadOnly msConStr As String = If(Environment.GetEnvironmentVariable("VS_TEST_ODBC"), _
-        "Driver={MariaDB Unicode};Server=127.0.0.1;Port=3306;Database=vstest;Uid=vstest;Pwd=vstest;")
-
     Private moDoc As Document
     Private moLib As Library
 
@@ -44,15 +41,11 @@ Public Class DatabaseDDLTests
     ' An element of the template, connected to the test database and generating for MySQL.
     Private Function poConnected(ByVal voTemplate As ScriptTemplate) As Element
         Dim loElem As Element = moDoc.DocumentElement.SubElements("").Add(voTemplate.Key)
-        CType(loElem.PropertyNode("DB"), TextSettableNode).TextValue = msConStr
+        CType(loElem.PropertyNode("DB"), TextSettableNode).TextValue = TestConnectionString
         Dim loGenFor As Object = loElem.PropertyNode(voTemplate.Properties.Item(2).Name).ValueObject("")
         loGenFor.SetSelectedValue("MySQL 4.0")
         loGenFor.Save()
         Return loElem
-    End Function
-
-    Private Function psGenerate(ByVal voElement As Element) As String
-        Return GeneratedText(moDoc, voElement)
     End Function
 
     <Fact>
@@ -62,7 +55,7 @@ Public Class DatabaseDDLTests
         Dim loDB As Object = loTables.DBConnection
         loTables.Tables = loDB.ImportTables(loDB.ImportHandler.ExistingTables(loDB.DatabaseConnection))
         loTables.Save()
-        Dim lsScript As String = psGenerate(loElem)
+        Dim lsScript As String = GeneratedText(moDoc, loElem)
         Assert.Matches("^-- vstest on 127\.0\.0\.1, server version \d+\.\d+", lsScript)
         Assert.Equal(String.Join(vbCrLf, {"CREATE TABLE vstest.customer (", _
             "  `customer_id` int AUTO_INCREMENT NOT NULL,", "  name varchar(50) NOT NULL,", "  email varchar(100),", _
@@ -81,7 +74,7 @@ Public Class DatabaseDDLTests
         loSet.Tables.Add(ptTypedInStructureEditor(loTables).Clone())
         loTables.Tables = loSet
         loTables.Save()
-        Assert.Equal("note(`note_id` int AUTO_INCREMENT NOT NULL; body varchar(200) DEFAULT 'x'; )", psGenerate(loElem))
+        Assert.Equal("note(`note_id` int AUTO_INCREMENT NOT NULL; body varchar(200) DEFAULT 'x'; )", GeneratedText(moDoc, loElem))
     End Sub
 
     ' The table "note" as typed into the structure editor (ucTableDesign), cell by cell as the grid
@@ -114,16 +107,16 @@ Public Class DatabaseDDLTests
         Dim loSettings As Object = moLib.Templates.Item(moLib.Templates.Count).Properties.Item("T").DesignTimeSettings
         loSettings.Table = ptTypedInStructureEditor(loSettings)
         loSettings.Save()
-        Assert.Equal("note(`note_id` int AUTO_INCREMENT NOT NULL; body varchar(200) DEFAULT 'x'; )", psGenerate(loElem))
+        Assert.Equal("note(`note_id` int AUTO_INCREMENT NOT NULL; body varchar(200) DEFAULT 'x'; )", GeneratedText(moDoc, loElem))
     End Sub
 
     <Fact>
     Public Sub SelectResultSet_GivesRowsAndFields_AndRefusesOtherStatements()
         Dim loElem As Element = poElement("<TOKEN Name=""S.ROWCOUNT""/><T>:</T><TOKEN Name=""S.ROWS""><SCRIPT><TOKEN Name=""S.FIELDS""><SCRIPT><TOKEN Name=""S.FIELD.VALUE""/><T>,</T></SCRIPT></TOKEN><T>;</T></SCRIPT></TOKEN>", "Q", "SimpleText", "S", "SQLSelect")
         CType(loElem.PropertyNode("Q"), TextSettableNode).TextValue = "select name, email from customer order by customer_id"
-        Assert.Equal("2:Ann,ann@example.org,;Bob,,;", psGenerate(loElem))
+        Assert.Equal("2:Ann,ann@example.org,;Bob,,;", GeneratedText(moDoc, loElem))
         CType(loElem.PropertyNode("Q"), TextSettableNode).TextValue = "show tables"
-        Assert.Contains("not a SELECT statement", psGenerate(loElem))
+        Assert.Contains("not a SELECT statement", GeneratedText(moDoc, loElem))
     End Sub
 
 End Class

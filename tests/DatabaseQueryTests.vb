@@ -8,9 +8,6 @@ Imports FENVEVIK.VisualScribe.Engine
 ''' </summary>
 Public Class DatabaseQueryTests
 
-    Private Shared ReadOnly msConStr As String = If(Environment.GetEnvironmentVariable("VS_TEST_ODBC"), _
-        "Driver={MariaDB Unicode};Server=127.0.0.1;Port=3306;Database=vstest;Uid=vstest;Pwd=vstest;")
-
     Private moDoc As Document
     Private moTemplate As ScriptTemplate
     Private moElem As Element
@@ -62,7 +59,7 @@ Public Class DatabaseQueryTests
         loXML.LoadXml("<SCRIPT>" & vsScript & "</SCRIPT>")
         moTemplate.Script(1) = loXML.DocumentElement
         moElem = moDoc.DocumentElement.SubElements("").Add(moTemplate.Key)
-        CType(moElem.PropertyNode("DB"), TextSettableNode).TextValue = msConStr
+        CType(moElem.PropertyNode("DB"), TextSettableNode).TextValue = TestConnectionString
         Dim loGenFor As Object = moElem.PropertyNode("G").ValueObject("")
         loGenFor.SetSelectedValue("MySQL 4.0")
         loGenFor.Save()

@@ -7,9 +7,6 @@ Imports FENVEVIK.VisualScribe.Engine
 ''' </summary>
 Public Class DatabaseTests
 
-    Private Shared ReadOnly msConStr As String = If(Environment.GetEnvironmentVariable("VS_TEST_ODBC"), _
-        "Driver={MariaDB Unicode};Server=127.0.0.1;Port=3306;Database=vstest;Uid=vstest;Pwd=vstest;")
-
     Private moDoc As Document
     Private moTemplate As ScriptTemplate
 
@@ -34,7 +31,7 @@ Public Class DatabaseTests
         loXML.LoadXml("<SCRIPT>" & vsScript & "</SCRIPT>")
         moTemplate.Script(1) = loXML.DocumentElement
         Dim loElem As Element = moDoc.DocumentElement.SubElements("").Add(moTemplate.Key)
-        CType(loElem.PropertyNode("DB"), TextSettableNode).TextValue = msConStr
+        CType(loElem.PropertyNode("DB"), TextSettableNode).TextValue = TestConnectionString
         Return loElem
     End Function
 
@@ -51,20 +48,16 @@ Public Class DatabaseTests
         Return loElem
     End Function
 
-    Private Function psGenerate(ByVal voElement As Element) As String
-        Return GeneratedText(moDoc, voElement)
-    End Function
-
     <Fact>
     Public Sub Connection_GeneratesItsFunctions()
-        Assert.Matches("^True\|vstest on [^|]+\|libmaodbc\.so\|\d+\.\d+", psGenerate(poConnected( _
+        Assert.Matches("^True\|vstest on [^|]+\|libmaodbc\.so\|\d+\.\d+", GeneratedText(moDoc, poConnected( _
             "<TOKEN Name=""DB.ISCONNECTED""/><T>|</T><TOKEN Name=""DB.DBNAME""/><T>|</T><TOKEN Name=""DB.PROVIDER""/><T>|</T><TOKEN Name=""DB.SERVERVERSION""/>")))
     End Sub
 
     <Fact>
     Public Sub Connection_WrongPassword_ReportsTheDriversError()
         Dim loNode As TextSettableNode = CType(poConnected("").PropertyNode("DB"), TextSettableNode)
-        Dim loError As Exception = Assert.ThrowsAny(Of Common.DbException)(Sub() loNode.TextValue = Text.RegularExpressions.Regex.Replace(msConStr, "Pwd=[^;]*", "Pwd=wrong"))
+        Dim loError As Exception = Assert.ThrowsAny(Of Common.DbException)(Sub() loNode.TextValue = Text.RegularExpressions.Regex.Replace(TestConnectionString, "Pwd=[^;]*", "Pwd=wrong"))
         Assert.Contains("Access denied", loError.Message)
     End Sub
 
@@ -72,14 +65,14 @@ Public Class DatabaseTests
     Public Sub SavedConnection_SurvivesAReloadOfTheSettingsFile()
         Dim loNode As Node = poConnected("").PropertyNode("DB")
         Dim loList As Object = CObj(loNode.ValueObject("")).ConnectionList
-        Dim loItem As Object = Activator.CreateInstance(loList.GetType.Assembly.GetType("FENVEVIK.VisualScribe.Extensions.Database.DBConnectionItem"), "vstest " & Guid.NewGuid.ToString, msConStr)
+        Dim loItem As Object = Activator.CreateInstance(loList.GetType.Assembly.GetType("FENVEVIK.VisualScribe.Extensions.Database.DBConnectionItem"), "vstest " & Guid.NewGuid.ToString, TestConnectionString)
         loList.Add(loItem)
         loList.ConnectionForNode(loNode) = loItem
         loList.Save()
         Try
             Dim loReloaded As Object = Activator.CreateInstance(loList.GetType).ConnectionForNode(loNode)
             Assert.Equal(loItem.Name, loReloaded.Name)
-            Assert.Equal(msConStr, loReloaded.ConnectionStr)
+            Assert.Equal(TestConnectionString, loReloaded.ConnectionStr)
         Finally
             loList.Remove(loItem)
             loList.Save()
@@ -104,7 +97,7 @@ Public Class DatabaseTests
     Public Sub TableFunctions_GenerateFromTheImportedTables()
         Assert.Equal("vstest.customer(`customer_id` int AUTO_INCREMENT NOT NULL, name varchar(50) NOT NULL, email varchar(100), ) pk `customer_id` uk `ix_customer_name` fk  ix ; " & _
                      "vstest.orders(`order_id` int AUTO_INCREMENT NOT NULL, `customer_id` int NOT NULL, ordered date NOT NULL, amount decimal(10, 2) NOT NULL DEFAULT 0.00, ) " & _
-                     "pk `order_id` uk  fk `customer_id`->vstest.customer ix `ix_orders_ordered`; ", psGenerate(poImported( _
+                     "pk `order_id` uk  fk `customer_id`->vstest.customer ix `ix_orders_ordered`; ", GeneratedText(moDoc, poImported( _
             "<TOKEN Name=""T.TABLES""><SCRIPT><TOKEN Name=""T.TABLE.NAME""/><T>(</T>" & _
             "<TOKEN Name=""T.TABLE.FIELDS""><SCRIPT><TOKEN Name=""T.TABLE.FIELD.FIELDDEF""/><T>, </T></SCRIPT></TOKEN>" & _
             "<T>) pk </T><TOKEN Name=""T.TABLE.PRIMARYKEY""><SCRIPT><TOKEN Name=""T.TABLE.KEY.COLUMNLIST""/></SCRIPT></TOKEN>" & _

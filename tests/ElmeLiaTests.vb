@@ -61,10 +61,6 @@ Public Class ElmeLiaTests
 
     Private Const ITEMS_ABC As String = "<ITEMS><ITEM Display=""Ay"" ItemValue=""a""/><ITEM Display=""Be"" ItemValue=""b""/><ITEM Display=""Ce"" ItemValue=""c""/></ITEMS>"
 
-    Private Function psGenerate(ByVal voElement As Element) As String
-        Return GeneratedText(moDoc, voElement)
-    End Function
-
     ' A: output O = P <op> Q (Standard Template output calculation) of type vsType, P of type vsPType
     ' (configured by vsPConfig); B writes its input I of type vsType, fed by A.O.
     Private Function psCalculated(ByVal vsOperator As String, ByVal vsType As String, ByVal vsPType As String, ByVal voP As Object, ByVal voQ As Object, Optional ByVal vsPConfig As String = "") As String
@@ -83,7 +79,7 @@ Public Class ElmeLiaTests
         pSetValue(loElemA, "Q", voQ)
         Dim loElemB As Element = poElement(loB)
         loElemB.InputNode("I") = loElemA.OutputNode("O")
-        Return psGenerate(loElemB)
+        Return GeneratedText(moDoc, loElemB)
     End Function
 
     <Fact>
@@ -127,20 +123,20 @@ Public Class ElmeLiaTests
         Dim loElem As Element = poElement(poTemplate("<TOKEN Name=""P.ROWS""><SCRIPT><TOKEN Name=""P.CURRENTROW.POSITION""/><T>=</T>" & _
                                                       "<TOKEN Name=""P.CURRENTROW.TEXT""/><T>;</T></SCRIPT></TOKEN>", "P", "SimpleText"))
         pSetValue(loElem, "P", "ab" & vbCrLf & "cd")
-        Assert.Equal("1=ab;2=cd;", psGenerate(loElem))
+        Assert.Equal("1=ab;2=cd;", GeneratedText(moDoc, loElem))
     End Sub
 
     <Fact>
     Public Sub SimpleText_CurrentRowOutsideRows_IsAnError()
         Dim loElem As Element = poElement(poTemplate("<TOKEN Name=""P.CURRENTROW.TEXT""/>", "P", "SimpleText"))
-        Assert.Equal("ERROR: .CURRENTROW.TEXT can only be used inside a .ROWS loop", psGenerate(loElem))
+        Assert.Equal("ERROR: .CURRENTROW.TEXT can only be used inside a .ROWS loop", GeneratedText(moDoc, loElem))
     End Sub
 
     <Fact>
     Public Sub Boolean_WritesValueAndNot()
         Dim loElem As Element = poElement(poTemplate("<TOKEN Name=""B.VALUE""/><T>/</T><TOKEN Name=""B.NOT""/>", "B", "StdBoolean"))
         pSetValue(loElem, "B", True)
-        Assert.Equal("True/False", psGenerate(loElem))
+        Assert.Equal("True/False", GeneratedText(moDoc, loElem))
     End Sub
 
     <Fact>
@@ -152,9 +148,9 @@ Public Class ElmeLiaTests
             "<TOKEN Name=""S.REPLACE""><SCRIPT><T>a-b-c</T></SCRIPT><SCRIPT><T>-</T></SCRIPT><SCRIPT><T>+</T></SCRIPT></TOKEN>" & _
             "<TOKEN Name=""S.XMLSTRING""><SCRIPT><T>&lt;&amp;""&gt;</T></SCRIPT></TOKEN>", _
             "S", "StringManipulation"))
-        Assert.Equal("ABCbcdab007a+b+c&lt;&amp;&quot;&gt;", psGenerate(loElem))
+        Assert.Equal("ABCbcdab007a+b+c&lt;&amp;&quot;&gt;", GeneratedText(moDoc, loElem))
         loElem = poElement(poTemplate("<TOKEN Name=""S.LEFTSTR""><SCRIPT><T>abc</T></SCRIPT></TOKEN>", "S", "StringManipulation"))
-        Assert.Equal("ERROR: .LEFTSTR requires two parameters", psGenerate(loElem))
+        Assert.Equal("ERROR: .LEFTSTR requires two parameters", GeneratedText(moDoc, loElem))
     End Sub
 
     <Fact>
@@ -167,7 +163,7 @@ Public Class ElmeLiaTests
         Dim loInfo As Object = loElem.PropertyNode("D").ValueObject("")
         loInfo.SetSelectedValue("b")
         loInfo.Save()
-        Assert.Equal("b/Be/AyBeCe", psGenerate(loElem))
+        Assert.Equal("b/Be/AyBeCe", GeneratedText(moDoc, loElem))
     End Sub
 
     <Fact>
@@ -177,7 +173,7 @@ Public Class ElmeLiaTests
         Dim loInfo As Object = loElem.PropertyNode("C").ValueObject("")
         loInfo.Script.InnerXml = "<SCRIPT><T>by </T><TOKEN Name=""ME.NAME""/></SCRIPT>"
         loInfo.Save()
-        Assert.Equal("by Elem", psGenerate(loElem))
+        Assert.Equal("by Elem", GeneratedText(moDoc, loElem))
     End Sub
 
     <Fact>
@@ -186,7 +182,7 @@ Public Class ElmeLiaTests
             "<TOKEN Name=""P.CHARS""><SCRIPT><TOKEN Name=""P.CURRENTCHAR.POSITION""/><TOKEN Name=""P.CURRENTCHAR.CHAR""/><TOKEN Name=""P.CURRENTCHAR.ISLAST""/></SCRIPT></TOKEN>", _
             "P", "SimpleText", "Q", "SimpleText"))
         pSetValue(loElem, "P", "ab")
-        Assert.Equal("ab/False/True/1aFalse2bTrue", psGenerate(loElem))
+        Assert.Equal("ab/False/True/1aFalse2bTrue", GeneratedText(moDoc, loElem))
     End Sub
 
     <Fact>
@@ -205,8 +201,8 @@ Public Class ElmeLiaTests
         Dim loInfo As Object = loElem.PropertyNode("L").ValueObject("")
         loInfo.SetSelectedValue("b")
         loInfo.Save()
-        Assert.Equal("3/False/1aFalse2bFalse3cTrue/b", psGenerate(loElem))
-        Assert.Equal("ERROR: No item has been selected from the list", psGenerate(poElement(loTemplate)))
+        Assert.Equal("3/False/1aFalse2bFalse3cTrue/b", GeneratedText(moDoc, loElem))
+        Assert.Equal("ERROR: No item has been selected from the list", GeneratedText(moDoc, poElement(loTemplate)))
     End Sub
 
     <Fact>
@@ -222,7 +218,7 @@ Public Class ElmeLiaTests
         Dim loElem As Element = poElement(loTemplate)
         pSelect(loElem, "M", 0, 2)
         pSelect(loElem, "O", 2, 0)
-        Assert.Equal("2ac/TrueFalseTrue/1c2a/True", psGenerate(loElem))
+        Assert.Equal("2ac/TrueFalseTrue/1c2a/True", GeneratedText(moDoc, loElem))
     End Sub
 
     <Fact>
@@ -237,10 +233,10 @@ Public Class ElmeLiaTests
         Dim loInfo As Object = loElem.PropertyNode("D").ValueObject("")
         loInfo.SetSelectedValue("2")
         loInfo.Save()
-        Assert.Equal("21One2Two/Two", psGenerate(loElem))
+        Assert.Equal("21One2Two/Two", GeneratedText(moDoc, loElem))
         loElem = poElement(loTemplate)
         pSetValue(loElem, "S", "<r>")
-        Assert.Equal("ERROR: The source text is not a valid XML document", psGenerate(loElem))
+        Assert.Equal("ERROR: The source text is not a valid XML document", GeneratedText(moDoc, loElem))
     End Sub
 
     <Fact>
@@ -257,8 +253,8 @@ Public Class ElmeLiaTests
         Dim loInfo As Object = loElem.PropertyNode("L").ValueObject("")
         loInfo.SetSelectedValue("b")
         loInfo.Save()
-        Assert.Equal("for Be", psGenerate(loElem))
-        Assert.Equal("none", psGenerate(poElement(loTemplate)))
+        Assert.Equal("for Be", GeneratedText(moDoc, loElem))
+        Assert.Equal("none", GeneratedText(moDoc, poElement(loTemplate)))
     End Sub
 
     <Fact>
@@ -267,10 +263,10 @@ Public Class ElmeLiaTests
         loTemplate.Properties.Item("G").Configuration.XMLNode.InnerXml = "<GENSCRIPT><SCRIPT><T>[</T><TOKEN Name=""P.TEXT""/><T>]</T></SCRIPT></GENSCRIPT>"
         Dim loElem As Element = poElement(loTemplate)
         pSetValue(loElem, "P", "x")
-        Assert.Equal("[x]", psGenerate(loElem))
+        Assert.Equal("[x]", GeneratedText(moDoc, loElem))
         loTemplate = poTemplate("<TOKEN Name=""G.TEXT""/>", "G", "GenText")
         loTemplate.Properties.Item("G").Configuration.XMLNode.InnerXml = "<GENSCRIPT><SCRIPT><TOKEN Name=""G.TEXT""/></SCRIPT></GENSCRIPT>"
-        Assert.Equal("ERROR: Recursion detected when attempting to generate G.TEXT", psGenerate(poElement(loTemplate)))
+        Assert.Equal("ERROR: Recursion detected when attempting to generate G.TEXT", GeneratedText(moDoc, poElement(loTemplate)))
     End Sub
 
     <Fact>
@@ -281,8 +277,8 @@ Public Class ElmeLiaTests
         Dim loElem As Element = poElement(loBox)
         loElem.SubElements("").Add(loInner.Key).Name = "A"
         loElem.SubElements("").Add(loInner.Key).Name = "B"
-        Assert.Equal("True:A;B;", psGenerate(loElem))
-        Assert.Equal("False:", psGenerate(poElement(loBox)))
+        Assert.Equal("True:A;B;", GeneratedText(moDoc, loElem))
+        Assert.Equal("False:", GeneratedText(moDoc, poElement(loBox)))
     End Sub
 
     ' The items an output calculation may use are those that cast to the output's type

@@ -49,6 +49,12 @@ Friend Module RunFolderCopy
 
 End Module
 
+''' <summary>The MariaDB test database of .ci/run (tests/data/testdb.sql); VS_TEST_ODBC may point elsewhere.</summary>
+Friend Module TestDatabase
+    Public ReadOnly TestConnectionString As String = If(Environment.GetEnvironmentVariable("VS_TEST_ODBC"), _
+        "Driver={MariaDB Unicode};Server=127.0.0.1;Port=3306;Database=vstest;Uid=vstest;Pwd=vstest;")
+End Module
+
 ''' <summary>
 ''' The tests behind the licence run in the run folder itself, after the installer's own trial
 ''' path has written its licence there (once, as a user's install does).
