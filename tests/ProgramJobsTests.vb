@@ -40,6 +40,11 @@ Public Class ProgramJobsTests
         Expect("&Undo Editing of Element Name|name: Hello|elements: 0|elements: 1|renamed: True|popup: 2|back: True|elements: 0", "Undo")
     End Sub
 
+    <Fact>
+    Public Sub Elements_DraggedByTheMouseMove_AndARightPressOpensTheirMenu()
+        Expect("moved: True|Help on 'Hello' renaming: True|renamed: Dragged", "Mouse")
+    End Sub
+
     Private Sub Expect(ByVal vsExpected As String, ByVal vsJob As String)
         Dim lsSeen As String = ProgramSession.Run(vsJob)
         Assert.True(lsSeen = vsExpected, "seen: " & lsSeen)
@@ -539,6 +544,30 @@ Public Class ProgramSession
             End Sub)
         Do_(Sub() Answer("OK"))
         Do_(Sub() See("elements: " & Area.Count))
+    End Sub
+
+    Private Function Display(ByVal voElement As Element) As Control
+        Return CType(G(CType(G(W("frmElements"), "mcolControls"), Collection).Item(voElement.Key), "DisplayControl"), Control)
+    End Function
+
+    ''' <summary>M5 by the mouse (real pointer input): dragging an element moves it; a right press
+    ''' on it opens its menu, whose Rename renames that element.</summary>
+    Public Sub pMouse()
+        Do_(Sub()
+                Dim lnY As Integer = Drop(Hello, 60).VerticalPosition
+                Dim loAt As Point = Display(Area.Item(1)).PointToScreen(New Point(6, 6))
+                XInput.Send(Sub() XInput.Press(1, loAt, New Point(loAt.X + 10, loAt.Y + 10), New Point(loAt.X + 20, loAt.Y + 120)))
+                See("moved: " & (Area.Item(1).VerticalPosition > lnY))
+                loAt = Display(Area.Item(1)).PointToScreen(New Point(6, 6))
+                XInput.Send(Sub()
+                               XInput.Press(3, loAt)
+                               XInput.Press(1, New Point(loAt.X + 40, loAt.Y + 63))
+                           End Sub)
+                See(CType(G(W("frmElements"), "mnuElemHelp"), MenuItem).Text & " renaming: " & CType(G(W("frmElements"), "pnlRename"), Control).Visible)
+                CType(G(W("frmElements"), "txtRename"), TextBox).Text = "Dragged"
+                C(W("frmElements"), "pHideRenamePanel")
+                See("renamed: " & Area.Item(1).Name)
+            End Sub)
     End Sub
 
     ''' <summary>M6: Project > Property Settings adds a project property (frmEditRootProperties),

@@ -114,3 +114,35 @@ Friend Module Generation
     End Function
 
 End Module
+
+''' <summary>
+''' Real pointer input on the test display (the X test extension), sent from a thread of its own
+''' while the window's thread handles it: a drag and a shown menu each run a loop of their own.
+''' </summary>
+Friend Module XInput
+    Private Declare Function XOpenDisplay Lib "libX11.so.6" (ByVal voName As IntPtr) As IntPtr
+    Private Declare Function XFlush Lib "libX11.so.6" (ByVal voDisplay As IntPtr) As Integer
+    Private Declare Function XTestFakeMotionEvent Lib "libXtst.so.6" (ByVal voDisplay As IntPtr, ByVal vnScreen As Integer, ByVal vnX As Integer, ByVal vnY As Integer, ByVal vnDelay As ULong) As Integer
+    Private Declare Function XTestFakeButtonEvent Lib "libXtst.so.6" (ByVal voDisplay As IntPtr, ByVal vnButton As Integer, ByVal vnPress As Integer, ByVal vnDelay As ULong) As Integer
+
+    ''' <summary>Runs the input on its own thread and lets this thread handle it until it is done.</summary>
+    Public Sub Send(ByVal voInput As Threading.ThreadStart)
+        Dim loThread As New Threading.Thread(voInput)
+        loThread.Start()
+        Do While loThread.IsAlive
+            Application.DoEvents()
+            Threading.Thread.Sleep(20)
+        Loop
+    End Sub
+
+    ''' <summary>Presses the button (1 left, 3 right) at the first point, moves through the others and lets go.</summary>
+    Public Sub Press(ByVal vnButton As Integer, ByVal ParamArray voPath() As Point)
+        Dim loDisplay As IntPtr = XOpenDisplay(IntPtr.Zero)
+        For lnAt As Integer = 0 To voPath.Length
+            If lnAt < voPath.Length Then XTestFakeMotionEvent(loDisplay, -1, voPath(lnAt).X, voPath(lnAt).Y, 0)
+            If lnAt = 0 Or lnAt = voPath.Length Then XTestFakeButtonEvent(loDisplay, vnButton, If(lnAt = 0, 1, 0), 0)
+            XFlush(loDisplay)
+            Threading.Thread.Sleep(400)
+        Next
+    End Sub
+End Module

@@ -425,9 +425,6 @@ Friend Class frmElements
         Try
             If moSelection.Count Then
 
-                '- Merge the context menu stated in this file to the selection menu
-                loInMenu.MergeMenu(cmnuElemRightClick)
-
                 '- add any of the old menu item for showing all elements
 
                 If moSelection.IsSingleSelect Then
@@ -443,6 +440,7 @@ Friend Class frmElements
                             If loCol.Count > 0 Then
                                 With loInMenu.MenuItems
                                     loParentMenu = .Add("-")
+                                    loParentMenu.MergeOrder = 200
                                     mcolCurSubItems = New Collection
                                     For Each loItem In loCol
                                         loNewMenu = New MenuItem("Edit " & loItem.Description, New EventHandler(AddressOf cmnuEditSubElements_Click))
@@ -482,6 +480,9 @@ Friend Class frmElements
                     mnuElemRename.Enabled = False
                     mnuElemHelpBar.Visible = False
                 End If
+                '- Merge the context menu stated in this file to the selection menu. Under Mono the merged
+                '- items are copies, so they are made once the items above are set.
+                loInMenu.MergeMenu(cmnuElemRightClick)
                 loInMenu.Show(CType(mcolControls.Item(e.ElementKey), clsElement).DisplayControl(), e.Point)
 
             End If

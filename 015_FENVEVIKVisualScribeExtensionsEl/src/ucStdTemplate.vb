@@ -220,6 +220,15 @@ Public Class ucStdTemplate
         ' A click selects the step by its key.
         RaiseEvent evSelectElement(Me, New Engine.ElementEventArgs(msKey))
     End Sub
+    Protected Overrides Sub OnMouseDown(ByVal e As System.Windows.Forms.MouseEventArgs)
+        MyBase.OnMouseDown(e)
+        ' A press selects the step, so a drag or the menu acts on it. The left button arms the drag
+        ' test at the press point; the right button asks for the menu there.
+        RaiseEvent evSelectElement(Me, New Engine.ElementEventArgs(msKey))
+        moMouseDown = New Point(e.X, e.Y)
+        mbTestDrag = (e.Button = MouseButtons.Left)
+        If e.Button = MouseButtons.Right Then RaiseEvent evRightClick(Me, New Utility.ElementPositionEventArgs(msKey, moMouseDown))
+    End Sub
     Protected Overrides Sub OnMouseUp(ByVal e As System.Windows.Forms.MouseEventArgs)
         MyBase.OnMouseUp(e)
         ' Clearing the flag stops moves after release from counting as a drag.
