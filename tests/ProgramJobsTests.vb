@@ -45,6 +45,11 @@ Public Class ProgramJobsTests
         Expect("moved: True|Help on 'Hello' renaming: True|renamed: Dragged", "Mouse")
     End Sub
 
+    <Fact>
+    Public Sub MergedMenu_EditUndoFollowsTheSteps_AndViewZoomZooms()
+        Expect("&Undo Adding new Elements in (Untitled) True|elements: 0|(Can't Undo) False|zoom: ezZoom150 ticked: 150 %", "MergedMenu")
+    End Sub
+
     Private Sub Expect(ByVal vsExpected As String, ByVal vsJob As String)
         Dim lsSeen As String = ProgramSession.Run(vsJob)
         Assert.True(lsSeen = vsExpected, "seen: " & lsSeen)
@@ -567,6 +572,26 @@ Public Class ProgramSession
                 CType(G(W("frmElements"), "txtRename"), TextBox).Text = "Dragged"
                 C(W("frmElements"), "pHideRenamePanel")
                 See("renamed: " & Area.Item(1).Name)
+            End Sub)
+    End Sub
+
+    ''' <summary>M5/M8 through the menu shown beside a work area (the main menu merged with the
+    ''' work area's): Edit > Undo offers and takes back an add; View > Zoom zooms and ticks.</summary>
+    Public Sub pMergedMenu()
+        Do_(Sub()
+                Dim loShown As Menu = CType(G(W("frmElements"), "MergedMenu"), Menu)
+                Dim loEdit As MenuItem = loShown.MenuItems.Cast(Of MenuItem).First(Function(m) m.Text = "&Edit")
+                Choose(Drop(Hello, 60))
+                C(loEdit, "OnPopup", EventArgs.Empty)
+                See(loEdit.MenuItems(0).Text & " " & loEdit.MenuItems(0).Enabled)
+                loEdit.MenuItems(0).PerformClick()
+                See("elements: " & Area.Count)
+                C(loEdit, "OnPopup", EventArgs.Empty)
+                See(loEdit.MenuItems(0).Text & " " & loEdit.MenuItems(0).Enabled)
+                Dim loZoom As MenuItem = loShown.MenuItems.Cast(Of MenuItem).First(Function(m) m.Text = "&View").MenuItems(0)
+                loZoom.MenuItems(3).PerformClick()
+                C(loZoom, "OnPopup", EventArgs.Empty)
+                See("zoom: " & G(W("frmElements"), "mnZoom").ToString & " ticked: " & String.Join(",", loZoom.MenuItems.Cast(Of MenuItem).Where(Function(m) m.Checked).Select(Function(m) m.Text)))
             End Sub)
     End Sub
 

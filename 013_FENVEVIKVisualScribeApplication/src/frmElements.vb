@@ -1191,10 +1191,20 @@ Friend Class frmElements
         End If
     End Sub
 
+    Private Sub MenuItem8_Popup(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuItem8.Popup
+        ' Under Mono the Zoom menu shown is a merged copy: it takes the ticks that pRedraw sets here.
+        For Each loItem As MenuItem In CType(sender, MenuItem).MenuItems
+            loItem.Checked = MenuItem8.MenuItems(loItem.Index).Checked
+        Next
+    End Sub
+
     Private Sub mnuViewZoom_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles _
         mnuViewZoom150.Click, mnuViewZoom50.Click, mnuViewZoom75.Click, mnuViewZoom100.Click
         Dim lnNewZoom As enumElementZoom
         Try
+            ' Under Mono a click on the merged menu comes from a copy; the item at its place here
+            ' stands for it.
+            sender = MenuItem8.MenuItems(CType(sender, MenuItem).Index)
             Dim lbCaseFound As Boolean = True
             Select Case lbCaseFound
                 Case sender Is mnuViewZoom150

@@ -682,6 +682,13 @@ Partial Friend Class frmMain
         End Try
     End Sub
 
+    Private Sub mnuEdit_Popup(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuEdit.Popup
+        ' Under Mono the Edit menu shown beside a work area is a merged copy, so its Undo item is the
+        ' one that takes the state.
+        momnuUndoNew = CType(sender, MenuItem).MenuItems(mnuEditUndo.Index)
+        If Not moUndo Is Nothing Then moUndo_ValidCountChanged(moUndo, EventArgs.Empty)
+    End Sub
+
     Private Sub moUndo_ValidCountChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles moUndo.ValidCountChanged
         Try
             ' DefaultUndo is read only when ValidCount is above zero.
