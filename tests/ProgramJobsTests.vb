@@ -50,6 +50,11 @@ Public Class ProgramJobsTests
         Expect("&Undo Adding new Elements in (Untitled) True|elements: 0|(Can't Undo) False|zoom: ezZoom150 ticked: 150 %", "MergedMenu")
     End Sub
 
+    <Fact>
+    Public Sub Windows_ClosingTheResultBringsThePanesBack_AndTheWindowBarSwitchesWindows()
+        Expect("panes: False|bar: frmElements|bar: frmDefaultOutputViewer|panes: True", "Windows")
+    End Sub
+
     Private Sub Expect(ByVal vsExpected As String, ByVal vsJob As String)
         Dim lsSeen As String = ProgramSession.Run(vsJob)
         Assert.True(lsSeen = vsExpected, "seen: " & lsSeen)
@@ -593,6 +598,25 @@ Public Class ProgramSession
                 C(loZoom, "OnPopup", EventArgs.Empty)
                 See("zoom: " & G(W("frmElements"), "mnZoom").ToString & " ticked: " & String.Join(",", loZoom.MenuItems.Cast(Of MenuItem).Where(Function(m) m.Checked).Select(Function(m) m.Text)))
             End Sub)
+    End Sub
+
+    ''' <summary>M7 with several windows: Generate opens the result beside the work area, which hides
+    ''' the right-hand panes; the window bar's buttons bring each window forward; closing the result
+    ''' brings the panes back.</summary>
+    Public Sub pWindows()
+        Do_(Sub()
+                Choose(Drop(Hello, 60))
+                Click(moMain, "mnuGenerateGenerate")
+            End Sub)
+        Do_(Sub()
+                See("panes: " & CType(G(moMain, "pnlRight"), Control).Visible)
+                For Each loWindow As Form In {W("frmElements"), W("frmDefaultOutputViewer")}
+                    CType(G(moMain, "ucWindowList.sp3D"), Control).Controls.OfType(Of CheckBox).First(Function(b) b.Text.Trim = loWindow.Text).Checked = True
+                    See("bar: " & moMain.ActiveMdiChild.GetType.Name)
+                Next
+                W("frmDefaultOutputViewer").Close()
+            End Sub)
+        Do_(Sub() See("panes: " & CType(G(moMain, "pnlRight"), Control).Visible))
     End Sub
 
     ''' <summary>M6: Project > Property Settings adds a project property (frmEditRootProperties),

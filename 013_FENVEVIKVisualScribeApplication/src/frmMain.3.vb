@@ -70,6 +70,10 @@ Partial Friend Class frmMain
             pPopulateConfigSendToMenuItems(colProcessResult)
 
             ucWindowList.Init(Me)
+            ' Under Mono closing a child window makes the next one active without MdiChildActivate.
+            For Each loClient As Control In Me.Controls
+                If TypeOf loClient Is MdiClient Then AddHandler loClient.ControlRemoved, AddressOf MdiClient_ControlRemoved
+            Next
 
             pDoTrialSplash()
             pAutoLoadDoc()

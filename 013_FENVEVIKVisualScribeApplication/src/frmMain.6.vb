@@ -272,6 +272,10 @@ Partial Friend Class frmMain
         End Try
     End Sub
 
+    Private Sub MdiClient_ControlRemoved(ByVal sender As Object, ByVal e As ControlEventArgs)
+        If Not Me.ActiveMdiChild Is e.Control Then frmMain_MdiChildActivate(Me, EventArgs.Empty)
+    End Sub
+
     Private Sub moUndo_SnapShotRolledBack(ByVal sender As Object, ByVal e As FENVEVIK.VisualScribe.Engine.UndoEventArgs) Handles moUndo.SnapShotRolledBack
         Try
             Select Case e.SnapShot.Info.Type

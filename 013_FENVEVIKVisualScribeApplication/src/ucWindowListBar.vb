@@ -228,10 +228,10 @@ Friend Class ucWindowListBar
             Dim loChildItem As ChildItem
             For Each loChildItem In mcolControls
                 If loChildItem.ChildButton Is loButton Then
-                    ' Focus is called only when the form is not already active. This avoids a
-                    ' second activation and another sync.
+                    ' Activate is called only when the form is not already active. This avoids a
+                    ' second activation and another sync. (Under Mono Focus does not activate a child.)
                     If Not moMDIParent.ActiveMdiChild Is loChildItem.ChildForm Then
-                        loChildItem.ChildForm.Focus()
+                        loChildItem.ChildForm.Activate()
                     End If
                 Else
                     ' Unchecking the other buttons makes at most one button checked. Each one
