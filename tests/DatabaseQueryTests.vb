@@ -137,6 +137,30 @@ Public Class DatabaseQueryTests
         End Try
     End Sub
 
+    ' The query dialog with no preview item (its SQL source left empty): OK keeps a sort changed in
+    ' the grid, as the generated SQL shows.
+    <Fact>
+    Public Sub QueryDialog_OKKeepsTheGrid_WithoutAPreviewItem()
+        Dim loDesign As Object = moTemplate.Properties.Item("QB").DesignTimeSettings
+        loDesign.AllowSort = True
+        loDesign.References.Item("QUERYSOURCE").ReferenceKey = ""
+        loDesign.References.Save()
+        loDesign.Save()
+        pConnect(psK("SQL.TEXT"))
+        Dim loInfo As ParserValueObject = poValue("QB", QUERY)
+        Dim loForm As Form = CType(Activator.CreateInstance(loInfo.GetType.Assembly.GetType("FENVEVIK.VisualScribe.Extensions.Database.frmQueryBuilder")), Form)
+        loForm.GetType.GetMethod("SetParams").Invoke(loForm, New Object() {moTemplate.Properties.Item("QB"), moElem, loInfo, Nothing})
+        Dim loTimer As New Timer
+        AddHandler loTimer.Tick, Sub()
+                                     loTimer.Stop()
+                                     CType(poFormMember(loForm, "moWhereTable"), DataTable).Rows(0)(3) = "desc"
+                                     CType(poFormMember(loForm, "cmdOK"), Button).PerformClick()
+                                 End Sub
+        loTimer.Start()
+        Assert.True(CBool(loForm.GetType.GetMethod("QueryBuilder").Invoke(loForm, Nothing)))
+        Assert.EndsWith("ORDER BY vstest.customer.name desc", psGenerate())
+    End Sub
+
     Private Shared Function poFormMember(ByVal voForm As Form, ByVal vsName As String) As Object
         Return voForm.GetType.GetProperty(vsName, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(voForm)
     End Function

@@ -218,6 +218,8 @@ Friend Class frmQueryBuilder
 
 
     Private Sub pUpdateData()
+        ' Brings the grid's fields, criteria and sort into the query's where data.
+        dgWhere.UpdateSourceTable()
     End Sub
 
     Private Sub pPopulateGrid()
