@@ -100,6 +100,29 @@ Public Class DatabaseDDLTests
         End Try
     End Function
 
+    ' A name typed on the structure editor's new-row line (Edit Table) starts a new field: the last
+    ' field keeps its name.
+    <Fact>
+    Public Sub StructureEditor_NameOnTheNewRowLine_LeavesTheLastFieldAlone()
+        Dim loTable As New DataTable("customer")
+        loTable.Columns.Add("id", GetType(Integer))
+        loTable.Columns.Add("email", GetType(String))
+        Dim loDesign As Object = Activator.CreateInstance(Reflection.Assembly.LoadFrom(IO.Path.Combine(RunFolder, "Visual Scribe Components", _
+            "FENVEVIK.VisualScribe.Extensions.Database.dll")).GetType("FENVEVIK.VisualScribe.Extensions.Database.ucTableDesign"))
+        Using loForm As New Form
+            loForm.Controls.Add(loDesign)
+            loDesign.Init(Nothing, loTable)
+            loForm.Show()
+            Dim loGrid As DataGridView = loDesign.GetType.GetProperty("dgTable", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(loDesign)
+            Dim lnName As Integer = loGrid.Columns.Cast(Of DataGridViewColumn).First(Function(c) c.DataPropertyName = "ColumnName").Index
+            loGrid.CurrentCell = loGrid(lnName, loGrid.NewRowIndex)
+            loGrid.BeginEdit(True)
+            loGrid.EditingControl.Text = "phone"
+            loGrid.CurrentCell = loGrid(lnName + 1, loGrid.NewRowIndex)
+            Assert.Equal("id,email", String.Join(",", CType(CObj(loGrid).Table, DataTable).Rows.Cast(Of DataRow).Select(Function(r) r("ColumnName"))))
+        End Using
+    End Sub
+
     <Fact>
     Public Sub DesignTimeTable_GeneratesTheTableSetInTheTemplate()
         Dim loElem As Element = poElement("<TOKEN Name=""T.NAME""/><T>(</T><TOKEN Name=""T.FIELDS""><SCRIPT><TOKEN Name=""T.FIELD.FIELDDEF""/><T>; </T></SCRIPT></TOKEN><T>)</T>", "T", "DBTableDT")

@@ -13,6 +13,7 @@ Friend Class BoundDataGridView
 
     Private Shared ReadOnly mbMono As Boolean = Type.GetType("Mono.Runtime") IsNot Nothing
     Private moPending As DataRow
+    Private mbEnteringNewRow As Boolean
 
     Protected Overrides Sub OnUserAddedRow(ByVal e As DataGridViewRowEventArgs)
         If Not mbMono Then MyBase.OnUserAddedRow(e)
@@ -52,6 +53,9 @@ Friend Class BoundDataGridView
     End Sub
 
     Protected Overrides Function SetCurrentCellAddressCore(ByVal columnIndex As Integer, ByVal rowIndex As Integer, ByVal setAnchorCellAddress As Boolean, ByVal validateCurrentCell As Boolean, ByVal throughMouseClick As Boolean) As Boolean
+        ' Under Mono entering the new-row line sets the binding position, which the list clamps to
+        ' its last row; the move back there that follows is refused.
+        If mbEnteringNewRow Then Return False
         If moPending IsNot Nothing AndAlso rowIndex <> NewRowIndex Then
             Dim oRow As DataRow = moPending
             moPending = Nothing
@@ -62,6 +66,11 @@ Friend Class BoundDataGridView
                 InvalidateRow(NewRowIndex)
             End Try
         End If
-        Return MyBase.SetCurrentCellAddressCore(columnIndex, rowIndex, setAnchorCellAddress, validateCurrentCell, throughMouseClick)
+        mbEnteringNewRow = mbMono AndAlso rowIndex = NewRowIndex
+        Try
+            Return MyBase.SetCurrentCellAddressCore(columnIndex, rowIndex, setAnchorCellAddress, validateCurrentCell, throughMouseClick)
+        Finally
+            mbEnteringNewRow = False
+        End Try
     End Function
 End Class
