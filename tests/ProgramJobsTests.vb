@@ -55,6 +55,11 @@ Public Class ProgramJobsTests
         Expect("panes: False|bar: frmElements|bar: frmDefaultOutputViewer|panes: True", "Windows")
     End Sub
 
+    <Fact>
+    Public Sub TemplateEditor_OffersAPropertyAddedOrRenamedInIt()
+        Expect("offered: True|offered: True", "EditorProperties")
+    End Sub
+
     Private Sub Expect(ByVal vsExpected As String, ByVal vsJob As String)
         Dim lsSeen As String = ProgramSession.Run(vsJob)
         Assert.True(lsSeen = vsExpected, "seen: " & lsSeen)
@@ -617,6 +622,25 @@ Public Class ProgramSession
                 W("frmDefaultOutputViewer").Close()
             End Sub)
         Do_(Sub() See("panes: " & CType(G(moMain, "pnlRight"), Control).Visible))
+    End Sub
+
+    ''' <summary>M4 with M2: a property added in the template editor, then renamed there, is
+    ''' offered by its script editor's Ctrl+Space list in the same session.</summary>
+    Public Sub pEditorProperties()
+        Do_(Sub()
+                Pick("Libraries/Sample Library/Templates/Hello")
+                C(G(moMain, "ucLibList"), "mnuTmpEdit_Click", Nothing, EventArgs.Empty)
+                Dim loEditor As Form = W("frmEditTemplate")
+                Dim loNew As New Button
+                loNew.Text = "New"
+                loNew.Tag = "Property"
+                C(loEditor, "cmdDefinition_Click", loNew, EventArgs.Empty)
+                Dim loScript As Object = CType(G(loEditor, "mcolEditors"), Collection).Item(1)
+                See("offered: " & (loScript.DropDowns.Item("PROPERTY1") IsNot Nothing))
+                CType(G(loEditor, "ucProperties.txtPropertyName"), TextBox).Text = "Colour"
+                C(G(loEditor, "ucProperties"), "txtPropertyName_Validating", Nothing, New System.ComponentModel.CancelEventArgs)
+                See("offered: " & (loScript.DropDowns.Item("Colour") IsNot Nothing))
+            End Sub)
     End Sub
 
     ''' <summary>M6: Project > Property Settings adds a project property (frmEditRootProperties),

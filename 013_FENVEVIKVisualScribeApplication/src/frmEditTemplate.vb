@@ -112,6 +112,15 @@ Friend Class frmEditTemplate
     Private Sub pValidate(ByVal vsAction As String)
         moSnapShot.Validate(vsAction, False)
         moSnapShot = moUndo.GetSnapShot(moTemplate)
+        pRefreshIntellisense()
+    End Sub
+
+    ''' <summary>The script editors offer the template's properties as they are now.</summary>
+    Private Sub pRefreshIntellisense()
+        For Each loEditor As IxreVio.ScriptEditor.ScriptEditControl In mcolEditors
+            loEditor.BuiltIns = Intellisense.colBuiltIns(moTemplate)
+            loEditor.DropDowns = Intellisense.IntellisenseMenu(moTemplate)
+        Next
     End Sub
 
     Private Sub pAddTab(ByVal vsText As String, ByVal voContent As Control)
@@ -304,6 +313,7 @@ Friend Class frmEditTemplate
                     Dim loReq As New frmAddReqProperty
                     loReq.ShowForm(Me, moTemplate, moUndo, mimlIcons)
                     moSnapShot = moUndo.GetSnapShot(moTemplate)
+                    pRefreshIntellisense()
                     Exit Sub
             End Select
             pValidate(loButton.Text & " " & lsKind & " '" & lsName & "' of Template '" & moTemplate.Name & "'")
