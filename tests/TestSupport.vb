@@ -122,6 +122,7 @@ End Module
 Friend Module XInput
     Private Declare Function XOpenDisplay Lib "libX11.so.6" (ByVal voName As IntPtr) As IntPtr
     Private Declare Function XFlush Lib "libX11.so.6" (ByVal voDisplay As IntPtr) As Integer
+    Private Declare Function XCloseDisplay Lib "libX11.so.6" (ByVal voDisplay As IntPtr) As Integer
     Private Declare Function XTestFakeMotionEvent Lib "libXtst.so.6" (ByVal voDisplay As IntPtr, ByVal vnScreen As Integer, ByVal vnX As Integer, ByVal vnY As Integer, ByVal vnDelay As ULong) As Integer
     Private Declare Function XTestFakeButtonEvent Lib "libXtst.so.6" (ByVal voDisplay As IntPtr, ByVal vnButton As Integer, ByVal vnPress As Integer, ByVal vnDelay As ULong) As Integer
 
@@ -144,5 +145,6 @@ Friend Module XInput
             XFlush(loDisplay)
             Threading.Thread.Sleep(400)
         Next
+        XCloseDisplay(loDisplay)
     End Sub
 End Module
