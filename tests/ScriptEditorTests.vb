@@ -118,6 +118,28 @@ Public Class ScriptEditorTests
     End Sub
 
     <Fact>
+    Public Sub ClickPastTheEndOfALineEndingInAToken_PutsTheCaretOnThatLine()
+        ' As the template editor does: the script is set before its editor is shown.
+        Dim oForm As New Form With {.StartPosition = FormStartPosition.Manual, .Location = New Point(0, 0)}
+        Dim oEdit As New ScriptEditControl With {.Dock = DockStyle.Fill}
+        oForm.Controls.Add(oEdit)
+        Dim oDoc As New Xml.XmlDocument
+        oDoc.LoadXml("<SCRIPT><T>Flag: </T><TOKEN Name=""Shiny"" /><CR /></SCRIPT>")
+        oEdit.oText = oDoc.DocumentElement
+        oForm.Show()
+        Application.DoEvents()
+        Dim oBox As RichTextBox = oEdit.InternalControl
+        Dim oPast As Point = oBox.PointToScreen(oBox.GetPositionFromCharIndex(12) + New Size(150, 4))
+
+        XInput.Send(Sub() XInput.Press(1, oPast))
+        oBox.SelectedText = "Y"
+        Dim sScript As String = oEdit.oText.OuterXml
+        oForm.Close()
+
+        Assert.Equal("<SCRIPT><T>Flag: </T><TOKEN Name=""Shiny"" /><T>Y</T><CR /></SCRIPT>", sScript)
+    End Sub
+
+    <Fact>
     Public Sub FullStopListsSubItemsAndMousePickCompletesToken()
         Dim oMe As New DropDownItems
         oMe.Add(New DropDownItem("NAME"))

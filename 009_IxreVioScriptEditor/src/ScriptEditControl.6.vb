@@ -799,6 +799,17 @@ Partial Public Class ScriptEditControl
 
         Try
 
+            ' Under Mono, a click past the end of a line that ends in a token can leave the caret after
+            ' the line break, below the click, in a formatting run that typing then fails on. The caret
+            ' is set again through SelectionStart, back at the end of the clicked line.
+            If rtfScript.SelectionLength = 0 Then
+                If rtfScript.SelectionStart > 0 AndAlso e.Y < rtfScript.GetPositionFromCharIndex(rtfScript.SelectionStart).Y Then
+                    rtfScript.SelectionStart -= 1
+                Else
+                    rtfScript.SelectionStart = rtfScript.SelectionStart
+                End If
+            End If
+
             If IsReadOnly = False Then
                 RaiseEvent MouseClicked()
 
