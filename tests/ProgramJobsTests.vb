@@ -60,6 +60,11 @@ Public Class ProgramJobsTests
         Expect("offered: True|offered: True", "EditorProperties")
     End Sub
 
+    <Fact>
+    Public Sub Properties_ALabelPropertyShowsItsCaptionInTheDialog()
+        Expect("caption drawn: True", "LabelCaption")
+    End Sub
+
     Private Sub Expect(ByVal vsExpected As String, ByVal vsJob As String)
         Dim lsSeen As String = ProgramSession.Run(vsJob)
         Assert.True(lsSeen = vsExpected, "seen: " & lsSeen)
@@ -640,6 +645,23 @@ Public Class ProgramSession
                 CType(G(loEditor, "ucProperties.txtPropertyName"), TextBox).Text = "Colour"
                 C(G(loEditor, "ucProperties"), "txtPropertyName_Validating", Nothing, New System.ComponentModel.CancelEventArgs)
                 See("offered: " & (loScript.DropDowns.Item("Colour") IsNot Nothing))
+            End Sub)
+    End Sub
+
+    ''' <summary>M5/M6: an element's Properties dialog (frmEditProperty) sizes the Showcase
+    ''' template's Label property Note so that its caption is drawn.</summary>
+    Public Sub pLabelCaption()
+        Do_(Sub()
+                Choose(Drop(Lib_("Sample").Templates.Item("4eb19403-cf51-49da-b710-41dfbab3d402"), 60))
+                C(W("frmElements"), "pEditProperties")
+            End Sub)
+        Do_(Sub()
+                Dim loNote As Control = CType(G(W("frmEditProperty"), "pnlPropertiesControls"), Control).Controls.Cast(Of Control).First(Function(c) c.GetType.Name = "ucLabel")
+                Dim loCaption As Control = CType(G(loNote, "lblCaption"), Control)
+                Dim loDrawn As New Bitmap(loCaption.Width, loCaption.Height)
+                loCaption.DrawToBitmap(loDrawn, New Rectangle(Point.Empty, loDrawn.Size))
+                See("caption drawn: " & Enumerable.Range(0, loDrawn.Width * loDrawn.Height).Any(Function(i) loDrawn.GetPixel(i Mod loDrawn.Width, i \ loDrawn.Width).GetBrightness < 0.3))
+                Answer("Cancel")
             End Sub)
     End Sub
 

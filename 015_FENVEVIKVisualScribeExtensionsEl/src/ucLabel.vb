@@ -45,9 +45,10 @@ Public Class ucLabel
 
     Public Function PreferredHeight() As Integer Implements IUserProperty.PreferredHeight
         ' Ceiling division gives the wrapped line count: width 500, control 200 gives
-        ' (499\200+1)=3 lines, times Font.Height 13, plus 4 = 43. A zero control width throws
-        ' DivideByZeroException.
-        Return ((lblWidth.Width - 1) \ Me.Width + 1) * lblWidth.Font.Height + 4
+        ' (499\200+1)=3 lines, times Font.Height 13 plus 1, plus 4 = 46. Under Mono a line of
+        ' text needs a pixel more than Font.Height, or the caption leaves out its last line (all
+        ' of a one-line caption). A zero control width throws DivideByZeroException.
+        Return ((lblWidth.Width - 1) \ Me.Width + 1) * (lblWidth.Font.Height + 1) + 4
     End Function
 
     Public Function PreferredWidth() As Integer Implements IUserProperty.PreferredWidth
