@@ -52,6 +52,7 @@ Public Class LoopProcessor
         End Get
     End Property
     Public Sub Start()
+        Call StopIt()
         mlCount = 0
         moCurrentItem = Nothing
         mdStartTime = Now
@@ -64,6 +65,10 @@ Public Class LoopProcessor
     ''' Position keeps its count after StopIt; only Start resets it to zero.
     ''' </summary>
     Public Sub StopIt()
+        If moTimer IsNot Nothing Then
+            moTimer.Enabled = False
+            moTimer.Dispose()
+        End If
         moTimer = Nothing
         moCurrentItem = Nothing
     End Sub
