@@ -15,7 +15,9 @@ Public Class ucFrame
     ''' calling the base background painting.
     ''' </summary>
     Protected Overrides Sub OnPaintBackground(ByVal pevent As System.Windows.Forms.PaintEventArgs)
-        pevent.Graphics.FillRectangle(New System.Drawing.SolidBrush(Me.BackColor), Me.DisplayRectangle)
+        Using backBrush As New System.Drawing.SolidBrush(Me.BackColor)
+            pevent.Graphics.FillRectangle(backBrush, Me.DisplayRectangle)
+        End Using
         ControlPaint.DrawBorder(pevent.Graphics, Me.DisplayRectangle, Me.BackColor, ButtonBorderStyle.Outset)
     End Sub
 
