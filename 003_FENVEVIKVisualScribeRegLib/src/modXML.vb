@@ -18,12 +18,18 @@ Module modXML
         Dim loReturn As Xml.XmlNode
         ' Builds an XPath such as LIB[@Key="abc"], which picks the first child whose attribute
         ' equals the value.
-        loReturn = voFromNode.SelectSingleNode(vsNodeName & "[@" & vsAttribKey & "=""" & vsAttribValue.Replace("""", "&quot;") & """]")
+        loReturn = voFromNode.SelectSingleNode(vsNodeName & "[@" & vsAttribKey & "=" & XPathLiteral(vsAttribValue) & "]")
         If loReturn Is Nothing Then
             loReturn = AddNode(voFromNode, vsNodeName)
             modXML.SetAttribute(loReturn, vsAttribKey, vsAttribValue)
         End If
         Return loReturn
+    End Function
+
+    Private Function XPathLiteral(ByVal vsValue As String) As String
+        If Not vsValue.Contains("""") Then Return """" & vsValue & """"
+        If Not vsValue.Contains("'") Then Return "'" & vsValue & "'"
+        Return "concat(""" & vsValue.Replace("""", """, '""', """) & """)"
     End Function
 
     ''' <summary>
