@@ -37,6 +37,7 @@ Public Class frmMain
             End If
             If moCommand.File <> "" Then
                 pAddFile(moCommand.File)
+                pPopulateExts()
             End If
 
             ' Only auto mode saves here. Interactively, changes stay unsaved until Save is
@@ -49,6 +50,7 @@ Public Class frmMain
             MsgBox(ex.Message)
         Finally
             ' In auto mode the form closes whether the steps above succeeded or failed.
+            If moCommand Is Nothing Then pGetCommandLineArgs()
             If moCommand.AutoMode Then
                 Me.Close()
             End If
