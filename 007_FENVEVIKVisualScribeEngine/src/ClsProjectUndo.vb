@@ -291,9 +291,10 @@ Public Class ProjectUndo
     ''' <param name="voSnapShot">The Snapshot to be removed.</param>
     <Description("Removes the specified Snapshot from the collection.")> _
     Public Sub Remove(<Description("The Snapshot to be removed.")> ByVal voSnapShot As ProjectSnapShot)
+        Dim bOwned As Boolean = voSnapShot.ProjectUndo Is Me
         pRemove(voSnapShot, False)
-        ' The valid count only moves for validated snapshots.
-        If voSnapShot.Validated Then pValidCountDec()
+        ' The valid count only moves for validated snapshots owned by this list.
+        If bOwned And voSnapShot.Validated Then pValidCountDec()
     End Sub
 
     Private Sub pRemove(ByVal voSnapShot As ProjectSnapShot, ByVal vbForce As Boolean)
