@@ -606,6 +606,8 @@ End Class
 
 		End If
 
+		voElement.fVertPosNoCheck = vnNewPos
+
 	End Sub
 
 	''' <summary>
