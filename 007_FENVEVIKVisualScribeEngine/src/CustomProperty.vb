@@ -38,7 +38,7 @@ Public Class CustomProperty
         msKey = vsKey
 
         If moParent.XMLNodeExists Then
-            Dim loNode As System.Xml.XmlNode = moParent.XMLNode.SelectSingleNode(vsName & "[@Key='" & vsKey & "']")
+            Dim loNode As System.Xml.XmlNode = moParent.XMLNode.SelectSingleNode(vsName & "[@Key=" & psXPathLiteral(vsKey) & "]")
             If loNode IsNot Nothing Then
                 moNode = loNode
             End If
@@ -83,13 +83,13 @@ Public Class CustomProperty
 
         Dim loItem As CustomProperty
 
-        loItem = CType(poGetValidCachedSubItem(vsSubItemKey), CustomProperty)
+        loItem = CType(poGetValidCachedSubItem(psCacheKey(vsSubItemKey)), CustomProperty)
 
         If loItem Is Nothing Then
             loItem = New CustomProperty(Me, vsSubItemKey)
             ' If Add raises, the error is ignored and the new item is still returned, just not
             ' cached.
-            mcolSub.Add(loItem, vsSubItemKey)
+            mcolSub.Add(loItem, psCacheKey(vsSubItemKey))
         End If
 
         Return loItem
@@ -105,16 +105,32 @@ Public Class CustomProperty
 
         Dim loItem As CustomProperty
 
-        ' Keyed items are cached as "Name/Value", so SubItem("A", "B") and SubItem("A/B")
-        ' share one cache entry. Collection keys also ignore case.
-        loItem = CType(poGetValidCachedSubItem(vsSubItemKey & "/" & vsUniqueValue), CustomProperty)
+        ' Keyed and plain items use distinct cache keys that keep case apart.
+        loItem = CType(poGetValidCachedSubItem(psCacheKey(vsSubItemKey, vsUniqueValue)), CustomProperty)
 
         If loItem Is Nothing Then
             loItem = New CustomProperty(Me, vsSubItemKey, vsUniqueValue)
-            mcolSub.Add(loItem, vsSubItemKey & "/" & vsUniqueValue)
+            mcolSub.Add(loItem, psCacheKey(vsSubItemKey, vsUniqueValue))
         End If
 
         Return loItem
+    End Function
+
+    Private Shared Function psCacheKey(ByVal ParamArray vsParts() As String) As String
+        Dim loKey As New System.Text.StringBuilder
+        For Each lsPart As String In vsParts
+            loKey.Append("|")
+            For Each lcChar As Char In lsPart
+                loKey.Append(Hex(AscW(lcChar))).Append(".")
+            Next
+        Next
+        Return loKey.ToString()
+    End Function
+
+    Private Shared Function psXPathLiteral(ByVal vsValue As String) As String
+        If vsValue.IndexOf("'"c) < 0 Then Return "'" & vsValue & "'"
+        If vsValue.IndexOf(""""c) < 0 Then Return """" & vsValue & """"
+        Return "concat('" & vsValue.Replace("'", "',""'"",'") & "')"
     End Function
 
     ''' <summary>
@@ -176,7 +192,7 @@ Public Class CustomProperty
                     If msKey = "" Then
                         Return False
                     Else
-                        lsXPath = msName & "[@Key = '" & msKey & "']"
+                        lsXPath = msName & "[@Key = " & psXPathLiteral(msKey) & "]"
                     End If
                 Else
                     lsXPath = msName
