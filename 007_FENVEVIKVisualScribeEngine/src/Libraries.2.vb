@@ -42,6 +42,14 @@ Public Class LibFunctions
       Err.Raise(vbObjectError + 1, , "Unable to find Function '" & vvKey & "'""")
     End If
 
+    Dim loNode As XmlNode
+    For Each loNode In moXML.SelectNodes("FUNCTION")
+      If Not loNode.Attributes.GetNamedItem("Name") Is Nothing AndAlso loNode.Attributes.GetNamedItem("Name").Value = loFunc.Name Then
+        moXML.RemoveChild(loNode)
+        Exit For
+      End If
+    Next
+
     Call mcolFunctions.Remove(vvKey)
     moLib.foLibraries.fPopulateFunctionsFinder()
   End Sub
@@ -90,10 +98,10 @@ Public Class LibFunction
     Get
       ' Reading creates an empty DESCRIPTION node if none exists, so a getter can change the
       ' XML.
-      Description = modXML.AddSingleNode(moXML, "DESCRIPTION").Value
+      Description = modXML.AddSingleNode(moXML, "DESCRIPTION").InnerText
     End Get
     Set(ByVal Value As String)
-      modXML.AddSingleNode(moXML, "DESCRIPTION").Value = Value
+      modXML.AddSingleNode(moXML, "DESCRIPTION").InnerText = Value
     End Set
   End Property
   Public Property Name() As String
@@ -118,10 +126,10 @@ Public Class LibFunction
   End Property
   Public Property Script() As String
     Get
-      Script = modXML.AddSingleNode(moXML, "SCRIPT").Value
+      Script = modXML.AddSingleNode(moXML, "SCRIPT").InnerText
     End Get
     Set(ByVal Value As String)
-      modXML.AddSingleNode(moXML, "SCRIPT").Value = Value
+      modXML.AddSingleNode(moXML, "SCRIPT").InnerText = Value
     End Set
   End Property
   Public Function Parameters() As VarDefinitions
