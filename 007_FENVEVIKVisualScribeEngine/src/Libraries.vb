@@ -89,7 +89,6 @@ Public Class Libraries
                     If loXMLNode IsNot Nothing Then loXMLNode.ParentNode.RemoveChild(loXMLNode)
                     Throw ex
                 End Try
-                RaiseEvent LibraryAdded(Me, New LibraryEventArgs(loLib))
             Else
                 ' An existing library can only be added if the registry gives a path for it.
                 If (loInfo Is Nothing) OrElse (loInfo.Path = "") Then
@@ -152,7 +151,12 @@ Public Class Libraries
     <Description("Removes the specified library from the project")> _
     Public Sub Remove(<Description("The library name or (1-based) index")> ByVal vvKey As Object)
         Dim nOrder As Short
-        Dim loLib As Library = CType(mcolLibs.Item(vvKey), Library)
+        Dim loLib As Library
+        If VarType(vvKey) = VariantType.String Then
+            loLib = CType(mcolLibs.Item(vvKey), Library)
+        Else
+            loLib = Item(vvKey)
+        End If
         If loLib IsNot Nothing Then
             ' Raise an Error if the Library is Referenced
             If loLib.IsReferenced Then
@@ -170,7 +174,7 @@ Public Class Libraries
             ' Handlers see the library still in the collection, but its XML node has already
             ' been removed.
             RaiseEvent BeforeLibraryRemove(Me, New LibraryEventArgs(loLib))
-            mcolLibs.Remove(vvKey)
+            mcolLibs.Remove(loLib.Name)
 
             ' Every Order at or above the removed one moves down by one. For example, removing
             ' Order 2 from 1..4 leaves 1..3.
@@ -323,9 +327,9 @@ Public Class Libraries
                 Do
                     ' Make sure we have at least one Library - "." is a reserved name for the internal Library
                     loLibs = moXML.SelectNodes("LIBRARY")
-                    ' If there are no LIBRARY nodes, a "." node is added and the node list is
+                    ' If there is no "." LIBRARY node, one is added and the node list is
                     ' read again.
-                    If loLibs.Count = 0 Then
+                    If moXML.SelectSingleNode("LIBRARY[@RegName = '.']") Is Nothing Then
                         loLibNode = modXML.AddNode(moXML, "LIBRARY")
                         modXML.SetAttribute(loLibNode, "RegName", ".")
                     Else
