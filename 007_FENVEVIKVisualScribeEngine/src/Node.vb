@@ -291,6 +291,9 @@ Public Class Node
                 ' to test and perform the cast. The node's own parser for that format is fetched
                 ' into the same variable afterwards.
                 oParserPersistantValue = CType(moFromElement.Document().Finder().Item(FindObjectType.fotParser, vsDataFormat), ParserBaseClass)
+                If oParserPersistantValue Is Nothing Then
+                    Throw New CantCastException("Unable to Cast to Data Type '" + vsDataFormat + "' - not a loaded type")
+                End If
                 ' CantCastException is raised when the target parser rejects the native type, and
                 ' also when CastDataFrom leaves oValue as Nothing.
                 If oParserPersistantValue.CanCastDataFrom(oNativeParser) = False Then
@@ -496,6 +499,7 @@ Public Class TextSettableNode
                 Throw New System.ApplicationException("Unable to set a value - not supported by Parser")
             End If
             CType(privParser, ISetParserValue).SetParserValue(Value)
+            fClearCastCache()
 
             NodeObject(sFormat) = privParser.ObjectValue
 
@@ -802,7 +806,7 @@ Public Class OutputMap
 
     Private Sub pReplaceProjectMapIfRequired()
         ' The internal library's own map is never copied to the document.
-        If moLib.foLibraries().InternalLibrary() Is Me Then Exit Sub
+        If moLib.foLibraries().InternalLibrary() Is moLib Then Exit Sub
         Dim oMap As OutputMap = moLib.Document().OutputMap
         If oMap.Signature <> Me.Signature() Then
             oMap.fReplaceOutputMap(Me)
