@@ -81,7 +81,7 @@ Imports System.Xml.Xsl
     Protected Overridable Sub pUnIndentScript()
         Do
             moOutputXML = moOutputXML.ParentNode()
-        Loop Until moOutputXML Is Nothing Or moOutputXML.Name = "SCRIPT"
+        Loop Until moOutputXML Is Nothing OrElse moOutputXML.Name = "SCRIPT"
         moOutputLastAddedNode = moOutputXML
     End Sub
 
@@ -342,7 +342,12 @@ Imports System.Xml.Xsl
         Dim xtr As XmlTextReader = New XmlTextReader(stm)
         Dim xsl As XslTransform = New XslTransform()
 
-        xsl.Load(xtr, Nothing, Nothing)
+        Try
+            xsl.Load(xtr, Nothing, Nothing)
+        Finally
+            xtr.Close()
+            stm.Close()
+        End Try
 
         Dim doc As XmlDocument = New XmlDocument()
         Dim output As XmlNode = doc.ImportNode(voNode, True)
