@@ -544,15 +544,15 @@ Public Class ScriptTemplate
 			Next
 
 			moOutCustom = AddSingleNode(moXML, "OUTPUTSCUSTOM")
-			voNodeList = moPropCustom.SelectNodes("OUTPUTCUSTOM")
-			For vnIdx = 1 To voNodeList.Count - 1
+			voNodeList = moOutCustom.SelectNodes("OUTPUTCUSTOM")
+			For vnIdx = 0 To voNodeList.Count - 1
 				voParentXML = voNodeList.Item(vnIdx)
                 voCProp = New CustomProperty(voParentXML)
 			Next
 
 			moInpCustom = AddSingleNode(moXML, "INPUTCUSTOM")
 			voNodeList = moInpCustom.SelectNodes("INPUTCUSTOM")
-			For vnIdx = 1 To voNodeList.Count - 1
+			For vnIdx = 0 To voNodeList.Count - 1
 				voParentXML = voNodeList.Item(vnIdx)
                 voCProp = New CustomProperty(voParentXML)
 			Next
