@@ -236,7 +236,7 @@ Imports System.Xml
             Return vatNew
         Catch ex As Exception
             Try
-                Me.Remove(vatNew)
+                Me.Remove(vatNew.Key)
             Catch ex2 As Exception
             End Try
             Throw ex
