@@ -162,29 +162,27 @@ Public Class VarDefinitions
                 RaiseEvent DefAdded(Me, New VarDefNewNameEventArgs(NewVarDef.Name))
 
             Catch ex As Exception
-                ' Rolls back the node and, if the name list got ahead of the dictionary, the
-                ' list entry. The exception is not rethrown: the caller receives NewVarDef,
-                ' which is Nothing when creation failed.
+                ' Rolls back the node and any name list and dictionary entries made for it,
+                ' then rethrows the exception to the caller.
                 Try
                     ' Add failed - try to remove the node
                     If voXML IsNot Nothing Then
                         ' Make sure it is not there
                         moXML.RemoveChild(voXML)
-                        If NewVarDef IsNot Nothing Then
-                            ' Added made it this far
-                            If mcolItems.Count > Count Then
-                                ' We added beyond what we have in our internal lists
-                                ' Clean up
-                                mcolItems.Remove(NewVarDef.Name)
-                            End If
+                        ' Clean up any entries made for it in our internal lists
+                        If mcolItems.Exists(voVarDef.Name) Then
+                            mcolItems.Remove(voVarDef.Name)
                         End If
+                        Dictionary.Remove(voVarDef.Key)
+                        mcolIndexToName = Nothing
                     End If
                 Catch
                 End Try
+                Throw
             End Try
             Return NewVarDef
         Else
-            Return Me.Item(voVarDef.Key)
+            Return Me.ItemFromKey(voVarDef.Key)
         End If
     End Function
 
@@ -219,8 +217,7 @@ Public Class VarDefinitions
         End If
         loLinkedVarDef = New VarDefinitionLinked(voNode, Me, voVarDef)
 
-        ' The name list is updated before the dictionary; the rollback in fAddLinkedDef
-        ' compares their counts relying on this order.
+        ' The name list is updated before the dictionary.
         mcolItems.Add(loLinkedVarDef, loLinkedVarDef.Name)
 
         ' Add to dictionary for GUID lookup
