@@ -667,8 +667,8 @@ Public Class MenuPosition
 
     <Description("Deletes the Child menu below the current position.")> _
     Public Sub DeleteSubMenu()
-        ' Acts only on a cached submenu wrapper, then drops the wrapper along with the XML.
-        If Not moSubMenu Is Nothing Then
+        ' Loads the submenu wrapper if one exists, then drops the wrapper along with the XML.
+        If Not SubMenu() Is Nothing Then
             Dim oSub As XmlNode
             oSub = moRoot.SelectSingleNode("SUBMENU")
             If Not oSub Is Nothing Then
