@@ -53,10 +53,10 @@ Friend Class clsParserIF2
         ovRes = voContextElement.GenerateTestScript(vcolScripts.Item(1))
 
         ' If test result script is blank, return error
-        ' Now convert the result to lowercase to standardize
+        ' Now convert the result to lowercase, outside quoted literals, to standardize
         Dim nd_test As System.Xml.XmlNode = Nothing
         ' Lowercasing lets "TRUE" or "True" reach the test as "true".
-        Dim sCondition As String = ovRes.Script().ToLower()
+        Dim sCondition As String = LowerOutsideLiterals(ovRes.Script())
         Select Case sCondition
             Case ""
                 Err.Raise(vbObjectError, , "No boolean condition provided for 'IF'")
@@ -86,6 +86,25 @@ Friend Class clsParserIF2
 
     Public Overrides Function NativeType() As String
         NativeType = "__IF"
+    End Function
+
+    Private Shared Function LowerOutsideLiterals(ByVal vsText As String) As String
+        Dim sb As New System.Text.StringBuilder(vsText.Length)
+        Dim bInQuote As Boolean = False
+        Dim cQuote As Char = " "c
+        For Each c As Char In vsText
+            If bInQuote Then
+                sb.Append(c)
+                If c = cQuote Then bInQuote = False
+            ElseIf c = "'"c OrElse c = """"c Then
+                bInQuote = True
+                cQuote = c
+                sb.Append(c)
+            Else
+                sb.Append(Char.ToLower(c))
+            End If
+        Next
+        Return sb.ToString()
     End Function
     Public Overrides Sub InitFromValues(ByVal voObject As ParserValueObject)
         'Nothing
