@@ -48,7 +48,7 @@ Dim pvError As String
                     End If
                     Try
                         .Properties.fRemove(pvPropCurrent.Name, False)
-                        voRootElement.Document.fMessage(pvError, Document.DocMessageType.dmtWarning)
+                        If vbShowWarnings Then voRootElement.Document.fMessage(pvError, Document.DocMessageType.dmtWarning)
                     Catch ex As Exception
                         i = i + 1
                         voRootElement.Document.fMessage("Error auto-removing property '" & pvPropCurrent.Name & "' : " & ex.Message, Document.DocMessageType.dmtError)
