@@ -591,6 +591,8 @@ Partial Public Class ScriptEditControl
                 If Not vbFirstBlockOnly Then
                     Do While bDone
                         nCloseBracketPos = lCloseBracket(voRTF, nType, lBracketPos)
+                        ' No matching close bracket: the argument list is unfinished, so it ends here.
+                        If nCloseBracketPos > Len(voRTF.Text) Then Exit Do
                         ' True stops the recursive call from following brackets of its own, so
                         ' only one block comes back per step.
                         oItem = GetBlock(nCloseBracketPos, voRTF, True)
@@ -645,7 +647,7 @@ Partial Public Class ScriptEditControl
                 nCloseBracketPos = Len(voRTF.Text) + 1
             End If
 
-            If nOpenBracketPos > nCloseBracketPos Then
+            If nOpenBracketPos >= nCloseBracketPos Then
                 nExtraOpenBrackets = nExtraOpenBrackets - 1
                 If nExtraOpenBrackets = 0 Then
                     vlOpenBracketPos = nCloseBracketPos
