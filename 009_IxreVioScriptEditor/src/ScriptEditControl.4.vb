@@ -289,6 +289,7 @@ Partial Public Class ScriptEditControl
     Dim oBlockToHighlightCopy As Collection
     Dim oPos As SCROLLINFO
 
+    Try
     If voRTF Is Nothing Then
       voRTF = rtfScript
     End If
@@ -408,6 +409,9 @@ Partial Public Class ScriptEditControl
     Catch
       ' This fixes an error when "Syntax Check" is clicked for the second time
       ' by some superstitious means.  This error does not occur anywhere else
+    End Try
+    Finally
+      rtfTemp.Dispose()
     End Try
   End Function
 
@@ -726,6 +730,7 @@ Partial Public Class ScriptEditControl
     ' and reset the active selection start and length
     voRTF.SelectionStart = objTemp.SelectionStart
     voRTF.SelectionLength = objTemp.SelectionLength
+    objTemp.Dispose()
 
     ' Update the toolbar
     ToggleButtons()
