@@ -224,8 +224,23 @@ Partial Public Class ScriptEditControl
             If Not (components Is Nothing) Then
                 components.Dispose()
             End If
+            Call pDisposeFont(moFontTokenDelimiter)
+            Call pDisposeFont(moFontTokenDelimiterHighlighted)
+            Call pDisposeFont(moFontCommentDelimiter)
+            Call pDisposeFont(moFontBracket)
+            Call pDisposeFont(moFontBracketHighlighted)
         End If
         MyBase.Dispose(disposing)
+    End Sub
+
+    ' Releases a font and the font family it was created with.
+    Private Sub pDisposeFont(ByVal voFont As Font)
+        If voFont Is Nothing Then Exit Sub
+        Dim oFamily As FontFamily = voFont.FontFamily
+        voFont.Dispose()
+        If Not (oFamily Is Nothing) Then
+            oFamily.Dispose()
+        End If
     End Sub
 
     'Required by the Windows Form Designer
