@@ -159,6 +159,7 @@ Friend Class frmList : Inherits System.Windows.Forms.Form
 
             Me.Width = nFormWidth
         End If
+        oGraphics.Dispose()
     End Sub
     Private Sub TreeView1_AfterSelect(ByVal sender As Object, ByVal e As TreeViewEventArgs) Handles TreeView1.AfterSelect
         'get our tooltip from the selected node's tag:
