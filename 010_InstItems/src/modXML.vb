@@ -13,14 +13,20 @@ Module modXML
         ByVal vsAttribKey As String, ByVal vsAttribValue As String) As Xml.XmlNode
 
         Dim loNode As Xml.XmlNode
-        loNode = voFromNode.SelectSingleNode(vsNodeName & "[@" & vsAttribKey & "=""" & _
-            vsAttribValue.Replace("""", "&quot;") & """]")
+        loNode = voFromNode.SelectSingleNode(vsNodeName & "[@" & vsAttribKey & "=" & _
+            XPathLiteral(vsAttribValue) & "]")
         If loNode Is Nothing Then
             loNode = AddNode(voFromNode, vsNodeName)
             SetAttribute(loNode, vsAttribKey, vsAttribValue)
         End If
         Return loNode
 
+    End Function
+
+    Private Function XPathLiteral(ByVal vsValue As String) As String
+        If Not vsValue.Contains("""") Then Return """" & vsValue & """"
+        If Not vsValue.Contains("'") Then Return "'" & vsValue & "'"
+        Return "concat(""" & vsValue.Replace("""", """,'""',""") & """)"
     End Function
 
     Public Function SetAttribute(ByVal voNode As Xml.XmlNode, ByVal vsAttribName As String, ByVal vsAttribValue As String) As Xml.XmlNode
