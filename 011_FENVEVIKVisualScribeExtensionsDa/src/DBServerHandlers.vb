@@ -117,10 +117,12 @@ Imports FENVEVIK.VisualScribe.Schema
                 Case GetType(Boolean).ToString
                     Return IIf(CType(voData, Boolean), "1", "0")
                 Case GetType(Date).ToString, GetType(TimeSpan).ToString
-                    ' Dates and TimeSpans share one quoted "yyyy-MM-dd HH:mm:ss" pattern.
+                    ' Dates and TimeSpans share one quoted "yyyy-MM-dd HH:mm:ss" pattern. A TimeSpan
+                    ' is written as an offset from 1900-01-01, the date SQL Server gives a bare time.
+                    If TypeOf voData Is TimeSpan Then voData = New Date(1900, 1, 1).Add(CType(voData, TimeSpan))
                     Return vsTick & Format(voData, "yyyy-MM-dd HH:mm:ss") & vsTick
                 Case GetType(Integer).ToString, GetType(Long).ToString, GetType(Short).ToString, GetType(Byte).ToString, GetType(Decimal).ToString, GetType(Double).ToString, GetType(ULong).ToString, GetType(UInteger).ToString, GetType(Single).ToString
-                    Return voData.ToString
+                    Return Convert.ToString(voData, Globalization.CultureInfo.InvariantCulture)
                 Case GetType(Guid).ToString
                     ' A Guid's text contains no apostrophes, so it is quoted without doubling.
                     Return vsTick & voData.ToString & vsTick
