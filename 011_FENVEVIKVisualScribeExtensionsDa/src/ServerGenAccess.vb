@@ -354,7 +354,8 @@ Public Class ServerGenAccess
             Case (GetType(Boolean).ToString) : Return CType(IIf(lvLit, "1", "0"), String)
             ' Access date literals are enclosed in # and written year first as yyyy/MM/dd
             ' HH:mm:ss with 24-hour time.
-            Case (GetType(Date).ToString), (GetType(TimeSpan).ToString) : Return "#" & Format(lvLit, "yyyy/MM/dd HH:mm:ss") & "#"
+            Case (GetType(Date).ToString) : Return "#" & Format(lvLit, "yyyy/MM/dd HH:mm:ss") & "#"
+            Case (GetType(TimeSpan).ToString) : Return "#" & Format(New Date(1899, 12, 30).Add(CType(lvLit, TimeSpan)), "yyyy/MM/dd HH:mm:ss") & "#"
             Case (GetType(Int32).ToString), (GetType(Int64).ToString), (GetType(Int16).ToString), (GetType(Byte).ToString), (GetType(Decimal).ToString), (GetType(Double).ToString), (GetType(UInt64).ToString), (GetType(UInt32).ToString), (GetType(Single).ToString)
 
                 ' Numbers are written unquoted, as their ToString gives them.
