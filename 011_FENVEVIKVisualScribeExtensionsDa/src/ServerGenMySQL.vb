@@ -156,8 +156,11 @@ Public Class ServerGenMySQL
                 OnWarning(New WarningEventArgs("Unable to Return SQL formatted data for Binary Array data"))
             Case GetType(Boolean).ToString
                 Return CStr(IIf(CBool(vData), "1", "0"))
-            Case GetType(Date).ToString, GetType(TimeSpan).ToString
+            Case GetType(Date).ToString
                 Return sDelim & Format(vData, "yyyy-MM-dd HH:mm:ss") & sDelim
+            Case GetType(TimeSpan).ToString
+                Dim ts As TimeSpan = CType(vData, TimeSpan)
+                Return sDelim & CStr(IIf(ts < TimeSpan.Zero, "-", "")) & CLng(Math.Floor(ts.Duration.TotalHours)).ToString & ":" & ts.Duration.Minutes.ToString("00") & ":" & ts.Duration.Seconds.ToString("00") & sDelim
             Case GetType(Integer).ToString, GetType(Long).ToString, GetType(Short).ToString, _
                     GetType(Byte).ToString, GetType(Decimal).ToString, GetType(Double).ToString, _
                     GetType(ULong).ToString, GetType(UInteger).ToString, GetType(Single).ToString
@@ -216,8 +219,8 @@ Public Class ServerGenMySQL
         ' Only the first word of the definition is compared. Option Compare Text makes "blob"
         ' match "BLOB".
         Select Case sDefinition.Split(New Char() {" "c})(0)
-            Case "BLOB", "TEXT"
-                ' BLOB and TEXT index columns get a prefix length of 10.
+            Case "BLOB", "TEXT", "LONGTEXT", "MEDIUMBLOB", "LONGBLOB"
+                ' BLOB and TEXT type index columns get a prefix length of 10.
                 sIndex = "(10)"
         End Select
         GetSQLFormattedFieldName(sName, ItemType.IndexName)
