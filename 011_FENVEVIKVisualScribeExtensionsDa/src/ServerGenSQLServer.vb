@@ -181,6 +181,9 @@ Public Class ServerGenSQLServer
 			pAddCol(col, "NONCLUSTERED")
 			pAddCol(col, "UNION")
 			pAddCol(col, "DBCC")
+			pAddCol(col, "NOT")
+			pAddCol(col, "UNIQUE")
+			pAddCol(col, "WHERE")
 			pAddCol(col, "DEALLOCATE")
 			pAddCol(col, "NULL")
 			pAddCol(col, "UPDATE")
@@ -288,7 +291,7 @@ Public Class ServerGenSQLServer
 				' Another Note for the import from RDBMS to SQL Server.
 				' It might be best not to set the fenvevikVal here at all
 				' and not do an automatic import
-				fenvevikVal = "int"
+				fenvevikVal = "bigint"
 			Case GetType(TimeSpan).ToString
 				fenvevikVal = "DateTime"   'Normal Import
 			Case GetType(Guid).ToString
@@ -429,6 +432,10 @@ Public Class ServerGenSQLServer
 				Return IIf(CBool(fenvevikVal), "1", "0")
 
 			Case GetType(Date).ToString, GetType(TimeSpan).ToString
+				If TypeOf fenvevikVal Is TimeSpan Then
+					dtTemp = Date.MinValue.Add(DirectCast(fenvevikVal, TimeSpan))
+					Return qt & Format(dtTemp, "HH:mm:ss") & qt
+				End If
 				dtTemp = CDate(fenvevikVal)
 				' A value at midnight is written as a date only. Otherwise the fractional
 				' seconds are dropped, so 14:30:15.250 is written as 14:30:15.
@@ -449,7 +456,7 @@ Public Class ServerGenSQLServer
 				GetType(UInt32).ToString, _
 				GetType(Single).ToString
 
-				Return fenvevikVal.ToString
+				Return Convert.ToString(fenvevikVal, System.Globalization.CultureInfo.InvariantCulture)
 
 			Case GetType(Guid).ToString
 				Return qt & fenvevikVal.ToString & qt
