@@ -69,8 +69,8 @@ Public Class ServerODBCImportMySQL
    End Function
    ''' <summary>
    ''' The first call collects keys where this table is the referenced table; the second collects
-   ''' keys declared on this table. A self-referencing key matches both queries and is added once
-   ''' per call.
+   ''' keys declared on this table. A self-referencing key matches both queries and is added by
+   ''' the first call only.
    ''' </summary>
    Public Overrides Function GetForeignKeys(ByVal voFromDB As System.Data.Common.DbConnection, ByVal voForTable As System.Data.DataTable) As System.Data.ForeignKeyConstraint()
       Dim loRes As New ArrayList
@@ -174,7 +174,8 @@ Public Class ServerODBCImportMySQL
             Dim loDTRef As DataTable = loSDS.ResolveTable(CStr(loView(0)("TABLE_NAME")))
             Dim loDTPar As DataTable = loSDS.ResolveTable(CStr(loView(0)("REFERENCED_TABLE_NAME")))
 
-            If Not loDTRef Is Nothing AndAlso Not loDTPar Is Nothing Then
+            If Not loDTRef Is Nothing AndAlso Not loDTPar Is Nothing _
+               AndAlso Not (vbParent AndAlso loDTRef Is loDTPar) Then
                Dim loColRef As DataColumn
                Dim loColPar As DataColumn
                ' The view is sorted by ORDINAL_POSITION, so the n-th child column pairs with
@@ -278,7 +279,7 @@ Public Class ServerODBCImportMySQL
             If lCol.DataType.ToString = GetType(String).ToString Then
                ' String defaults are wrapped in quotes; for example, abc becomes 'abc'. Numeric
                ' defaults such as 0 stay bare.
-               lsDefault = "'" & lsDefault & "'"
+               lsDefault = "'" & lsDefault.Replace("'", "''") & "'"
             End If
             FieldDataType.DefaultValue(lCol) = lsDefault
          End If
