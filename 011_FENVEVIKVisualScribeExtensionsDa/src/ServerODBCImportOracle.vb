@@ -96,19 +96,24 @@ Public Class ServerODBCImportOracle
         ' The resource name is the class namespace plus the file name. If the resource is not
         ' found, the stream is Nothing and the StreamReader constructor throws.
         Dim loSchemaTextReader As New StreamReader(Me.GetType.Assembly.GetManifestResourceStream(lsNamespace & ".OracleDataTypesSchema.xml"))
-        Dim loDataTextReader As StreamReader
+        Dim loDataTextReader As StreamReader = Nothing
 
         Dim loTypeschemaDS As New DataSet
 
-        ' The schema is read first so that the data file loads into typed columns.
-        loTypeschemaDS.ReadXmlSchema(loSchemaTextReader)
+        Try
+            ' The schema is read first so that the data file loads into typed columns.
+            loTypeschemaDS.ReadXmlSchema(loSchemaTextReader)
 
 
-        'This should just return an empty table.
-        loDataTextReader = New StreamReader(Me.GetType.Assembly.GetManifestResourceStream(lsNamespace & ".OracleDataTypesData.xml"))
-        loTypeschemaDS.ReadXml(loDataTextReader)
+            'This should just return an empty table.
+            loDataTextReader = New StreamReader(Me.GetType.Assembly.GetManifestResourceStream(lsNamespace & ".OracleDataTypesData.xml"))
+            loTypeschemaDS.ReadXml(loDataTextReader)
 
-        Return loTypeschemaDS.Tables(0)
+            Return loTypeschemaDS.Tables(0)
+        Finally
+            loSchemaTextReader.Dispose()
+            If loDataTextReader IsNot Nothing Then loDataTextReader.Dispose()
+        End Try
 
     End Function
 
