@@ -89,10 +89,14 @@ Public Class ServerODBCImportSQLServer
         " AND rc.CONSTRAINT_NAME = KC.CONSTRAINT_NAME "
 
         If vbParent Then
+            ' Keys that reference their own table are already read by the first pass.
             vsCmdString &= " inner join INFORMATION_SCHEMA.CONSTRAINT_TABLE_USAGE ctu" & _
               " on coalesce(rc.UNIQUE_CONSTRAINT_CATALOG, '(null)') = coalesce(ctu.CONSTRAINT_CATALOG, '(null)')" & _
               " AND coalesce(rc.UNIQUE_CONSTRAINT_SCHEMA, '(null)') = coalesce(ctu.CONSTRAINT_SCHEMA, '(null)')" & _
-              " AND rc.UNIQUE_CONSTRAINT_NAME = ctu.CONSTRAINT_NAME"
+              " AND rc.UNIQUE_CONSTRAINT_NAME = ctu.CONSTRAINT_NAME" & _
+              " AND NOT (kc.TABLE_NAME = ctu.TABLE_NAME" & _
+              " AND coalesce(kc.TABLE_SCHEMA, '(null)') = coalesce(ctu.TABLE_SCHEMA, '(null)')" & _
+              " AND coalesce(kc.TABLE_CATALOG, '(null)') = coalesce(ctu.TABLE_CATALOG, '(null)'))"
         End If
 
         'compare keys only critere
@@ -326,10 +330,10 @@ Public Class ServerODBCImportSQLServer
             Dim voCommand As New OdbcCommand
             ' This returns a row only when the table has an identity column, and then gives
             ' its seed and step.
-            Dim vsSql As String = "SELECT IDENT_SEED(TABLE_NAME) AS Seed," & _
-            "IDENT_INCR(TABLE_NAME) AS Increment " & _
+            Dim vsSql As String = "SELECT IDENT_SEED(QUOTENAME(TABLE_SCHEMA) + '.' + QUOTENAME(TABLE_NAME)) AS Seed," & _
+            "IDENT_INCR(QUOTENAME(TABLE_SCHEMA) + '.' + QUOTENAME(TABLE_NAME)) AS Increment " & _
            "FROM INFORMATION_SCHEMA.TABLES " & _
-           "WHERE OBJECTPROPERTY(OBJECT_ID(TABLE_NAME), 'TableHasIdentity') = 1 " & _
+           "WHERE OBJECTPROPERTY(OBJECT_ID(QUOTENAME(TABLE_SCHEMA) + '.' + QUOTENAME(TABLE_NAME)), 'TableHasIdentity') = 1 " & _
             "and TABLE_NAME='" & voTableName.TableName.Replace("'", "''") & "'"
 
 
