@@ -53,7 +53,7 @@ Public Class ServerOLEDBImportMySQL : Inherits DBServerOLEDBImportHandler
       Case roType Is GetType(DateTime)
          If rnColSize = 6 AndAlso rnPrecision = 6 AndAlso rnScale = 0 Then
             'timespan
-            roType = GetType(DateTime)
+            roType = GetType(TimeSpan)
          End If
       End Select
    End Sub
