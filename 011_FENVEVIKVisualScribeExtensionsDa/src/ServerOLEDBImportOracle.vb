@@ -59,7 +59,7 @@ Public Class ServerOLEDBImportOracle
         Dim loAdapter As New System.Data.OleDb.OleDbDataAdapter(loCheckCmd)
         loAdapter.Fill(loTable)
         fProcessPrimaryKeys(loTable, voForTable)
-        fGetIdentityCols(DirectCast(voFromDB, System.Data.OleDb.OleDbConnection), loTable)
+        fGetIdentityCols(DirectCast(voFromDB, System.Data.OleDb.OleDbConnection), voForTable)
     End Sub
 
     Friend Sub fGetDefaults(ByVal voDB As System.Data.OleDb.OleDbConnection, ByVal voTable As System.Data.DataTable)
@@ -121,6 +121,7 @@ Public Class ServerOLEDBImportOracle
             Dim lsQuery As String = "select tc.COLUMN_NAME" & _
                  " from ALL_TRIGGER_COLS tc, ALL_Triggers t" & _
                  " where tc.table_owner = t.table_owner and tc.table_name = t.table_name " & _
+                 " and tc.trigger_owner = t.owner and tc.trigger_name = t.trigger_name " & _
                  " and tc.table_name = '" & vsTablename.Replace("'", "''") & "'"
             If vsSchemaName <> "" Then
                 lsQuery &= " and tc.table_owner = '" & vsSchemaName.Replace("'", "''") & "'"
@@ -226,6 +227,7 @@ Public Class ServerOLEDBImportOracle
         Dim lsKeys As String = "select ac.INDEX_NAME, ac.COLUMN_NAME, ac.COLUMN_POSITION " & _
                                 " from ALL_IND_COLUMNS ac, ALL_INDEXES ai " & _
                                 " where ai.table_name = ac.table_name and ai.table_owner = ac.table_owner " & _
+                                " and ai.index_name = ac.index_name and ai.owner = ac.index_owner " & _
                                 " and UNIQUENESS='NONUNIQUE' "
         lsKeys &= " and ac.table_name = '" & loTableName.TableName.Replace("'", "''") & "'"
         If loTableName.Owner <> "" Then
@@ -260,7 +262,7 @@ Public Class ServerOLEDBImportOracle
         loCheckCmd.Connection = DirectCast(voFromDB, System.Data.OleDb.OleDbConnection)
         Dim loQueryAdapter As New System.Data.OleDb.OleDbDataAdapter()
         loQueryAdapter.SelectCommand = loCheckCmd
-        fGetDefaultValueInfo(voForTable, loQueryAdapter)
+        fGetIndexes(loQueryAdapter, voForTable)
     End Sub
 
     <System.ComponentModel.Description("Returns a list of existing tables in the specified database as a string array of table names.")> _
