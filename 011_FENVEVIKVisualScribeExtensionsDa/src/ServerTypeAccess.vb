@@ -34,7 +34,7 @@ Public Class ServerTypeAccess
                 End Select
             Case GetType(Boolean).ToString : vsType = "bit"
             Case GetType(Double).ToString : vsType = "float"
-            Case GetType(Long).ToString, GetType(Long).ToString : vsType = "number"
+            Case GetType(Long).ToString, GetType(Short).ToString : vsType = "number"
             Case GetType(Integer).ToString : vsType = "number"
             Case GetType(TimeSpan).ToString, GetType(Date).ToString : vsType = "DateTime"
             Case GetType(Guid).ToString : vsType = "guid"
@@ -90,9 +90,10 @@ Public Class ServerTypeAccess
                 Return CType(IIf(CType(voVal, Boolean), "1", "0"), String)
             Case GetType(Date).ToString, GetType(TimeSpan).ToString
                 ' HH gives a 24-hour clock, so the literal never depends on an AM/PM marker.
+                If TypeOf voVal Is TimeSpan Then Return vsQ & CType(voVal, TimeSpan).ToString & vsQ
                 Return vsQ & Format(voVal, "yyyy-MM-dd HH:mm:ss") & vsQ
             Case GetType(Integer).ToString, GetType(Long).ToString, GetType(Short).ToString, GetType(Byte).ToString, GetType(Decimal).ToString, GetType(Double).ToString, GetType(System.UInt64).ToString, GetType(System.UInt32).ToString, GetType(Single).ToString
-                Return voVal.ToString
+                Return Convert.ToString(voVal, System.Globalization.CultureInfo.InvariantCulture)
             Case GetType(Guid).ToString
                 Return vsQ & voVal.ToString & vsQ
             Case Else
