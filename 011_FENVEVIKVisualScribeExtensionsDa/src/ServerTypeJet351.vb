@@ -43,6 +43,7 @@ Public Class ServerTypeJet351
                             If Not lcol Is Nothing Then lcolKeyCols.Add(lcol)
                         End If
                     Next
+                    If lcolKeyCols.Count = 0 Then Continue For
                     'Add a unique constraint for the table schema
                     lvConst = New UniqueConstraint(lsKeyName, CType(lcolKeyCols.ToArray(GetType(DataColumn)), DataColumn()))
                     ' A DataException, as when the constraint is already present, is ignored
