@@ -109,6 +109,9 @@ Public Class DBConnectionInfo
         oDB.Open()
         oDB.Close()
         moDB = oDB
+        If IsProperty() Then
+            CacheObject("DB") = moDB
+        End If
         moImportHandler = Nothing
         msProviderName = ""
 
