@@ -326,7 +326,7 @@ Imports FENVEVIK.VisualScribe.Utility.Utility
                     vbNoAutoIncrementColumns = True
                     If TypeOf voDB Is OleDb.OleDbConnection Then
                         vdtSchemaTable = CType(voDB, OleDb.OleDbConnection).GetOleDbSchemaTable( _
-                            OleDb.OleDbSchemaGuid.Columns, New Object() {Nothing, Nothing, vsRetryTableName, Nothing})
+                            OleDb.OleDbSchemaGuid.Columns, New Object() {Nothing, Nothing, StringOrNothing(voRetryTableName.TableName), Nothing})
                         voDB.Close()
                         'Create new collection in which to refer to nonNULL columns
                         Dim vcolNotNull As New Collection
@@ -446,6 +446,7 @@ Imports FENVEVIK.VisualScribe.Utility.Utility
                             CorrectType(voColumnType, vnPrecision, vnScale, vnColSize, vsOrigType, vdr)
 
                         End If
+                    End If
 
                         If Not (voColumnDefn Is Nothing) Then
                             'Verify Type is correct
@@ -475,7 +476,6 @@ Imports FENVEVIK.VisualScribe.Utility.Utility
                             'Add to table
                             voTable.Columns.Add(voColumnDefn)
                         End If
-                    End If
                 End With
             Next vdr
 
