@@ -150,12 +150,12 @@ Partial Public MustInherit Class DBServerODBCImportHandler
         Catch leEX As Exception
             'SQLExpress, as far as I can tell from dip testing, doesn't support 
             'the indexes schema collection.
+            moIndexes = Nothing
             Exit Sub
         Finally
             voFromDB.Close()
         End Try
-        ' This is reached only on success. After a failed fetch, moIndexes keeps its previous
-        ' value, which is either Nothing or another table's rows.
+        ' This is reached only on success. After a failed fetch, moIndexes is Nothing.
         moIndexes = loSchema
     End Sub
 
@@ -177,9 +177,14 @@ Partial Public MustInherit Class DBServerODBCImportHandler
 
         Dim lvwIndexesForTable As DataView
         Dim lrnUniqueConstraint As UniqueConstraint
-        ' The view has no RowFilter, so every index row fetched for the table goes into a
-        ' single key, whichever index it came from.
+        ' The view is restricted to the rows of the first unique index, so the key is built
+        ' from the columns of a single index.
         lvwIndexesForTable = New DataView(moIndexes)
+        lvwIndexesForTable.RowFilter = "NON_UNIQUE=0"
+        If lvwIndexesForTable.Count > 0 Then
+            lvwIndexesForTable.RowFilter = "NON_UNIQUE=0 and INDEX_NAME='" & _
+                CStr(lvwIndexesForTable.Item(0).Item("INDEX_NAME")).Replace("'", "''") & "'"
+        End If
         lrnUniqueConstraint = ProcessIndexesForPrimaryKey(voFromDB, lvwIndexesForTable, voForTable, _
                                                           ConstraintNameColumn:="INDEX_NAME", _
                                                           ColumnNameColumn:="COLUMN_NAME")
@@ -203,7 +208,7 @@ Partial Public MustInherit Class DBServerODBCImportHandler
         For Each lroRow In voIndexesView
             ' CStr throws on a DBNull index name, which ends this method with an exception.
             If lvcolIndexNames.Contains(CStr(lroRow.Item(ConstraintNameColumn))) = False Then
-                lvcolIndexNames.Add(lroRow.Item(ConstraintNameColumn))
+                lvcolIndexNames.Add(lroRow.Item(ConstraintNameColumn), CStr(lroRow.Item(ConstraintNameColumn)))
             End If
         Next
 
@@ -321,7 +326,7 @@ Partial Public MustInherit Class DBServerODBCImportHandler
         Dim lroRow As DataRowView
         For Each lroRow In voIndexesView
             If lvcolIndexNames.Contains(CStr(lroRow.Item(ConstraintNameColumn))) = False Then
-                lvcolIndexNames.Add(lroRow.Item(ConstraintNameColumn))
+                lvcolIndexNames.Add(lroRow.Item(ConstraintNameColumn), CStr(lroRow.Item(ConstraintNameColumn)))
             End If
         Next
 
@@ -495,10 +500,12 @@ Partial Public MustInherit Class DBServerODBCImportHandler
         Dim lrRow As DataRow
         lrRow = voRow
 
-        ' COLUMN_SIZE is read here without a DBNull check, so a null size throws. For
+        ' A null COLUMN_SIZE leaves precision at the caller's value. For
         ' DECIMAL(10,2) this gives precision 10, size 10 and scale 2. For VARCHAR(50) it gives
         ' precision and size 50, with scale left at the caller's value.
-        rnPrecision = lrRow("COLUMN_SIZE")
+        If lrRow("COLUMN_SIZE") Is DBNull.Value = False Then
+            rnPrecision = lrRow("COLUMN_SIZE")
+        End If
 
         If lrRow("DECIMAL_DIGITS") Is DBNull.Value = False Then
             rnScale = lrRow("DECIMAL_DIGITS")
