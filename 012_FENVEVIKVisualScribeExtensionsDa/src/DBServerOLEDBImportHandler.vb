@@ -312,7 +312,7 @@ Public MustInherit Class DBServerOLEDBImportHandler
             loView = New DataView(loOLEDBIn)
             ' Only plain indexes are gathered. Indexes backing a primary key or marked unique
             ' are excluded here.
-            loView.RowFilter = "PRIMARY_KEY=0 and UNIQUE=0"
+            loView.RowFilter = "PRIMARY_KEY=false and UNIQUE=false"
             ' The schema returns one row per index column, so rows sharing an INDEX_NAME are
             ' accumulated into one list.
             For Each loRow In loView
@@ -399,7 +399,7 @@ Public MustInherit Class DBServerOLEDBImportHandler
                             OleDbSchemaGuid.Foreign_Keys, _
                             New Object() {Nothing, _
                         IIf(loTable.Owner = "", Nothing, loTable.Owner), _
-                        loTable.TableName.Replace("'", "''"), Nothing, _
+                        loTable.TableName, Nothing, _
                         Nothing, Nothing})
 
             ' Both queries append to one list. A self-referencing key comes back twice, and
@@ -411,7 +411,7 @@ Public MustInherit Class DBServerOLEDBImportHandler
                             OleDbSchemaGuid.Foreign_Keys, _
                             New Object() {Nothing, Nothing, Nothing, Nothing, _
                         IIf(loTable.Owner = "", Nothing, loTable.Owner), _
-                        loTable.TableName.Replace("'", "''")})
+                        loTable.TableName})
 
             pAddFKCs(loOLEDBFK, voForTable.DataSet, laoFKCS)
 
