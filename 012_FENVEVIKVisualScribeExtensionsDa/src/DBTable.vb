@@ -287,6 +287,9 @@ Imports FENVEVIK.VisualScribe.Engine
             ''' </summary>
             Protected Overrides Sub OnRemove(ByVal index As Integer, ByVal value As Object)
                 MyBase.OnRemove(index, value)
+            End Sub
+            Protected Overrides Sub OnRemoveComplete(ByVal index As Integer, ByVal value As Object)
+                MyBase.OnRemoveComplete(index, value)
                 fSave()
             End Sub
 
@@ -546,7 +549,9 @@ Imports FENVEVIK.VisualScribe.Engine
                         'if the source table is defined then copy not-yet-existing columns from the source table to the new table
                         If Not voTables(nIndex).Table Is Nothing Then
                             For Each voCol In voTables(nIndex).Table.Columns
-                                voNewTable.Columns.Add(poCopyColumn(voCol))
+                                If Not voNewTable.Columns.Contains(voCol.ColumnName) Then
+                                    voNewTable.Columns.Add(poCopyColumn(voCol))
+                                End If
                             Next
                         End If
                     Next
@@ -998,7 +1003,7 @@ Imports FENVEVIK.VisualScribe.Engine
             Try
                 ' Invalid index definitions are skipped. A definition whose name is already
                 ' used replaces the existing index.
-                voNewTableHlpr.Indexes.AddFromXML(voIndexNode)
+                voNewIndexHlpr.Indexes.AddFromXML(voIndexNode)
             Catch ex As Exception
             End Try
         Next
