@@ -147,8 +147,11 @@ Public Class DBTableSelectorInfo
                     '' from one of the listed dataSets - but DON'T DISABLE THIS ERROR CHECK.
                     Throw New ArgumentException("The specified table is not one of the source tables")
                 End If
+                pSetTable(Value)
+            Else
+                Me.moTable = Nothing
+                Me.psSelValue = ""
             End If
-            pSetTable(Value)
         End Set
     End Property
 
