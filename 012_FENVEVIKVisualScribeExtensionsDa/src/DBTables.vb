@@ -423,6 +423,8 @@ Public Class DBTables
                 ' in both lists ends up removed.
                 loXList = loXDoc.SelectNodes("MODIFY/ADDFOREIGNKEYS/FK")
                 For Each loXFK In loXList
+                    loParentTable = Nothing
+                    loChildTable = Nothing
                     loXParentCols = loXFK.SelectSingleNode("PARENTCOLUMNS")
                     If loXParentCols IsNot Nothing Then
                         loParentTable = loLDS.ResolveTable(modXML.GetAttribute(loXParentCols, "Table"))
@@ -551,6 +553,22 @@ Public Class DBTables
         Dim lds As DataSet = voTables.Clone
         Dim loDSH As New DataSetHelper(voTables)
         Dim loEntry As DictionaryEntry
+
+        ' In subset mode, the tables that were not selected are the ones removed.
+        If Not vbRemoveTables Then
+            Dim lcolKeep As New System.Collections.Generic.List(Of DataTable)
+            For Each loEntry In vcolTables
+                Try
+                    lcolKeep.Add(loDSH.ResolveTable(loEntry.Key))
+                Catch ex As Exception
+                End Try
+            Next
+            Dim lcolUnselected As New Utility.LookupDictionary
+            For Each loTable As DataTable In voTables.Tables
+                If Not lcolKeep.Contains(loTable) Then lcolUnselected.Add(loTable, loTable.TableName)
+            Next
+            Return poRemoveTables(voTables, lcolUnselected, True)
+        End If
 
         For Each loEntry In vcolTables
             Dim loTableRef As DataTable = Nothing
@@ -712,6 +730,7 @@ Public Class DBTables
                     '   Save current info
                     loOldTableInfo = .CurrentTableInfo
                     lnTableNo = .CurrentTableNo
+                    Dim loOldBasics As DBTable_Basics = moTableBasics
 
                     Try
                         .CurrentTableNo = 0    '   Initialise
@@ -729,7 +748,7 @@ Public Class DBTables
                     Finally
                         .fSetCurrentTableInfo(loOldTableInfo)
                         .CurrentTableNo = lnTableNo    '   Restore settings
-                        moTableBasics = Nothing
+                        moTableBasics = loOldBasics
                     End Try
                 End With
 
