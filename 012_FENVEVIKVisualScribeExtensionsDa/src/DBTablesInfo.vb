@@ -190,7 +190,7 @@ Imports FENVEVIK.VisualScribe.Engine
     ''' <summary>
     ''' Works through a to-do list. From the first remaining table it follows the first
     ''' still-pending foreign-key target. It stops at a table with none pending, at one that depends
-    ''' on itself, or at the table the walk began at, and emits that table. Example: Orders has a
+    ''' on itself, or at a table the walk has already visited, and emits that table. Example: Orders has a
     ''' key to Customers, so Orders leads to Customers, which is emitted first, then Orders.
     ''' </summary>
     <Description("Returns a collection of all the tables in the DataSet, in the order of their dependency (least dependent is item 1 in the collection")> Public Overridable Function OrderedTables() As Collection
@@ -207,6 +207,8 @@ Imports FENVEVIK.VisualScribe.Engine
 
             loTable = CType(loTables.Item(1), DataTable)
             Dim loSetEnd As DataTable = loTable
+            Dim loVisited As New Collection
+            loVisited.Add(loTable, loTable.TableName)
 
             Do
 
@@ -216,11 +218,12 @@ Imports FENVEVIK.VisualScribe.Engine
                 If Not loNotDone Is Nothing Then
                     If loNotDone Is loTable Then Exit Do
 
-                    If loSetEnd IsNot loNotDone Then
+                    If Not loVisited.Contains(loNotDone.TableName) Then
                         'Do the dependents thing:
                         loTable = loNotDone
+                        loVisited.Add(loTable, loTable.TableName)
                     Else
-                        'We're back at the start 
+                        'We're back at a table already visited
                         Exit Do
                     End If
 
@@ -342,7 +345,6 @@ Imports FENVEVIK.VisualScribe.Engine
                     loEnd.Add(loConstraint)
                 End If
             Next
-            mcolTableForeignKeys.Add(loEnd)
         End Try
 
         Return loEnd
