@@ -60,7 +60,13 @@ Module modDalnoRex
         loDataSetNode = modXML.AddSingleNode(voToXML, "DATASET")
         If Not voTable Is Nothing Then
             Dim tw As New StringWriter
-            voTable.DataSet.WriteXml(tw, XmlWriteMode.WriteSchema)
+            Dim loDataSet As DataSet = voTable.DataSet
+            ' Only the first table is read back, so a later table is saved on its own.
+            If loDataSet.Tables.IndexOf(voTable) <> 0 Then
+                loDataSet = New DataSet(loDataSet.DataSetName)
+                loDataSet.Tables.Add(voTable.Copy())
+            End If
+            loDataSet.WriteXml(tw, XmlWriteMode.WriteSchema)
             loXMLDoc.LoadXml(tw.ToString())
             Dim loChildDataSet As XmlNode = loXMLDoc.DocumentElement
             Dim lonode As XmlNode = loDataSetNode.OwnerDocument.ImportNode(loChildDataSet, True)
