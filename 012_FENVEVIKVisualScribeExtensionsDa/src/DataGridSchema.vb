@@ -299,6 +299,7 @@ Partial Class DataGridSchema
             ' New DS to populate
 
             Dim oNewTable As New DataTable
+            Dim colKeyCols As New System.Collections.Generic.List(Of DataColumn)
             oDS = New DataSet
 
             ' GUIDs and HashCodes are used to determine
@@ -346,6 +347,9 @@ Partial Class DataGridSchema
                     End If
                 End If
                 oNewTable.Columns.Add(oCol)
+                If CBool(oRow.Item(ColumnIDs.PrimaryKey)) Then
+                    colKeyCols.Add(oCol)
+                End If
             Next
 
             ' finally, copy over the constraints
@@ -372,6 +376,8 @@ Partial Class DataGridSchema
             ' From here on moRealTable is the new table, but moOrigTable still holds the table
             ' loaded by GetSchemaTable. GUID matching therefore always compares against the
             ' first load.
+            oNewTable.PrimaryKey = colKeyCols.ToArray()
+
             moRealTable = oNewTable
             oNewTable.AcceptChanges()
             moTable.AcceptChanges()
