@@ -151,6 +151,7 @@ Public Class DataGridScriptEditor
             CurrValue = Nothing
         End If
         scEdit.oText = CType(CurrValue, System.Xml.XmlNode)
+        OldVal = scEdit.oText
 
         If Not InstantText Is Nothing Then
         End If
@@ -165,7 +166,7 @@ Public Class DataGridScriptEditor
             DataGridTableStyle.DataGrid.Invalidate(NewBounds)
         End If
 
-        If [ReadOnly] Then scEdit.Enabled = False
+        scEdit.Enabled = Not [ReadOnly]
 
         ' Set last, so Commit only writes after Edit has finished loading the value.
         InEdit = True
@@ -254,7 +255,9 @@ Public Class DataGridScriptEditor
           ByVal RowNum As Integer, _
           ByVal InstantText As String)
 
-        scEdit.oText = DirectCast(GetColumnValueAtRow(Source, RowNum), System.Xml.XmlNode)
+        Dim CurrValue As Object = GetColumnValueAtRow(Source, RowNum)
+        If IsDBNull(CurrValue) Then CurrValue = Nothing
+        scEdit.oText = DirectCast(CurrValue, System.Xml.XmlNode)
         If Not InstantText Is Nothing Then
         End If
     End Sub
@@ -290,6 +293,7 @@ Public Class DataGridScriptEditor
                 Dim tmpScEdit As New IxreVio.ScriptEditor.ScriptEditControl
                 tmpScEdit.oText = DirectCast(Value, System.Xml.XmlNode)
                 sText = tmpScEdit.sPlainText
+                tmpScEdit.Dispose()
                 Return sText
             Else
                 Return String.Empty
@@ -321,6 +325,8 @@ Public Class DataGridScriptEditor
         BackBrush = New SolidBrush(Me.DataGridTableStyle.BackColor)
         ForeBrush = New SolidBrush(Me.DataGridTableStyle.ForeColor)
         PaintText(g, Bounds, Text, BackBrush, ForeBrush, AlignToRight)
+        BackBrush.Dispose()
+        ForeBrush.Dispose()
     End Sub
 
     Private Sub PaintText( _
