@@ -182,7 +182,11 @@ Public Class FieldDataType
         ' The new column belongs to no table. The caller must add it.
         loNewCol = New System.Data.DataColumn(voFromCol.ColumnName, voFromCol.DataType)
         '' Column properties
-        FieldDataType.ColumnSize(loNewCol) = FieldDataType.ColumnSize(voFromCol)
+        If voFromCol.MaxLength = -1 AndAlso voFromCol.ExtendedProperties.Item("Size") Is Nothing Then
+            FieldDataType.ColumnSize(loNewCol) = -1
+        Else
+            FieldDataType.ColumnSize(loNewCol) = FieldDataType.ColumnSize(voFromCol)
+        End If
         If FieldDataType.RequiresPrecision(voFromCol) Then
             FieldDataType.Precision(loNewCol) = FieldDataType.Precision(voFromCol)
             FieldDataType.Scale(loNewCol) = FieldDataType.Scale(voFromCol)
