@@ -59,7 +59,7 @@ Public Class FieldMap
            ' The mapping data is built after the base initialisation, from the same element and
            ' property.
            moInfo = New FieldMapInfo(voSourceElement, voVarDef)
-           ' The type-name lookup is loaded only here, not in InitFromValues. The TYPE token
+           ' The type-name lookup is loaded here and in InitFromValues. The TYPE token
            ' relies on it.
            mcolTypes = DataGridDBType.GetTypeNames()
        End Sub
@@ -74,6 +74,7 @@ Public Class FieldMap
            ' This is an implicit conversion to FieldMapInfo, so a value object of any other type
            ' raises an InvalidCastException.
            moInfo = voObject
+           mcolTypes = DataGridDBType.GetTypeNames()
 
        End Sub
 
