@@ -471,9 +471,9 @@ Go_Out:
 
     <System.ComponentModel.Description("Returns the DataSet representing the table(s) on the Left or Right hand side.")> Public Function Tables( _
                  <System.ComponentModel.Description("When true, returns the table(s) on the left hand side.")> ByVal vbLeft As Boolean) As DataSet
-        ' IIf evaluates both arguments, so both sides are always resolved, and either one
-        ' failing throws even when only the other was requested.
-        Return CType(IIf(vbLeft, LTables, RTables), DataSet)
+        ' Only the requested side is resolved.
+        If vbLeft Then Return LTables()
+        Return RTables()
     End Function
 
 
@@ -490,7 +490,9 @@ Go_Out:
 
     Protected Overrides Sub OnSave()
         ' Writes the in-memory pairings into the property XML before it is saved.
-        Map.SynchroniseXML()
+        ' When the map cannot be built, the property XML is left as it is.
+        Dim oMap As FieldMapList = Map
+        If Not oMap Is Nothing Then oMap.SynchroniseXML()
     End Sub
 
 #End Region
