@@ -166,6 +166,7 @@ Public Class FieldSelect
           ' script fails.
           Dim loFldOld As MultiTableFields.FieldInfo
           loFldOld = moCurField
+          lnCurField = mnCurField
           Try
             ' The index is zero-based. ISFIRST tests for 0 and ISLAST tests for Count - 1, so
             ' with 3 selected fields ISLAST is True only on the third pass, at index 2.
