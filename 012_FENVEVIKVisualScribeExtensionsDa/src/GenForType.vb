@@ -283,7 +283,7 @@ End Class
 		' Only Precision decides whether qualifiers are emitted. For example, Precision 10 and
 		' Scale 2 give "(10, 2)".
 		If Not voField.ExtendedProperties.Item("Precision") Is Nothing Then
-			Return "(" + CStr(voField.ExtendedProperties.Item("Precision")) + ", " + CStr(voField.ExtendedProperties.Item("Scale")) + ")"
+			Return "(" + CStr(voField.ExtendedProperties.Item("Precision")) + ", " + CStr(Scale(voField)) + ")"
 		Else
 			Return ""
 		End If
