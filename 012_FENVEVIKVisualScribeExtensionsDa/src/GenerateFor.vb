@@ -274,6 +274,7 @@ Public Class GenerateForInfo
 
 
          Me.moDefGenServer = moDBServerManager.GenServerTypes.Item(sSelection)
+         Me.mbUsingDefault = False
 
          ' A server type with no specific handler falls back to the default one. It is flagged
          ' so that pCheckGenParams can warn.
