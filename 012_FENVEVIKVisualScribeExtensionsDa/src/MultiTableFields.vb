@@ -26,10 +26,8 @@
     End Sub
 
     Private Sub moTableSel_StructureChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles moTableSel.fStructureChanged
-        If moTableSel.Tables.Count <> Me.Tables.Count Then
-            Me.Tables.Clear()
-            pInitTables()
-        End If
+        Me.Tables.Clear()
+        pInitTables()
     End Sub
 End Class
 <System.ComponentModel.Description("Provides a MultiTableFields object from an array of tables.")> Public Class MultiTableFieldsTableList
