@@ -225,7 +225,7 @@ Public Class QueryBuilderInfo
   Private Sub moDupTables_TableRemoved(ByVal sender As Object, ByVal e As QueryBuilderInfo.TableNameEventArgs) Handles moDupTables.TableRemoved
     Dim loHelper As New DBTables.DataSetHelper(TablesSelection.DataSet)
     Dim loTable As DataTable = loHelper.ResolveTable(e.Table)
-    If loTable IsNot Nothing AndAlso Not TablesSelection.Tables.Contains(loTable) Then
+    If loTable IsNot Nothing AndAlso TablesSelection.Tables.Contains(loTable) Then
       TablesSelection.Tables.Remove(loTable)
       moTablesDataset = Nothing
     End If
@@ -444,7 +444,7 @@ Public Class QueryBuilderInfo
         Next loTable
         If loOrderedJoins.Count > 0 Then
           If loStart Is Nothing Then
-            If loDupRemaining.Count = 0 Then
+            If loOrdered.Count = 0 Then
               ' With nothing ordered to attach to, the walk starts from the first selected table.
               loStart = CType(loRemaining(1), DataTable)
             Else
