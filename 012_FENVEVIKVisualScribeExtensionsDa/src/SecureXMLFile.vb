@@ -118,6 +118,7 @@ Friend Class SecureXMLFile
             oStream = New FileStream(vsFile, FileMode.Create, FileAccess.Write, FileShare.None)
             oCryptStream = New CryptoStream(oStream, oCrypt.CreateEncryptor(vnKey, vnIV), CryptoStreamMode.Write)
             moXML.Save(oCryptStream)
+            oCryptStream.Close()
         Catch ex As Exception
             Throw ex
         Finally
