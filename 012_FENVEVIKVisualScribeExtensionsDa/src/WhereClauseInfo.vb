@@ -406,12 +406,24 @@ Public Class WhereClauseInfo
         Protected Overrides Sub FieldRemoved(<Description("The Field that was removed")> ByVal voFieldInfo As Field)
             If List.Contains(voFieldInfo) Then
                 List.Remove(voFieldInfo)
+                pRemoveFieldName(voFieldInfo)
             ElseIf TypeOf voFieldInfo.Col Is ColumnInfoAll Then
                 Dim col As Collection = voFieldInfo.GetAllFields
                 For Each fld As Field In col
+                    If List.Contains(fld) Then pRemoveFieldName(fld)
                     MyBase.FieldRemoved(fld)
                 Next
             End If
+        End Sub
+
+        Private Sub pRemoveFieldName(ByVal voFld As Field)
+            Dim sFieldName As String
+            If voFld.HasFieldAlias Then
+                sFieldName = voFld.FieldAlias
+            Else
+                sFieldName = voFld.Col.EditFieldString
+            End If
+            If mcolFieldNames.Contains(sFieldName) Then mcolFieldNames.Remove(sFieldName)
         End Sub
     End Class
     <Description("Returns a collection of fields by which to be sorted")> _
@@ -1016,7 +1028,7 @@ Public Class WhereClauseInfo
                             sCritText &= (CStr(IIf(sCritText = "", "", ", ")) & sTemp)
 
                         Case OutputMode.FieldListQual
-                            oTableHelper = New DBTable.DataTableHelper(oColumn.Table)
+                            If Not oColumn Is Nothing Then oTableHelper = New DBTable.DataTableHelper(oColumn.Table)
                             sTemp = oInfo.Col.QualifiedSQLString(GenerateFor.ServerManager)
                             sCritText &= (CStr(IIf(sCritText = "", "", ", ")) & sTemp)
                     End Select
@@ -1247,7 +1259,7 @@ Public Class WhereClauseInfo
         Dim oWhereItems As XmlNode = modXML.AddSingleNode(voPropertyXML, "WHEREITEMS")
 
         ' The table selection is saved before the grid rows.
-        moSelFields.Save()
+        SelFields.Save()
         GridRows.Save(oWhereItems)
         ' GroupBy is written after GridRows.Save because Save starts with RemoveAll on this node,
         ' which clears its attributes as well as its children.
@@ -1568,6 +1580,8 @@ Public Class WhereClauseInfo
                     sRes = "Avg"
                 Case Field.GroupByType.Count
                     sRes = "Count"
+                Case Field.GroupByType.CountDistinct
+                    sRes = "CountDistinct"
                 Case Field.GroupByType.First
                     sRes = "First"
                 Case Field.GroupByType.Last
