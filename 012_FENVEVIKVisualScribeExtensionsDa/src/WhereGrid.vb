@@ -87,6 +87,7 @@ Friend Class WhereGrid
                             Select Case True
                                 Case TypeOf oColInfo Is WhereClauseInfo.ColumnInfoTableBase
                                     oTable = DirectCast(oColInfo, WhereClauseInfo.ColumnInfoTableBase).Table
+                                    If Not oTable Is Nothing AndAlso Not cTable.Contains(oTable.TableName) Then oTable = Nothing
                                 Case Else
                                     oTable = Nothing
                                     bIsAll = True
@@ -655,7 +656,7 @@ Friend Class WhereGrid
                     End If
                     ' A plain "Group By" on a ".*" row leaves only the name and the total: Show is
                     ' cleared and every other cell is emptied.
-                    If e.ProposedValue IsNot DBNull.Value AndAlso e.ProposedValue = GROUP_BY AndAlso CStr(e.Row(0)).EndsWith(".*") Then
+                    If e.ProposedValue IsNot DBNull.Value AndAlso e.ProposedValue = GROUP_BY AndAlso e.Row(0) IsNot DBNull.Value AndAlso CStr(e.Row(0)).EndsWith(".*") Then
                         For nCol As Integer = 0 To moGridTable.Columns.Count - 1
                             Select Case nCol
                                 Case 0, GridColumns.GroupBy
@@ -714,10 +715,10 @@ Friend Class WhereGrid
         Try
 
             moMDInfo = Me.HitTest(e.X, e.Y)
-            ' Only a press whose hit type is TopLeftHeader arms a drag.
-            If moMDInfo.Type = DataGridViewHitTestType.TopLeftHeader Then
+            ' Only a press whose hit type is RowHeader arms a drag.
+            If moMDInfo.Type = DataGridViewHitTestType.RowHeader Then
                 Try
-                    Me.CurrentCell = Me(moMDInfo.ColumnIndex, moMDInfo.RowIndex)
+                    Me.CurrentCell = Me(0, moMDInfo.RowIndex)
                 Catch exNull As NoNullAllowedException
                 End Try
             End If
@@ -734,7 +735,7 @@ Friend Class WhereGrid
             ' every move, so one press starts at most one drag.
             If Not moMDInfo Is Nothing Then
                 If Not Me.DataSource Is Nothing Then
-                    If moMDInfo.Type = DataGridViewHitTestType.TopLeftHeader Then
+                    If moMDInfo.Type = DataGridViewHitTestType.RowHeader Then
                         Dim oView As DataView = DirectCast(Me.DataSource, DataView)
                         If moMDInfo.RowIndex < oView.Count Then
                             Dim nRowDrag As DataRowView = oView(moMDInfo.RowIndex)
@@ -757,7 +758,7 @@ Friend Class WhereGrid
             If Not nDragRow Is Nothing Then
                 Dim pt As Point = Me.PointToClient(New Point(e.X, e.Y))
                 Dim hti As DataGridView.HitTestInfo = Me.HitTest(pt.X, pt.Y)
-                If Not hti.Equals(DataGridView.HitTestInfo.Nowhere) AndAlso hti.Type = DataGridViewHitTestType.TopLeftHeader Then
+                If Not hti.Equals(DataGridView.HitTestInfo.Nowhere) AndAlso hti.Type = DataGridViewHitTestType.RowHeader Then
                     Me.CurrentCell = Me(0, hti.RowIndex)
                     e.Effect = DragDropEffects.Move
                 Else
