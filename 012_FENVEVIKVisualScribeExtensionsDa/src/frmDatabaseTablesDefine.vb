@@ -153,7 +153,9 @@ Friend Class frmDatabaseTablesDefine
 
                 ' The image is kept before blinking starts, because the timer sets
                 ' cmdWarning.Image to Nothing on every other tick.
-                moWarningImage = cmdWarning.Image
+                If Not cmdWarning.Image Is Nothing Then
+                    moWarningImage = cmdWarning.Image
+                End If
                 tmrWarning.Enabled = True
                 cmdWarning.Visible = True
             End If
@@ -283,6 +285,8 @@ Friend Class frmDatabaseTablesDefine
     Private Sub pGetDBConnection()
         ' Any error in these two assignments is ignored rather than raised.
         On Error Resume Next
+        moDB = Nothing
+        moDBInfo = Nothing
         moDBInfo = moInfo.DBConnection
         moDB = moDBInfo.DatabaseConnection
     End Sub
@@ -662,6 +666,7 @@ Friend Class frmDatabaseTablesDefine
                 ucEditTables.Visible = True
                 ' The old control is removed only after the new one is shown.
                 oold.Parent.Controls.Remove(oold)
+                oold.Dispose()
                 oold = Nothing
             End If
         Catch ex As Exception
@@ -790,9 +795,11 @@ Friend Class frmDatabaseTablesDefine
                     ovarname = New DBTable.DataTableName
                     otableHelper = New DBTable.DataTableHelper(otable)
                     ovarname.SetTableName(otableHelper)
+                    Dim osOldName As String = otableHelper.TableName
+                    Dim osOldOwner As String = otableHelper.Owner
+                    Dim osOldDBName As String = otableHelper.DBName
 
                     Try
-                        pRemoveFKs(otable)
                         ' The old table is renamed and its owner and DB name cleared before
                         ' the import, so that ResolveTable finds the newly imported table
                         ' rather than the old one under the same name.
@@ -815,12 +822,14 @@ Friend Class frmDatabaseTablesDefine
                                 ' The old table is removed only after the new one has taken
                                 ' its location; that removal also drops it from the DataSet
                                 ' through moTablesList_TableRemoved.
+                                pRemoveFKs(otable)
                                 moTables.Tables.Remove(otable)
                             End If
                         End If
                     Finally
                         ucEditTables.AnswerEvents()
                         ucEditTables.SelectTable(onew)
+                        pRestoreTableName(otable, osOldName, osOldOwner, osOldDBName)
                     End Try
 
                     If Not onew Is Nothing Then
@@ -923,6 +932,9 @@ Friend Class frmDatabaseTablesDefine
             Dim onew As DataTable
             Dim otableHelper As DBTable.DataTableHelper
             Dim oloc As Point
+            Dim osOldName As String = ""
+            Dim osOldOwner As String = ""
+            Dim osOldDBName As String = ""
 
             ovartabs = poGetTablesAndViews()
 
@@ -979,6 +991,9 @@ Friend Class frmDatabaseTablesDefine
 
                             ovartabImport = New DBTable.DataTableName
                             otableHelper = New DBTable.DataTableHelper(otable)
+                            osOldName = otableHelper.TableName
+                            osOldOwner = otableHelper.Owner
+                            osOldDBName = otableHelper.DBName
                             ovartabImport.SetTableName(otableHelper)
 
                             pRemoveFKs(otable)
@@ -998,6 +1013,7 @@ Friend Class frmDatabaseTablesDefine
                                     moTables.Tables.Remove(otable)
                                 End If
                             End If
+                            pRestoreTableName(otable, osOldName, osOldOwner, osOldDBName)
 
 
                             ocolTablesToRefresh.Remove(1)
@@ -1006,6 +1022,7 @@ Friend Class frmDatabaseTablesDefine
                     Catch ex As Exception
                         ' The error is logged and rethrown to the outer Catch, which shows it;
                         ' the Finally first restores events and visibility of the layout.
+                        pRestoreTableName(otable, osOldName, osOldOwner, osOldDBName)
                         LogAndThrow(ex)
                     Finally
                         ucEditTables.AnswerEvents()
@@ -1026,6 +1043,21 @@ Friend Class frmDatabaseTablesDefine
         Finally
             Cursor = ocurs
         End Try
+    End Sub
+
+    ''' <summary>
+    ''' A table still in the list after a refresh attempt gets its name, owner and DB name back.
+    ''' </summary>
+    Private Sub pRestoreTableName(ByVal voTable As DataTable, ByVal vsName As String, ByVal vsOwner As String, ByVal vsDBName As String)
+        Dim otableHelper As DBTable.DataTableHelper
+
+        If Not voTable Is Nothing AndAlso moTables.Tables.Contains(voTable) Then
+            otableHelper = New DBTable.DataTableHelper(voTable)
+            otableHelper.TableName = vsName
+            otableHelper.Owner = vsOwner
+            otableHelper.DBName = vsDBName
+            ucEditTables.RefreshTable(voTable)
+        End If
     End Sub
 
     Private Sub mnuTableShowData_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuTableShowData.Click, cmdShowContents.Click
