@@ -89,14 +89,19 @@ Partial Friend Class frmEditFieldMap
                         e.Graphics.DrawLine(colpen, ptLeftEnd, ptRightEnd)
 
                         'Draw the endpoints
-                        e.Graphics.FillEllipse(New SolidBrush(colpen.Color), ptLeftEnd.X - ((ENDSIZE + 1) \ 2), ptLeftEnd.Y - ((ENDSIZE + 1) \ 2), ENDSIZE, ENDSIZE)
-                        e.Graphics.FillEllipse(New SolidBrush(colpen.Color), ptRightEnd.X - ((ENDSIZE + 1) \ 2), ptRightEnd.Y - ((ENDSIZE + 1) \ 2), ENDSIZE, ENDSIZE)
+                        Using brEnd As New SolidBrush(colpen.Color)
+                            e.Graphics.FillEllipse(brEnd, ptLeftEnd.X - ((ENDSIZE + 1) \ 2), ptLeftEnd.Y - ((ENDSIZE + 1) \ 2), ENDSIZE, ENDSIZE)
+                            e.Graphics.FillEllipse(brEnd, ptRightEnd.X - ((ENDSIZE + 1) \ 2), ptRightEnd.Y - ((ENDSIZE + 1) \ 2), ENDSIZE, ENDSIZE)
+                        End Using
 
                     End If
                 Next
             End If
         Catch ex As Exception
             ShowError(ex, "")
+        Finally
+            penBlack.Dispose()
+            penGrey.Dispose()
         End Try
     End Sub
 
