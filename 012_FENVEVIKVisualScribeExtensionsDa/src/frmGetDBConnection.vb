@@ -371,6 +371,7 @@ Friend Class frmGetDBConnection
                 If lsConStr <> "" AndAlso lsConStr <> loDBItem.ConnectionStr Then
                     loDBItem.ConnectionStr = lsConStr
                     moInfo.ConnectionList.Save()
+                    lvConnection.SelectedItems(0).SubItems(1).Text = lsConStr
                 End If
             End If
         Catch ex As Exception
