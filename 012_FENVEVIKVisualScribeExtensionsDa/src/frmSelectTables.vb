@@ -351,6 +351,7 @@ Friend Class frmSelectTables
             Me.Close()
 
         Catch ex As Exception
+            moDataSet = Nothing
             ShowError(ex, "")
         Finally
             Me.Cursor = vlCursor
