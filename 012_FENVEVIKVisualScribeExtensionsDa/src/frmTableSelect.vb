@@ -64,11 +64,14 @@ Partial Public Class frmTableSelect
         Dim lsComp As String
 
         moDB.Open()
-        ' The restriction array filters on TABLE_TYPE only, so views and system tables are left
-        ' out. Column 2 of each row is TABLE_NAME.
-        oTables = moDB.GetOleDbSchemaTable(OleDb.OleDbSchemaGuid.Tables, _
-                    New Object() {Nothing, Nothing, Nothing, "TABLE"})
-        moDB.Close()
+        Try
+            ' The restriction array filters on TABLE_TYPE only, so views and system tables are left
+            ' out. Column 2 of each row is TABLE_NAME.
+            oTables = moDB.GetOleDbSchemaTable(OleDb.OleDbSchemaGuid.Tables, _
+                        New Object() {Nothing, Nothing, Nothing, "TABLE"})
+        Finally
+            moDB.Close()
+        End Try
 
         cmbTables.Items.Clear()
 
@@ -189,7 +192,7 @@ Partial Public Class frmTableSelect
 
                 lbWorkAroundProblems = True
                 loTable = moDB.GetOleDbSchemaTable(OleDb.OleDbSchemaGuid.Columns, _
-                            New Object() {Nothing, Nothing, vsTableName, Nothing})
+                            New Object() {Nothing, Nothing, vsTableName.Trim("["c, "]"c), Nothing})
 
                 ' Closed before the recursive call, which opens the connection again and would
                 ' fail on one that is already open.
