@@ -88,12 +88,14 @@ Friend Class frmWizard
             Throw New ApplicationException("Unable to find next page")
          End If
 
-         With CType(mucCurPage, Control)
-            ' Hidden rather than removed, so Prev can show it again.
-            .Visible = False
-         End With
+         Dim oPrevPage As IHelpPage = mucCurPage
 
          pShowPage(oNextPage)
+
+         With CType(oPrevPage, Control)
+            ' Hidden rather than removed, so Prev can show it again.
+            If mucCurPage IsNot oPrevPage Then .Visible = False
+         End With
 
       Catch ex As Exception
          modError.ShowError(ex)
@@ -107,6 +109,8 @@ Friend Class frmWizard
          Me.cmdPrev.Focus()
 
          Me.pnlMain.Controls.Remove(CType(mucCurPage, Control))
+         RemoveHandler mucCurPage.NextAvailable, AddressOf Page_NextAvailable
+         CType(mucCurPage, Control).Dispose()
          ' Pops the current page. Next is re-enabled because the revealed page was already passed.
          mcolPages.Remove(mcolPages.Count)
          mucCurPage = CType(mcolPages.Item(mcolPages.Count), IHelpPage)
