@@ -15,8 +15,8 @@ Public Class ucOLEDBDisplay
         Dim oDBConn As DBConnectionInfo
 
         Try
-            ' Any failure here, including a failed cast, only blanks lblMain. The other labels and
-            ' the panel's visibility keep their previous state.
+            ' Any failure here, including a failed cast, blanks lblMain and hides the details panel.
+            ' The other labels keep their previous state.
             oDBConn = CType(voNode.ValueObject(), DBConnectionInfo)
             If Not oDBConn.IsConnected Then
                 Me.lblMain.Text = "(Not connected)"
@@ -37,6 +37,7 @@ Public Class ucOLEDBDisplay
             pnlConnected.Visible = True
         Catch
             Me.lblMain.Text = ""
+            pnlConnected.Visible = False
         End Try
     End Sub
 
