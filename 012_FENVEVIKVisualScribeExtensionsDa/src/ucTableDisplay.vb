@@ -82,7 +82,7 @@ Public Class ucTableDisplay
         End If
     End Sub
 
-    Private Sub dgTable_Resize(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub dgTable_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles dgTable.Resize
         Try
             pSizeCols()
         Catch ex As Exception
