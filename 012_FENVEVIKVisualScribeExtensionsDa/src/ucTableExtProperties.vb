@@ -59,6 +59,7 @@ Partial Public Class ucTableExtProperties
         If loCols.Contains("Default") Then
             ' Concatenating with "" turns DBNull into an empty string for the text box.
             Me.txtDefault.Text = CStr(voRow("Default") & "")
+            pnlDefaultValue.Visible = Not (mbAllowIdentity And chkIdentity.Checked)
         Else
             pnlDefaultValue.Visible = False
         End If
