@@ -579,7 +579,7 @@ Friend Class ucTablesLayout
 
             ' Handles a column dropped onto another column. It either creates a new key, replaces
             ' a single-column key, or extends a multi-column key between the same two tables.
-            If TypeOf e.Column Is WhereClauseInfo.ColumnInfoSingle AndAlso TypeOf e.Column Is WhereClauseInfo.ColumnInfoSingle Then
+            If TypeOf e.Column Is WhereClauseInfo.ColumnInfoSingle AndAlso TypeOf e.ToColumn Is WhereClauseInfo.ColumnInfoSingle Then
 
                 Dim lctFirstCol As WhereClauseInfo.ColumnInfoSingle = CType(e.Column, WhereClauseInfo.ColumnInfoSingle)
                 Dim lctSecondCol As WhereClauseInfo.ColumnInfoSingle = CType(e.ToColumn, WhereClauseInfo.ColumnInfoSingle)
@@ -784,7 +784,7 @@ Friend Class ucTablesLayout
         Try
             For Each lvEntry As DictionaryEntry In mcolCntrols
                 ucTable = CType(lvEntry.Value, ucDisplayTable)
-                ucTable.AllowColumnDrop = True
+                ucTable.AllowColumnDrop = AllowColumnDrop
             Next
         Catch ex As Exception
             ShowError(ex, "")
@@ -877,6 +877,7 @@ Friend Class ucTablesLayout
             ' filled. The base background painting is not called.
             Dim linGrBrush As System.Drawing.Drawing2D.LinearGradientBrush = New System.Drawing.Drawing2D.LinearGradientBrush(Me.DisplayRectangle, System.Drawing.Color.WhiteSmoke, System.Drawing.Color.Gray, 45)
             .FillRectangle(linGrBrush, pevent.ClipRectangle)
+            linGrBrush.Dispose()
         End With
 
     End Sub
@@ -1212,6 +1213,10 @@ Friend Class ucTablesLayout
                 Dim loStrFormat As New StringFormat(StringFormatFlags.DirectionVertical)
                 loSize = g.MeasureString("8", lofont, 100, loStrFormat)
                 g.DrawString("8", lofont, loBrush, (moP3.X + moP4.X - loSize.Width) / 2, moP4.Y - loSize.Height, loStrFormat)
+                loStrFormat.Dispose()
+                lofont.Dispose()
+                loPenNormal.Dispose()
+                loPenSelected.Dispose()
 
 
             End Sub
@@ -1239,6 +1244,7 @@ Friend Class ucTablesLayout
                     g.FillPolygon(ltBrush, New Point() {ltBottom, voPt1, ltTop})
 
                 End If
+                ltBrush.Dispose()
 
             End Sub
 
