@@ -11,13 +11,14 @@ Public Class ucWhereClauseDesignControl
     Private moDesign As WhereClauseDesignTimeSettings
 
     Private Sub chkAllowOr_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles chkAllowOr.CheckedChanged
-        ' With Resume Next, a failing Save does not stop DataChanged from being raised.
+        ' Resume Next covers the assignment only; a failing Save propagates and DataChanged is not raised.
         On Error Resume Next
 
         ' moDesign is Nothing until Init runs, so changes made before then are not saved.
         If Not moDesign Is Nothing Then
             moDesign.AllowOr = chkAllowOr.Checked()
 
+            On Error GoTo 0
             moDesign.Save()
 
             RaiseEvent DataChanged(Me, e)
@@ -73,6 +74,7 @@ Public Class ucWhereClauseDesignControl
         If Not moDesign Is Nothing Then
             moDesign.AllowFreeFormFields = chkFreeForm.Checked()
 
+            On Error GoTo 0
             moDesign.Save()
 
             RaiseEvent DataChanged(Me, e)
