@@ -44,13 +44,13 @@ jExit:
     Public Overrides Function MergeMenu() As System.Windows.Forms.MenuItem
 
         Try
-            MyBase.MergeMenu()
+            MergeMenu = MyBase.MergeMenu()
         Catch ex As Exception
             ShowError(ex, "")
+            ' Returns Nothing when the base merge fails. Otherwise the item built by the base call
+            ' is passed on.
+            MergeMenu = Nothing
         End Try
-        ' Returns Nothing whether or not the base merge succeeded. The item built by the base call
-        ' is not passed on.
-        MergeMenu = Nothing
 
     End Function
 
