@@ -14,7 +14,9 @@ Friend Partial Class LineCoords
         Dim poEnd As Point
         pGetPoints(voOffSet, poBeginning, poEnd)
 
-        voGraphics.DrawLine(New Pen(CType(IIf(bSelected, Color.Blue, Color.Black), Color), CSng(IIf(vbSelected, SEL_THICKNESS, THICKNESS))), poBeginning.X, poBeginning.Y, poEnd.X, poEnd.Y)
+        Using poPen As New Pen(CType(IIf(bSelected, Color.Blue, Color.Black), Color), CSng(IIf(vbSelected, SEL_THICKNESS, THICKNESS)))
+            voGraphics.DrawLine(poPen, poBeginning.X, poBeginning.Y, poEnd.X, poEnd.Y)
+        End Using
     End Sub
     '______________________________________________________________________________________________________________
 
