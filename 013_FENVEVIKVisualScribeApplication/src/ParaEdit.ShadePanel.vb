@@ -123,6 +123,7 @@ Imports System.Windows.Forms.Design
             bBack = New Rectangle(0, 0, Me.Width, Me.Height)
             bGrad = New LinearGradientBrush(bBack, Color1, Color2, GradientMode)
             e.Graphics.FillRectangle(bGrad, e.ClipRectangle)
+            bGrad.Dispose()
 
             ' With PictureSize None only picImage.Left is kept (2 by default), so the caption
             ' still shifts right by that much.
@@ -148,11 +149,15 @@ Imports System.Windows.Forms.Design
                         CaptionLocation = New Point(0, CInt((Me.Height - oSize.Height) / 2))
                     End If
 
-                    e.Graphics.DrawString(msCaption, Me.Font, New SolidBrush(Me.ForeColor), CaptionLocation.X + nLeftMargin, CaptionLocation.Y) 'Added Left Margin because of Image Being Placed Here, otherwise the image overwrites the text
+                    Using oBrush As New SolidBrush(Me.ForeColor)
+                        e.Graphics.DrawString(msCaption, Me.Font, oBrush, CaptionLocation.X + nLeftMargin, CaptionLocation.Y) 'Added Left Margin because of Image Being Placed Here, otherwise the image overwrites the text
+                    End Using
                 Else
                     ' Vertical text is drawn at a fixed point and ignores CaptionAlign and the
                     ' picture margin.
-                    e.Graphics.DrawString(msCaption, Me.Font, New SolidBrush(Me.ForeColor), New PointF(0, 5), New StringFormat(StringFormatFlags.DirectionVertical))
+                    Using oBrush As New SolidBrush(Me.ForeColor), oFormat As New StringFormat(StringFormatFlags.DirectionVertical)
+                        e.Graphics.DrawString(msCaption, Me.Font, oBrush, New PointF(0, 5), oFormat)
+                    End Using
                 End If
             End If
 
@@ -231,6 +236,9 @@ Imports System.Windows.Forms.Design
                         e.Graphics.DrawLine(pPen, rngBorder.X + 1, pTitleTop, rngBorder.X + rngBorder.Width - 1, pTitleTop)
 
                 End Select
+
+                pPen.Dispose()
+                pDoublePen.Dispose()
 
             Next oDrawnButton
 
@@ -452,15 +460,16 @@ Imports System.Windows.Forms.Design
 
         For Each oDrawnButton As DrawnButton In mcolButtons
 
-            Dim gpButton As New GraphicsPath
+            Using gpButton As New GraphicsPath
 
-            gpButton.AddRectangle(oDrawnButton.Shape)
+                gpButton.AddRectangle(oDrawnButton.Shape)
 
-            ' The first button whose box contains the pointer wins.
-            If gpButton.IsVisible(e.X, e.Y) Then
-                nNewOver = oDrawnButton.nType
-                Exit For
-            End If
+                ' The first button whose box contains the pointer wins.
+                If gpButton.IsVisible(e.X, e.Y) Then
+                    nNewOver = oDrawnButton.nType
+                    Exit For
+                End If
+            End Using
 
         Next oDrawnButton
 
