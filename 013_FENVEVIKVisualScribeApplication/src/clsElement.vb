@@ -272,7 +272,7 @@ Friend Class clsElement
 
             ' Subtracting half a node centres it horizontally on the display's input X. The
             ' division gives a Double, which is rounded back to Integer for the Point.
-            loNode.Location = New Point(moRealLocation.X + loIOPos.X - mnNodeSize / 2, moRealLocation.Y + loIOPos.Y)
+            loNode.Location = New Point(moRealLocation.X + loIOPos.X - mnNodeSize / 2, moRealLocation.Y + mnTop + loIOPos.Y - mnNodeSize)
 
             loNode.Size = New Size(mnNodeSize, mnNodeSize)
         Next
@@ -281,7 +281,7 @@ Friend Class clsElement
 
             loIOPos = moElemDisplay.OutputPos(lnIndex)
 
-            ' Unlike inputs, outputs are shifted by mnTop, the same shift applied to the control.
+            ' As with inputs, outputs are shifted by mnTop, the same shift applied to the control.
             loNode.Location = New Point(moRealLocation.X + loIOPos.X - mnNodeSize / 2, moRealLocation.Y + mnTop + loIOPos.Y)
 
             loNode.Size = New Size(mnNodeSize, mnNodeSize)
