@@ -13,7 +13,7 @@ Friend Class clsSettingsManager
 
     Public Shared Function Load() As clsAppSettings
         Dim oSer As XmlSerializer
-        Dim mfrRead As System.IO.FileStream
+        Dim mfrRead As System.IO.FileStream = Nothing
         Dim oSettings As clsAppSettings
         ' Any failure, such as a missing file or unreadable or malformed XML, yields default
         ' settings. Nothing reaches the caller.
@@ -26,6 +26,7 @@ Friend Class clsSettingsManager
             mfrRead = Nothing
 
         Catch ex As Exception
+            If mfrRead IsNot Nothing Then mfrRead.Close()
             oSettings = New clsAppSettings()
         End Try
         Return oSettings
@@ -46,8 +47,11 @@ Friend Class clsSettingsManager
             System.IO.File.SetAttributes(msFile, IO.FileAttributes.Normal)
         End If
         mfrWrite = New System.IO.StreamWriter(msFile)
-        oSer.Serialize(mfrWrite, voSettings)
-        mfrWrite.Close()
+        Try
+            oSer.Serialize(mfrWrite, voSettings)
+        Finally
+            mfrWrite.Close()
+        End Try
         mfrWrite = Nothing
 
     End Sub
