@@ -275,9 +275,12 @@ Friend Class frmDefaultOutputViewer
         ' Create a file to write to.
         textWriter = File.CreateText(sFileName)
 
-        ' This writes the Script text, while the tab displays ScriptXML.
-        textWriter.Write(moRes.Script(vnScript).Script)
-        textWriter.Close()
+        Try
+            ' This writes the Script text, while the tab displays ScriptXML.
+            textWriter.Write(moRes.Script(vnScript).Script)
+        Finally
+            textWriter.Close()
+        End Try
 
         ' The file has already been written here, so a failed tab lookup or status update is
         ' ignored.
@@ -540,7 +543,9 @@ Friend Class frmDefaultOutputViewer
 
         Try
             For lnScript = 1 To moDoc.OutputMap.Outputs
-                pSave(lnScript)
+                If Not moRes.Script(lnScript) Is Nothing Then
+                    pSave(lnScript)
+                End If
             Next
         Catch ex As System.Exception
             ShowError(ex, "Script Saving Error")
