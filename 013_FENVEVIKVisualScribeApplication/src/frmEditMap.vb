@@ -129,7 +129,7 @@ Friend Class frmEditMap
                         ' The bound is read once, and the loop exits as soon as the input is
                         ' moved, so removing a node inside this loop does not skip or overrun
                         ' items.
-                        For nSub = 0 To nUnassigned.LastNode.Index
+                        For nSub = 0 To nUnassigned.Nodes.Count - 1
                             nInp = nUnassigned.Nodes.Item(nSub)
                             ' Both tags are compared as strings because the input tag holds a
                             ' Short while nInpOut is a separate value. Comparing the boxed objects
@@ -149,6 +149,7 @@ Friend Class frmEditMap
     End Sub
 
     Private Sub pSelectNode()
+        Dim bChanged As Boolean = mbChanged
         ' A current index of 0 or one past the end, such as after a delete, is reset to 0 and the
         ' name box is hidden.
         If mnCurInp > 0 And mnCurInp <= moMap.Inputs Then
@@ -166,6 +167,7 @@ Friend Class frmEditMap
             pnlOutputName.Visible = False
             mnCurOut = 0
         End If
+        mbChanged = bChanged
     End Sub
 #End Region
 
