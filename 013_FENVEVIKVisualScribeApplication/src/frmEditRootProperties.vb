@@ -29,6 +29,9 @@ Friend Class frmEditRootProperties
         pRefreshProperties()
 
         Me.ShowDialog(voParent)
+
+        moSnapShot = Nothing
+        moUndo = Nothing
     End Sub
 
     Private Sub cmdNew_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdNew.Click
