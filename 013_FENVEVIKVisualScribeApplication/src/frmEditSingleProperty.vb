@@ -25,6 +25,8 @@ Friend Class frmEditSingleProperty
         moSnapShot = moUndo.GetSnapShot(moVarDef)
         pRefreshProperties()
         Me.ShowDialog(voParent)
+        moSnapShot = Nothing
+        moUndo = Nothing
     End Sub
 
     Private Sub pRefreshProperties()
