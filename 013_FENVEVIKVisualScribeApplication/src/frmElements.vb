@@ -822,7 +822,7 @@ Friend Class frmElements
                         Else
                             'Do nothing: not allowed
                         End If
-                    Case (loElem.ParentElements Is moElements) And (loElemTarget Is loElem.ParentElements.ParentElement)
+                    Case (loElem.ParentElements Is moElements) AndAlso (loElemTarget Is loElem.ParentElements.ParentElement)
                         If Not (e.Input) And Not (e.FromElementInput) Then
                             moElements.ElementOutputLink(loElemTarget.Template.Outputs.ItemFromKey(e.NodeKey).Name) = loElem.OutputNode(loElem.Template.Outputs.ItemFromKey(e.FromNodeKey).Name)
                             uWorkArea.RefreshAll(-1)
@@ -856,7 +856,7 @@ Friend Class frmElements
         Dim loTag As TreeNodeTag
         If e.Data.GetDataPresent(DataFormats.Text) Then
             lsData = e.Data.GetData(DataFormats.Text).ToString
-            Select Case lsData.Substring(0, 9)
+            Select Case Mid$(lsData, 1, 9)
                 Case "NEW_ELEM:"
                     e.Effect = DragDropEffects.Copy
             End Select
@@ -1791,6 +1791,7 @@ Friend Class frmElements
                     End If
                 End With
             Next
+            loErrorRgn.Dispose()
 
             pShowSelection(moSelection)
 
