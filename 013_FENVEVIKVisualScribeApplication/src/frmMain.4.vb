@@ -83,8 +83,8 @@ Partial Friend Class frmMain
         'If loading a project which no longer 
         'contains the root element then 
         'we need to close all the forms
-        Dim i As Integer
-        For i = 0 To UBound(Me.MdiChildren)
+        Dim i As Integer = 0
+        While i <= UBound(Me.MdiChildren)
             Dim ofrm As Form = Me.MdiChildren(i)
             If TypeOf ofrm Is frmElements Then
                 Dim ofrmElem As frmElements = ofrm
@@ -101,7 +101,8 @@ Partial Friend Class frmMain
                     End If
                 End If
             End If
-        Next
+            i += 1
+        End While
     End Sub
 
 
@@ -184,10 +185,13 @@ Partial Friend Class frmMain
                         ' The snapshot is taken before MenuClick, so the undo entry holds the
                         ' state from before the edit.
                         vousnap = moUndo.GetSnapShot(voControlIdentifier.Element, ProjectUndo.ElementSnapShotType.WholeElement)
-                        voMeny.MenuClick()
-                        ' The handler is removed again right after MenuClick, so the control
-                        ' only reports status messages for the length of this click.
-                        RemoveHandler voMeny.StatusMessage, AddressOf moDoc_StatusMessage
+                        Try
+                            voMeny.MenuClick()
+                        Finally
+                            ' The handler is removed again right after MenuClick, so the control
+                            ' only reports status messages for the length of this click.
+                            RemoveHandler voMeny.StatusMessage, AddressOf moDoc_StatusMessage
+                        End Try
                         pUnloadPropertyControl(False)
                         voControlIdentifier.Element.PropertyDataChanged()
 
