@@ -164,7 +164,7 @@ Partial Friend Class frmMain
         Dim loElemForm As frmElements
         loElemForm = CType(sender, frmElements)
         pCloseElementsForm(loElemForm.ContainerKey)
-        If moCurUndoForm Is sender Then moCurrentMenu = Nothing
+        If moCurUndoForm Is sender Then moCurUndoForm = Nothing
     End Sub
 
 #End Region
