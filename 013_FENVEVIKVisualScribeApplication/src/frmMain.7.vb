@@ -59,7 +59,7 @@ Friend Class StringCodedBinary
     Private moString As System.IO.TextWriter
     ''' <summary>
     ''' 2 to the power of the bits held in mnLeftOver, lowest bits first. Int16 is enough: it peaks
-    ''' at 4096 on write and 8192 on read.
+    ''' at 4096 on write and on read.
     ''' </summary>
     Private mnBytePos As Int16 = 1
     Private mnLeftOver As Integer = 0
@@ -135,10 +135,10 @@ Friend Class StringCodedBinary
     Public Overrides Function ReadByte() As Integer
         Dim b As Integer
         Dim i As Integer
-        ' Reads characters until more than 8 bits are held, then returns the low 8. End of text
+        ' Reads characters until at least 8 bits are held, then returns the low 8. End of text
         ' returns -1 and drops any held bits, such as Flush padding. Any character outside
         ' ValidChars, line breaks included, throws.
-        While mnBytePos <= 256
+        While mnBytePos < 256
             i = moStringRead.Read()
             If i = -1 Then Return -1
             Dim c As Char = Chr(i)
