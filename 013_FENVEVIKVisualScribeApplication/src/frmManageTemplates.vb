@@ -130,7 +130,7 @@ Public Class frmManageTemplates
                         ' The column only grows, to the widest name plus 15 pixels; a name
                         ' measuring 80 becomes 95.
                         riWidth = rogrTree.MeasureString(roNode.Name, vlstTemps.Font).Width()
-                        If riWidth > vlstTemps.Columns.Item(0).Width Then
+                        If riWidth + 15 > vlstTemps.Columns.Item(0).Width Then
                             vlstTemps.Columns.Item(0).Width = riWidth + 15
                         End If
 
