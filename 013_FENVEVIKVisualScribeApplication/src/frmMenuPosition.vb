@@ -86,8 +86,9 @@ Friend Class frmMenuPosition
             If loNode Is Nothing Then
                 Me.pnlEdit.Visible = False
             Else
-                moCurMenu = CType(loNode.Tag, MenuPosition)
+                moCurMenu = Nothing
                 Me.txtMenuText.Text = loNode.Text
+                moCurMenu = CType(loNode.Tag, MenuPosition)
                 Me.pnlEdit.Visible = True
                 Me.txtMenuText.Focus()
                 Me.txtMenuText.SelectAll()
