@@ -16,6 +16,7 @@ Friend Class frmSaveAll
         ' Reset both fields so a reused form doesn't carry over the last result.
         mbItems = False
         mcolReturn = Nothing
+        lstSave.Items.Clear()
 
         pPopulateFileList(voDoc)
 
