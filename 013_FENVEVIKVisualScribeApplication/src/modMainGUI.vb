@@ -208,8 +208,21 @@ Friend Module modMainGUI
         AddNewVarDef.Description = vsDescription
     End Function
 
+    Private Declare Function DestroyIcon Lib "user32" (ByVal hIcon As IntPtr) As Boolean
+
     Friend Sub SetFormIcon(ByVal vfrmIcon As Form, ByVal vimlIcons As ImageList, ByVal vnIndex As Integer)
-        vfrmIcon.Icon = System.Drawing.Icon.FromHandle(CType(vimlIcons.Images.Item(vnIndex), System.Drawing.Bitmap).GetHicon())
+        Dim vhIcon As IntPtr = CType(vimlIcons.Images.Item(vnIndex), System.Drawing.Bitmap).GetHicon()
+        Try
+            Using voTmpIcon As System.Drawing.Icon = System.Drawing.Icon.FromHandle(vhIcon)
+                vfrmIcon.Icon = CType(voTmpIcon.Clone(), System.Drawing.Icon)
+            End Using
+        Finally
+            Try
+                DestroyIcon(vhIcon)
+            Catch ex As EntryPointNotFoundException
+                ' No user32 under Mono: the handle is then left to Mono.
+            End Try
+        End Try
     End Sub
 
     ''' <summary>
