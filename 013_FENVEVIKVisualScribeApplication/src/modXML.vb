@@ -24,7 +24,7 @@ Friend Module modXML
         ' For name "Lib", key "id" and value "x" the query is Lib[@id="x"], searching direct
         ' children only.
         voNode = voFromNode.SelectSingleNode( _
-                vsNodeName & "[@" & vsAttribKey & "=""" & vsAttribValue.Replace("""", "&quot;") & """]")
+                vsNodeName & "[@" & vsAttribKey & "=" & XPathLiteral(vsAttribValue) & "]")
 
         If voNode Is Nothing Then
 
@@ -34,6 +34,19 @@ Friend Module modXML
         End If
 
         Return voNode
+
+    End Function
+
+    ' Quotes a value as an XPath string literal.
+    Private Function XPathLiteral(ByVal vsValue As String) As String
+
+        If Not vsValue.Contains("""") Then
+            Return """" & vsValue & """"
+        ElseIf Not vsValue.Contains("'") Then
+            Return "'" & vsValue & "'"
+        Else
+            Return "concat(""" & vsValue.Replace("""", """, '""', """) & """)"
+        End If
 
     End Function
 
