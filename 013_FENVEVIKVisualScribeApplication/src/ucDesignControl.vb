@@ -55,13 +55,13 @@ Friend Class ucDesignControl
 
     Public Sub Init(ByVal voControlType As System.Type)
 
-        ' Removes every child, lblError included, so the new instance is the only child.
+        ' Removes every child, lblError included; lblError is added back beside the new instance.
         Do Until (Me.Controls.Count <= 0)
             Me.Controls.RemoveAt(0)
         Loop
         ' The type needs a parameterless constructor and must derive from Control.
         mucInside = Activator.CreateInstance(voControlType)
-        Me.Controls.AddRange(New Control() {mucInside})
+        Me.Controls.AddRange(New Control() {lblError, mucInside})
 
         ' Disabled so that it takes no input of its own.
         mucInside.Enabled = False
@@ -125,6 +125,8 @@ Friend Class ucDesignControl
         graph.DrawRectangle(pen, New Rectangle(0, 0, BORDER_MARGIN, Me.Height))
         graph.DrawRectangle(pen, New Rectangle(0, Me.Height - BORDER_MARGIN, Me.Width, BORDER_MARGIN))
         graph.DrawRectangle(pen, New Rectangle(Me.Width - BORDER_MARGIN, 0, BORDER_MARGIN, Me.Height))
+        pen.Dispose()
+        Brush.Dispose()
     End Sub
 
     ''' <summary>
@@ -143,6 +145,11 @@ Friend Class ucDesignControl
         MyBase.OnMouseDown(e)
         RaiseEvent SelectControl(Me)
         mbMouseDown = True
+    End Sub
+
+    Protected Overrides Sub OnMouseUp(ByVal e As System.Windows.Forms.MouseEventArgs)
+        MyBase.OnMouseUp(e)
+        mbMouseDown = False
     End Sub
 
     ''' <summary>
