@@ -122,6 +122,12 @@ Friend Class ucElementNode
         MyBase.OnMouseDown(e)
     End Sub
 
+    Protected Overrides Sub OnMouseUp(ByVal e As System.Windows.Forms.MouseEventArgs)
+        ' Releasing the button without moving disarms the drag.
+        mbMouseDown = False
+        MyBase.OnMouseUp(e)
+    End Sub
+
     Protected Overrides Sub OnMouseMove(ByVal e As System.Windows.Forms.MouseEventArgs)
         If mbMouseDown Then
             mbMouseDown = False
@@ -272,6 +278,10 @@ Friend Class ucElementNode
                 g.DrawLine(p2, 0, 0, lnWidth, 0)
             End If
 
+            p1.Dispose()
+            p2.Dispose()
+            notUsed.Dispose()
+            brush2.Dispose()
         End With
         oColors = Nothing
     End Sub
