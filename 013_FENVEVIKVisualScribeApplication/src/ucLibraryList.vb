@@ -130,7 +130,6 @@ Friend Class ucLibraryList
                             loNode.Text = loLib.DisplayName
                         End If
                         If DisplayTemplates Then
-                            pCleanUpTemplates()
                             pShowLibrary(loLib, loNode)
                         End If
                     End If
@@ -571,6 +570,7 @@ Friend Class ucLibraryList
 	Private Sub pShowTemplates(ByVal voTemplates As FENVEVIK.VisualScribe.Engine.ScriptTemplates, ByVal voTemplatesNode As TreeNode)
 		' Every collection shown here is recorded so pCleanUpTemplates can detach Reloaded later.
 		mcolTemplates.Add(voTemplates)
+		RemoveHandler voTemplates.Reloaded, AddressOf Templates_Reload
 		AddHandler voTemplates.Reloaded, AddressOf Templates_Reload
 		mlstSort.Items.Clear()
 		' Skips the internal library's first template, matching the count test in pShowLibrary.
