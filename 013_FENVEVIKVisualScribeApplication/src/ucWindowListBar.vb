@@ -127,6 +127,9 @@ Friend Class ucWindowListBar
         Do Until mcolControls.Count = 0
             loChildItem = CType(mcolControls(1), ChildItem)
             sp3D.Controls.Remove(loChildItem.ChildButton)
+            loChildItem.ChildButton.ContextMenuStrip = Nothing
+            loChildItem.ChildButton.Dispose()
+            loChildItem.ImageList.Dispose()
             mcolControls.Remove(1)
         Loop
 
@@ -223,8 +226,10 @@ Friend Class ucWindowListBar
     ''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
     Private Sub Button_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs)
         Dim loButton As System.Windows.Forms.CheckBox = CType(sender, Windows.Forms.CheckBox)
+        Dim loOldFont As Font = loButton.Font
         If loButton.Checked Then
-            loButton.Font = New Font(loButton.Font, FontStyle.Bold)
+            loButton.Font = New Font(loOldFont, FontStyle.Bold)
+            pDisposeOldFont(loButton, loOldFont)
             Dim loChildItem As ChildItem
             For Each loChildItem In mcolControls
                 If loChildItem.ChildButton Is loButton Then
@@ -240,7 +245,15 @@ Friend Class ucWindowListBar
                 End If
             Next
         Else
-            loButton.Font = New Font(loButton.Font, FontStyle.Regular)
+            loButton.Font = New Font(loOldFont, FontStyle.Regular)
+            pDisposeOldFont(loButton, loOldFont)
+        End If
+    End Sub
+
+    ' A font that was only inherited from the parent belongs to the parent and is kept.
+    Private Sub pDisposeOldFont(ByVal voButton As System.Windows.Forms.CheckBox, ByVal voOldFont As Font)
+        If Not voButton.Parent Is Nothing AndAlso Not voOldFont Is voButton.Parent.Font Then
+            voOldFont.Dispose()
         End If
     End Sub
 
