@@ -200,6 +200,9 @@ Friend Class ucWorkArea
     Private Sub pUnloadParentNodes(ByRef rcolNodes As Collection)
         For Each loElemNode As ucElementNode In rcolNodes
             Me.Controls.Remove(loElemNode)
+            RemoveHandler loElemNode.evLinkNode, AddressOf moElemNode_evLinkNode
+            RemoveHandler loElemNode.evSelect, AddressOf moElemNode_evSelect
+            loElemNode.Dispose()
         Next
         ' ByRef lets the field itself receive the new empty collection after its nodes leave
         ' Controls.
@@ -418,9 +421,11 @@ Friend Class ucWorkArea
         voGraph.SmoothingMode = Drawing.Drawing2D.SmoothingMode.AntiAlias
         voGraph.PixelOffsetMode = Drawing2D.PixelOffsetMode.Half
         Dim loLine As LineCoords
-        For Each loLine In mcolLines
-            loLine.Draw(voGraph, Me.DisplayRectangle.Location, loLine Is moSelectedLine)
-        Next
+        If Not mcolLines Is Nothing Then
+            For Each loLine In mcolLines
+                loLine.Draw(voGraph, Me.DisplayRectangle.Location, loLine Is moSelectedLine)
+            Next
+        End If
 
         ' The border is drawn after the lines, so its margin fill covers line parts outside the
         ' frame.
@@ -500,7 +505,7 @@ Friend Class ucWorkArea
         End If
 
         loLoc = New Point(moLoc.X + moSize.Width, moLoc.Y)
-        loSize = New Size(voArea.Width - (moLoc.X - moSize.Width), moSize.Height)
+        loSize = New Size((voArea.X + voArea.Width) - (moLoc.X + moSize.Width), moSize.Height)
         If loSize.Width > 0 Then
             voGraph.FillRectangle(loBack, New Rectangle(loLoc, loSize))
         End If
@@ -508,7 +513,9 @@ Friend Class ucWorkArea
         ' Smoothing is turned off so the 1-pixel frame and shadow stay sharp.
         voGraph.SmoothingMode = Drawing.Drawing2D.SmoothingMode.None
         voGraph.PixelOffsetMode = PixelOffsetMode.None
-        voGraph.DrawRectangle(New Pen(Color.Black, 1), moBorder)
+        Using loPen As New Pen(Color.Black, 1)
+            voGraph.DrawRectangle(loPen, moBorder)
+        End Using
         ' Drop shadow: 3-pixel bands offset 4 pixels along the bottom and right edges.
         loLoc = New Point(moLoc.X + 4, moLoc.Y + moSize.Height + 1)
         loSize = New Size(moSize.Width, 3)
@@ -516,6 +523,8 @@ Friend Class ucWorkArea
         loLoc = New Point(moLoc.X + moSize.Width + 1, moLoc.Y + 4)
         loSize = New Size(3, moSize.Height)
         voGraph.FillRectangle(loDS, New Rectangle(loLoc, loSize))
+        loBack.Dispose()
+        loDS.Dispose()
 
 
     End Sub
@@ -542,6 +551,7 @@ Friend Class ucWorkArea
             Dim p3 As Point = New Point(p1.X, e.Y)
             Dim p4 As Point = New Point(e.X, e.Y)
 
+            If Not moRubberBand Is Nothing Then moRubberBand.Dispose()
             moRubberBand = New Drawing2D.GraphicsPath()
             ' The corners are listed in perimeter order, so the closed path is a rectangle and not
             ' a crossed shape.
@@ -587,9 +597,10 @@ Friend Class ucWorkArea
         ' The rubber band is drawn before the base paint, so Paint handlers draw on top of it.
         If mbRubberBand Then
             Dim loGr As Graphics = e.Graphics
-            Dim loPen As New Pen(Color.Gray)
-            loPen.DashStyle = Drawing2D.DashStyle.Dash
-            loGr.DrawPath(loPen, moRubberBand)
+            Using loPen As New Pen(Color.Gray)
+                loPen.DashStyle = Drawing2D.DashStyle.Dash
+                loGr.DrawPath(loPen, moRubberBand)
+            End Using
         End If
 
         MyBase.OnPaint(e)
