@@ -134,6 +134,9 @@ Public Class SQLSelectDataInfo : Inherits DBTableInfo
                         ' Any failure during Fill surfaces as a QueryException that keeps the
                         ' provider's message.
                         Throw New SQLSelectDataInfo.QueryException(ex)
+                    Finally
+                        oDataAdapter.Dispose()
+                        oCmd.Dispose()
                     End Try
                     ' "Record" must match the table name used in both Fill calls.
                     moTable = oData.Tables("Record")
