@@ -66,7 +66,7 @@ Friend Class StringCodedBinary : Inherits MemoryStream
             If lnByte = -1 Then Exit For
             buffer(lnCount) = lnByte
         Next
-        Return lnCount
+        Return lnCount - offset
     End Function
     Public Overrides Function ReadByte() As Int32
         Dim lnByte As Int32
