@@ -91,8 +91,8 @@ Public Class StdBoolean
             Case "NOT"
                 voScript.ScriptWrite(CStr((Not lbValue)))
             Case Else
-                ' Unknown names write this text into the output; no ScriptError is raised.
-                voScript.ScriptWrite("Unrecognised function name")
+                ' Unknown names are reported as a script error.
+                voScript.ScriptError("Unrecognised function name")
         End Select
     End Sub
 
