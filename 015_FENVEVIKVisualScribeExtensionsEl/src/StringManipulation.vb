@@ -146,7 +146,7 @@ Public Class StringManipulation
 
                    ' The pad is doubled until it alone covers the target width, so a
                    ' multi-character pad repeats as a whole.
-                   Do While lsPad.Length < liLen
+                   Do While lsPad.Length > 0 AndAlso lsPad.Length < liLen
                        lsPad = lsPad & lsPad
                    Loop
 
@@ -170,7 +170,7 @@ Public Class StringManipulation
                    liLen = Val(larParams.Item(1))
                    lsVal = CStr(larParams.Item(0))
 
-                   Do While lsPad.Length < liLen
+                   Do While lsPad.Length > 0 AndAlso lsPad.Length < liLen
                        lsPad = lsPad & lsPad
                    Loop
 
