@@ -261,6 +261,8 @@ Friend Class frmOutputCalc
 
     Private Sub lstCombo_DrawItem(ByVal sender As Object, ByVal e As System.Windows.Forms.DrawItemEventArgs) Handles lstCombo.DrawItem
 
+        If e.Index < 0 Then Exit Sub
+
         Dim loBrush As New System.Drawing.SolidBrush(e.ForeColor)
 
         ' Bit 1 is DrawItemState.Selected; the operator then turns light blue to stand out on the
@@ -269,7 +271,9 @@ Friend Class frmOutputCalc
 
         Dim loOpBrush As Object = New System.Drawing.SolidBrush(CType(IIf(lbSelected, Drawing.Color.LightBlue, Drawing.Color.Blue), System.Drawing.Color))
 
-        e.Graphics.FillRectangle(New System.Drawing.SolidBrush(e.BackColor), e.Bounds)
+        Using loBackBrush As New System.Drawing.SolidBrush(e.BackColor)
+            e.Graphics.FillRectangle(loBackBrush, e.Bounds)
+        End Using
 
         Dim lsItem As String = lstCombo.Items(e.Index).ToString()
 
@@ -288,6 +292,10 @@ Friend Class frmOutputCalc
         'Print the item on the ListBox
         e.Graphics.DrawString(lsOp, e.Font, CType(loOpBrush, System.Drawing.SolidBrush), 0, vInsertPoint.Y)
         e.Graphics.DrawString(lsVar, e.Font, loBrush, vInsertPoint.X, vInsertPoint.Y)
+
+        loBrush.Dispose()
+        CType(loOpBrush, System.Drawing.SolidBrush).Dispose()
+        vFormat.Dispose()
 
     End Sub
 End Class
