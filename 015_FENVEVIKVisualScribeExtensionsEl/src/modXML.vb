@@ -14,13 +14,19 @@ Friend Module modXML
 	Public Function AddUniqueNode(ByVal voFromNode As XmlNode, ByVal vsNodeName As String, ByVal vsAttribKey As String, ByVal vsAttribValue As String) As XmlNode
 		Dim voNode As XmlNode
 
-		voNode = voFromNode.SelectSingleNode(vsNodeName & "[@" & vsAttribKey & "=""" & vsAttribValue.Replace("""", "&quot;") & """]")
+		voNode = voFromNode.SelectSingleNode(vsNodeName & "[@" & vsAttribKey & "=" & XPathLiteral(vsAttribValue) & "]")
 		If voNode Is Nothing Then
 			voNode = AddNode(voFromNode, vsNodeName)
 			SetAttribute(voNode, vsAttribKey, vsAttribValue)
 		End If
 
 		Return voNode
+	End Function
+
+	Private Function XPathLiteral(ByVal vsValue As String) As String
+		If Not vsValue.Contains("""") Then Return """" & vsValue & """"
+		If Not vsValue.Contains("'") Then Return "'" & vsValue & "'"
+		Return "concat(""" & vsValue.Replace("""", """,'""',""") & """)"
 	End Function
 
 	Public Function SetAttribute(ByVal voNode As XmlNode, ByVal vsAttribName As String, ByVal vsAttribValue As String) As XmlNode
