@@ -124,6 +124,7 @@ Partial Public Class ucBoolean
 
    Private Sub optYes_CheckedChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles optYes.CheckedChanged
       On Error Resume Next
+      If moInfo Is Nothing Then Exit Sub
       ' Saves and raises DataChanged only on a real change, so re-applying the stored value
       ' stays silent.
       If moInfo.Value <> optYes.Checked Then
@@ -146,7 +147,7 @@ Partial Public Class ucBoolean
    End Function
 
    Public Function SelectedItem() As String Implements IMenuList.SelectedItem
-      SelectedItem = IIf(chkBox.Checked, "Yes", "No")
+      SelectedItem = IIf((mbCheckBoxMode AndAlso chkBox.Checked) OrElse (Not mbCheckBoxMode AndAlso optYes.Checked), "Yes", "No")
    End Function
 
    Public Sub SelectItem(ByVal vsItem As String) Implements IMenuList.SelectItem
