@@ -71,12 +71,11 @@ Public Class ucSimpleTextEdit
 
   Private Sub txtText_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtText.TextChanged
     Try
-      If Not mbInitialising Then
+      If Not mbInitialising AndAlso Not moInfo Is Nothing Then
         ' Saves only a real change, so identical text causes no save or event.
         If moInfo.TextValue <> Me.txtText.Text Then
           moInfo.TextValue = Me.txtText.Text
           moInfo.Save()
-          OnDataChanged()
           OnDataChanged()
         End If
       End If
