@@ -307,6 +307,9 @@ Partial Public Class ucStaticListDesignControl
         If Not moCurItem Is Nothing Then
             If moCurItem.ItemValue <> cmbValue.Text Then
                 moCurItem.ItemValue = cmbValue.Text
+                If chkDefault.Checked Then
+                    moSettings.DefaultItemValue = cmbValue.Text
+                End If
                 If Not moCurItem Is Nothing Then
                     pRedrawCurrentItem(lstItems.SelectedIndex)
                 End If
