@@ -194,6 +194,8 @@ Public Class ucStdTemplateOutputCalc
     Private Sub moOutputType_DataChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles moOutputType.DataChanged
         ' A new data type can change which inputs are compatible, so the link list is rebuilt.
         pRefreshCombos()
+        pRefreshConcatString()
+        Me.OnDataChanged()
     End Sub
 
     Private Sub cmdEditCalcText_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdEditCalcText.Click
