@@ -268,9 +268,10 @@ End Class
                 Case GetType(Date).ToString, GetType(TimeSpan).ToString
                     ' MMM writes the month abbreviation of the current culture, e.g. '05-Mar-2004
                     ' 14:30:00' under an English culture.
+                    If TypeOf voData Is TimeSpan Then voData = New Date(1900, 1, 1).Add(CType(voData, TimeSpan))
                     Return vsTick & Format(voData, "dd-MMM-yyyy HH:mm:ss") & vsTick
                 Case GetType(Integer).ToString, GetType(Long).ToString, GetType(Short).ToString, GetType(Byte).ToString, GetType(Decimal).ToString, GetType(Double).ToString, GetType(ULong).ToString, GetType(UInteger).ToString, GetType(Single).ToString
-                    Return voData.ToString
+                    Return Convert.ToString(voData, Globalization.CultureInfo.InvariantCulture)
                 Case GetType(Guid).ToString
                     Return vsTick & voData.ToString & vsTick
                 Case Else
@@ -421,9 +422,10 @@ End Class
                 Case GetType(Date).ToString, GetType(TimeSpan).ToString
                     ' Dates and TimeSpans are quoted as "yyyy-MM-dd HH:mm:ss", and text has its
                     ' apostrophes doubled, as in the other servers.
+                    If TypeOf voData Is TimeSpan Then voData = New Date(1900, 1, 1).Add(CType(voData, TimeSpan))
                     Return vsTick & Format(voData, "yyyy-MM-dd HH:mm:ss") & vsTick
                 Case GetType(Integer).ToString, GetType(Long).ToString, GetType(Short).ToString, GetType(Byte).ToString, GetType(Decimal).ToString, GetType(Double).ToString, GetType(ULong).ToString, GetType(UInteger).ToString, GetType(Single).ToString
-                    Return voData.ToString
+                    Return Convert.ToString(voData, Globalization.CultureInfo.InvariantCulture)
                 Case GetType(Guid).ToString
                     Return vsTick & voData.ToString & vsTick
                 Case Else

@@ -160,13 +160,14 @@ Public Class ServerGenOracle
             Case GetType(DateTime).ToString, GetType(TimeSpan).ToString
                 ' The .NET pattern and the TO_DATE mask must be kept in step; TimeSpan values
                 ' take this path too.
+                If TypeOf DataValue Is TimeSpan Then DataValue = New Date(1900, 1, 1).Add(CType(DataValue, TimeSpan))
                 Return _
                   "TO_DATE(" & sStringBoundary & Format(DataValue, "dd-MMM-yyyy HH:mm:ss") & _
                   sStringBoundary & ", " & sStringBoundary & "DD-MON-YYYY HH24:MI:SS" & sStringBoundary & ")"
             Case GetType(Int32).ToString, GetType(Int64).ToString, GetType(Int16).ToString, _
               GetType(Byte).ToString, GetType(Decimal).ToString, GetType(Double).ToString, _
               GetType(UInt64).ToString, GetType(UInt32).ToString, GetType(Single).ToString
-                Return DataValue.ToString
+                Return Convert.ToString(DataValue, System.Globalization.CultureInfo.InvariantCulture)
             Case GetType(Guid).ToString
                 Return sStringBoundary & DataValue.ToString & sStringBoundary
             Case Else

@@ -359,7 +359,7 @@ Public Class ServerGenAccess
             Case (GetType(Int32).ToString), (GetType(Int64).ToString), (GetType(Int16).ToString), (GetType(Byte).ToString), (GetType(Decimal).ToString), (GetType(Double).ToString), (GetType(UInt64).ToString), (GetType(UInt32).ToString), (GetType(Single).ToString)
 
                 ' Numbers are written unquoted, as their ToString gives them.
-                Return lvLit.ToString
+                Return Convert.ToString(lvLit, System.Globalization.CultureInfo.InvariantCulture)
             ' A Guid string holds no single quotes, so it is quoted without escaping.
             Case (GetType(Guid).ToString) : Return lsDELIM & lvLit.ToString & lsDELIM
             ' Embedded single quotes are doubled, e.g. it's gives 'it''s'.

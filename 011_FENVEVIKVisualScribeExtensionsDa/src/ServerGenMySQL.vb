@@ -164,7 +164,7 @@ Public Class ServerGenMySQL
             Case GetType(Integer).ToString, GetType(Long).ToString, GetType(Short).ToString, _
                     GetType(Byte).ToString, GetType(Decimal).ToString, GetType(Double).ToString, _
                     GetType(ULong).ToString, GetType(UInteger).ToString, GetType(Single).ToString
-                Return vData.ToString
+                Return Convert.ToString(vData, System.Globalization.CultureInfo.InvariantCulture)
             Case GetType(Guid).ToString
                 Return sDelim & vData.ToString & sDelim
             Case Else

@@ -52,9 +52,10 @@ Public Class DefaultDBGenServer
             Case GetType(System.Boolean).ToString
                 Return IIf(CBool(oValue), "1", "0")
             Case GetType(System.DateTime).ToString, GetType(System.TimeSpan).ToString
+                If TypeOf oValue Is TimeSpan Then oValue = New Date(1900, 1, 1).Add(CType(oValue, TimeSpan))
                 Return sDelimiter & Format(oValue, "yyyy-MM-dd HH:mm:ss") & sDelimiter
             Case GetType(System.Int32).ToString, GetType(System.Int64).ToString, GetType(System.Int16).ToString, GetType(System.Byte).ToString, GetType(System.Decimal).ToString, GetType(System.Double).ToString, GetType(System.UInt64).ToString, GetType(System.UInt32).ToString, GetType(System.Single).ToString
-                Return oValue.ToString
+                Return Convert.ToString(oValue, System.Globalization.CultureInfo.InvariantCulture)
             Case GetType(System.Guid).ToString
                 ' Guid text holds only hex digits and dashes, so it is wrapped without doubling
                 ' delimiters.
