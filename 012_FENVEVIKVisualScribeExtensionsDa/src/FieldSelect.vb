@@ -401,7 +401,11 @@ Public Class FieldSelect
               ' precision, scale, default and auto-increment settings. It is not attached to the
               ' source table.
               lcol = New DataColumn(lColSrc.ColumnName, lColSrc.DataType)
-              FieldDataType.ColumnSize(lcol) = FieldDataType.ColumnSize(lColSrc)
+              If lColSrc.MaxLength = -1 AndAlso lColSrc.ExtendedProperties.Item("Size") Is Nothing Then
+                FieldDataType.ColumnSize(lcol) = -1
+              Else
+                FieldDataType.ColumnSize(lcol) = FieldDataType.ColumnSize(lColSrc)
+              End If
               lcol.AllowDBNull = lColSrc.AllowDBNull
               ' Precision, scale and AutoIncrement are copied on a best-effort basis. If a copy
               ' fails, the new column keeps its own default for that setting.
