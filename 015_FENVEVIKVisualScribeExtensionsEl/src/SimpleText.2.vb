@@ -219,6 +219,7 @@ Public MustInherit Class SimpleTextBase
 
                 If vcolScripts.Count <> 1 Then
                     voScript.ScriptWrite("No inner script provided with .ROWS")
+                    Exit Select
                 End If
 
                 If mbLoopingChars Then
