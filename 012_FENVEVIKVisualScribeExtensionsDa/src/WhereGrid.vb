@@ -729,6 +729,10 @@ Friend Class WhereGrid
 
     End Sub
 
+    Private Sub WhereGrid_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseUp
+        moMDInfo = Nothing
+    End Sub
+
     Private Sub WhereGrid_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseMove
         Try
             ' A drag starts on the first move after an armed press. moMDInfo is cleared after
