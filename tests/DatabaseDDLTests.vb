@@ -140,6 +140,9 @@ Public Class DatabaseDDLTests
         Assert.Equal("2:Ann,ann@example.org,;Bob,,;", GeneratedText(moDoc, loElem))
         CType(loElem.PropertyNode("Q"), TextSettableNode).TextValue = "show tables"
         Assert.Contains("not a SELECT statement", GeneratedText(moDoc, loElem))
+        loElem = poElement("<TOKEN Name=""S.ROWS""><SCRIPT><TOKEN Name=""S.FIELDS""><SCRIPT><TOKEN Name=""S.FIELD.SQLVALUE""/></SCRIPT></TOKEN></SCRIPT></TOKEN>", "Q", "SimpleText", "S", "SQLSelect")
+        CType(loElem.PropertyNode("Q"), TextSettableNode).TextValue = "select cast('14:30:05' as time) t"
+        Assert.Equal("'14:30:05'", GeneratedText(moDoc, loElem))
     End Sub
 
 End Class

@@ -184,6 +184,9 @@ Public Class DatabaseQueryTests
         poValue("FM", "<MAPS><MAP LHS=""name"" RHS=""ordered"" LHSTable=""vstest.customer"" RHSTable=""vstest.orders"" /></MAPS>")
         Assert.Equal("2|vstest.customer.name, vstest.orders.amount|`customer_id`, email, `order_id`, `customer_id`, ordered|False|vstest.customer.name=vstest.orders.ordered;|" & _
                      "`customer_id`, name, email, `order_id`, `customer_id`, amount", psGenerate())
+        pConnect(psK("FS.FIELDS", psK("FS.FIELDS", psT("-")) & psK("FS.FIELD.ISLAST") & psT(";")))
+        poValue("FS", "<SELECTED><FIELD Table=""{C}"" Name=""name"" /><FIELD Table=""{O}"" Name=""amount"" /></SELECTED>")
+        Assert.Equal("--False;--True;", psGenerate())
     End Sub
 
 End Class

@@ -104,6 +104,8 @@ Public Class DatabaseTests
             "<T> uk </T><TOKEN Name=""T.TABLE.UNIQUEKEYS""><SCRIPT><TOKEN Name=""T.TABLE.KEY.KEYNAME""/></SCRIPT></TOKEN>" & _
             "<T> fk </T><TOKEN Name=""T.FOREIGNKEYS""><SCRIPT><TOKEN Name=""T.FOREIGNKEY.COLUMNLIST""/><T>-&gt;</T><TOKEN Name=""T.FOREIGNKEY.RELATEDTABLENAME""/></SCRIPT></TOKEN>" & _
             "<T> ix </T><TOKEN Name=""T.TABLE.INDEXES""><SCRIPT><TOKEN Name=""T.TABLE.INDEX.NAME""/></SCRIPT></TOKEN><T>; </T></SCRIPT></TOKEN>")))
+        Assert.Equal("--vstest.customer;--vstest.orders;", GeneratedText(moDoc, poImported( _
+            "<TOKEN Name=""T.TABLES""><SCRIPT><TOKEN Name=""T.TABLESREV""><SCRIPT><T>-</T></SCRIPT></TOKEN><TOKEN Name=""T.TABLE.NAME""/><T>;</T></SCRIPT></TOKEN>")))
     End Sub
 
 End Class

@@ -124,6 +124,9 @@ Public Class ElmeLiaTests
                                                       "<TOKEN Name=""P.CURRENTROW.TEXT""/><T>;</T></SCRIPT></TOKEN>", "P", "SimpleText"))
         pSetValue(loElem, "P", "ab" & vbCrLf & "cd")
         Assert.Equal("1=ab;2=cd;", GeneratedText(moDoc, loElem))
+        loElem = poElement(poTemplate("<TOKEN Name=""P.ROWS""/>", "P", "SimpleText"))
+        pSetValue(loElem, "P", "ab")
+        Assert.Equal("No inner script provided with .ROWS", GeneratedText(moDoc, loElem))
     End Sub
 
     <Fact>
@@ -151,6 +154,10 @@ Public Class ElmeLiaTests
         Assert.Equal("ABCbcdab007a+b+c&lt;&amp;&quot;&gt;", GeneratedText(moDoc, loElem))
         loElem = poElement(poTemplate("<TOKEN Name=""S.LEFTSTR""><SCRIPT><T>abc</T></SCRIPT></TOKEN>", "S", "StringManipulation"))
         Assert.Equal("ERROR: .LEFTSTR requires two parameters", GeneratedText(moDoc, loElem))
+        loElem = poElement(poTemplate("<TOKEN Name=""S.LEFTPAD""><SCRIPT><T>7</T></SCRIPT><SCRIPT><T>3</T></SCRIPT><SCRIPT/></TOKEN>", "S", "StringManipulation"))
+        Dim lsPadded As String = Nothing
+        Assert.True(Threading.Tasks.Task.Run(Sub() lsPadded = GeneratedText(moDoc, loElem)).Wait(10000), "an empty pad never ends")
+        Assert.Equal("7", lsPadded)
     End Sub
 
     <Fact>
