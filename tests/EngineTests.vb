@@ -29,4 +29,15 @@ Public Class EngineTests
         Assert.IsType(loTemplateType, loRead(1).GetInstance())
     End Sub
 
+    <Fact>
+    Public Sub CustomProperty_KeyedSubItem_TakesAnApostropheInItsKey()
+        EnsureTrialInstalled()
+        Dim loDoc As New Document
+        loDoc.InitNew("")
+        Dim loConfig As CustomProperty = loDoc.CustomProperties.SubItem("POSTPROCESSORSCONFIG")
+        loConfig.SubItem("POSTPROCESSOR", "Default Viewer").Value = "x"
+        loConfig.SubItem("POSTPROCESSOR", "Ann's Viewer").Value = "on"
+        Assert.Equal("on", loConfig.SubItem("POSTPROCESSOR", "Ann's Viewer").Value)
+    End Sub
+
 End Class
