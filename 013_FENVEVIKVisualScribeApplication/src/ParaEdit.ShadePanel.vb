@@ -252,7 +252,9 @@ Imports System.Windows.Forms.Design
             Select Case Me.BorderStyle
                 Case BorderStyle.FixedSingle
 
-                    e.Graphics.DrawRectangle(New Pen(Me.BorderColor, 1), rngBorder)
+                    Using oPen As New Pen(Me.BorderColor, 1)
+                        e.Graphics.DrawRectangle(oPen, rngBorder)
+                    End Using
                 Case BorderStyle.Fixed3D
 
                     ControlPaint.DrawBorder3D(e.Graphics, Me.ClientRectangle, Me.Border3DStyle)

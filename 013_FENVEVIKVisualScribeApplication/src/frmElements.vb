@@ -587,8 +587,11 @@ Friend Class frmElements
                             ' Taken before MenuClick, so everything the click changes is undone as
                             ' one step.
                             loSnapShot = moUndo.GetSnapShot(loRoot.Element, ProjectUndo.ElementSnapShotType.Properties)
-                            loItem.MenuClick()
-                            RemoveHandler loItem.StatusMessage, AddressOf MenuClick_StatusMessage
+                            Try
+                                loItem.MenuClick()
+                            Finally
+                                RemoveHandler loItem.StatusMessage, AddressOf MenuClick_StatusMessage
+                            End Try
 
                             pUnloadPropertyControl()
                             loRoot.Element.PropertyDataChanged()

@@ -639,7 +639,7 @@ Partial Friend Class frmMain
         Dim ofrm As frmEditTemplate = sender
         On Error Resume Next
         If Me.moCurUndoForm Is sender Then
-            moCurrentMenu = Nothing
+            moCurUndoForm = Nothing
 
         End If
     End Sub

@@ -576,7 +576,9 @@ Friend Class ucWorkArea
     Private Sub ucWorkArea_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
         ' Only a real drag raises the area event. A plain click resets the state without one.
         If (mbMouseDown AndAlso mbRubberBand) Then
-            RaiseEvent evSelectArea(Me, New SelectAreaArgs(New Region(moRubberBand)))
+            Dim loArea As New SelectAreaArgs(New Region(moRubberBand))
+            RaiseEvent evSelectArea(Me, loArea)
+            loArea.Region.Dispose()
         End If
         mbMouseDown = False
         mbRubberBand = False
