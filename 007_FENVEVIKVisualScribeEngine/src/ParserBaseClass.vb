@@ -45,8 +45,8 @@ Public MustInherit Class ParserBaseClass
   Public Overridable Function CanCalculateFromOperator() As Microsoft.VisualBasic.Collection
     ' An empty collection means this Parser offers no operators for Combine; derived Parsers add
     ' their operator strings.
-    Dim colFenvevikVal As New Microsoft.VisualBasic.Collection
-    Return colFenvevikVal
+    Dim colOperators As New Microsoft.VisualBasic.Collection
+    Return colOperators
   End Function
 
   ''' <summary>Returns a string collection of Data Types can be used in calculations with this Parser.</summary>
@@ -202,8 +202,8 @@ Public MustInherit Class ParserBaseClass
   Public Overridable ReadOnly Property ObjectValue() As ParserValueObject
     Get
       ' The base class holds no value; derived Parsers return their own ParserValueObject.
-      Dim oFenvevik As ParserValueObject = Nothing
-      Return oFenvevik
+      Dim oValue As ParserValueObject = Nothing
+      Return oValue
     End Get
   End Property
 

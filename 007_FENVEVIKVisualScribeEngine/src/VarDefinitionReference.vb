@@ -138,7 +138,7 @@ Public Class VarDefinitionReference
     'place all VarDefinitions found within the template
     'into a collection object.
 
-    Dim colFenvevikVal As New Microsoft.VisualBasic.Collection
+    Dim colAvailVarDefs As New Microsoft.VisualBasic.Collection
     Dim itmItem As VarDefinition
     Dim itmColl As ScriptTemplate.VarDefinitionRODictionary
     Dim i As Integer
@@ -151,7 +151,7 @@ Public Class VarDefinitionReference
       itmItem = CType(entry.Value, VarDefinition)
       ' The context variable is excluded, so a definition cannot reference itself.
       If itmItem Is voIgnoreVar = False Then
-        colFenvevikVal.Add(itmItem, itmItem.Key)
+        colAvailVarDefs.Add(itmItem, itmItem.Key)
       End If
     Next
 
@@ -165,7 +165,7 @@ Public Class VarDefinitionReference
       If itmItem Is voIgnoreVar = False Then
         Try
           ' Duplicate keys are skipped by ignoring the error from Add.
-          colFenvevikVal.Add(itmItem, itmItem.Key)
+          colAvailVarDefs.Add(itmItem, itmItem.Key)
         Catch
         End Try
       End If
@@ -181,7 +181,7 @@ Public Class VarDefinitionReference
           itmItem = vartempl.Properties.Item(i)
           Try
             If Not (itmItem Is voIgnoreVar) Then
-              colFenvevikVal.Add(itmItem, itmItem.Key)
+              colAvailVarDefs.Add(itmItem, itmItem.Key)
             End If
           Catch
           End Try
@@ -191,7 +191,7 @@ Public Class VarDefinitionReference
 
     oParentTemplates = Nothing
 
-    Return colFenvevikVal
+    Return colAvailVarDefs
   End Function
   ''' <summary>Returns true if the ReferenceKey refers to a node definition within the script template</summary>
   <Description("Returns true if the ReferenceKey refers to a node definition within the script template")> _

@@ -338,8 +338,8 @@ Partial Public Class ScriptEditControl
                 ' When Delete returns True, the native key is suppressed.
                 If KeyWithoutModifiers = Keys.Back Or KeyWithoutModifiers = Keys.Delete Then
                     If mbFormVisible = False Then
-                        Dim bFenvevikVal As Boolean = Delete(KeyWithoutModifiers)
-                        If bFenvevikVal = False Then
+                        Dim bHandled As Boolean = Delete(KeyWithoutModifiers)
+                        If bHandled = False Then
                             rtfScript.Focus()
                         Else
                             ToggleButtons()

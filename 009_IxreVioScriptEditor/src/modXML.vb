@@ -142,9 +142,9 @@ Module modXML
     Public Function IsParentOf(ByVal voParent As XmlNode, ByVal voChild As XmlNode) As Boolean
 
         Dim oParent As XmlNode
-        Dim bFenvevikVal As Boolean
+        Dim bIsParent As Boolean
 
-        bFenvevikVal = False
+        bIsParent = False
 
         If Not (voParent Is Nothing Or voChild Is Nothing) Then
             If voParent.OwnerDocument Is voChild.OwnerDocument Then
@@ -153,7 +153,7 @@ Module modXML
                 ' attribute.
                 Do Until oParent Is Nothing
                     If voParent Is oParent Then
-                        bFenvevikVal = True
+                        bIsParent = True
                         Exit Do
                     End If
                     oParent = oParent.ParentNode
@@ -161,7 +161,7 @@ Module modXML
             End If
         End If
 
-        Return bFenvevikVal
+        Return bIsParent
 
     End Function
 

@@ -58,12 +58,12 @@ Module modXML
     End Function
 
     Public Function AddSingleNode(ByVal voNode As Xml.XmlNode, ByVal vsNodeName As String) As Xml.XmlNode
-        Dim loFenvevik As Xml.XmlNode
-        loFenvevik = voNode.SelectSingleNode(vsNodeName)
-        If loFenvevik Is Nothing Then
-            loFenvevik = AddNode(voNode, vsNodeName)
+        Dim loNode As Xml.XmlNode
+        loNode = voNode.SelectSingleNode(vsNodeName)
+        If loNode Is Nothing Then
+            loNode = AddNode(voNode, vsNodeName)
         End If
-        Return loFenvevik
+        Return loNode
     End Function
     Public Function IsParentOf(ByVal voParent As Xml.XmlNode, ByVal voChild As Xml.XmlNode) As Boolean
         Dim loCurr As Xml.XmlNode

@@ -247,8 +247,8 @@ Public Class ServerGenSQLServer
 	Public Overrides Function GetFieldInfo(ByVal voField As System.Data.DataColumn, ByVal vsDefault As String, ByVal vnType As DBServerGenHandler.FieldInfoType) As String
 		' Types with no case below, such as Integer and Short, return the caller's suggested
 		' type unchanged.
-		Dim fenvevikVal As String
-		fenvevikVal = vsDefault
+		Dim lsType As String
+		lsType = vsDefault
 
 		' This will only set the base type.  In some cases it will
 		' also set the best-guess value.  It cannot fill in any
@@ -270,82 +270,82 @@ Public Class ServerGenSQLServer
 				ElseIf FieldDataType.ColumnSize(voField) = Integer.MaxValue - 2 Then
 					Return "sql_variant"
 				ElseIf FieldDataType.ColumnSize(voField) > 8000 Then
-					fenvevikVal = "text"
+					lsType = "text"
 				Else
 					' Sizes 1 to 8000 keep their length, so 50 gives varchar(50). A size of 0
 					' means unlimited and gives varchar(max).
-					fenvevikVal = "varchar"
+					lsType = "varchar"
 
 					If FieldDataType.ColumnSize(voField) = 0 Then
-						fenvevikVal &= "(max)"
+						lsType &= "(max)"
 
 					Else
-						fenvevikVal &= "(" & FieldDataType.ColumnSize(voField) & ")"
+						lsType &= "(" & FieldDataType.ColumnSize(voField) & ")"
 					End If
 				End If
 			Case GetType(Boolean).ToString
-				fenvevikVal = "bit"
+				lsType = "bit"
 			Case GetType(Double).ToString
-				fenvevikVal = "float"
+				lsType = "float"
 			Case GetType(Long).ToString, GetType(Long).ToString
 				' Another Note for the import from RDBMS to SQL Server.
-				' It might be best not to set the fenvevikVal here at all
+				' It might be best not to set the lsType here at all
 				' and not do an automatic import
-				fenvevikVal = "bigint"
+				lsType = "bigint"
 			Case GetType(TimeSpan).ToString
-				fenvevikVal = "DateTime"   'Normal Import
+				lsType = "DateTime"   'Normal Import
 			Case GetType(Guid).ToString
-				fenvevikVal = "uniqueidentifier"
+				lsType = "uniqueidentifier"
 			' smallint holds the full 0 to 255 range of a .NET Byte.
 			Case GetType(Byte).ToString()
-				fenvevikVal = "smallint"
+				lsType = "smallint"
 			Case GetType(Decimal).ToString
-				fenvevikVal = "numeric"
+				lsType = "numeric"
 
 				' The bounds are strict, so a precision of exactly 38 or a scale of exactly 28
 				' skips these clamps. For example, precision 40 with scale 30 gives
 				' numeric(38, 28), and precision 40 with scale 10 gives numeric(38, 10).
 				If FieldDataType.Precision(voField) > 38 And FieldDataType.Scale(voField) > 28 Then
-					fenvevikVal &= "(38, 28)"
+					lsType &= "(38, 28)"
 					OnWarning(New WarningEventArgs("A numeric datatype in SQL Server cannot have a size > 38 or a scale > 28.  Size changed to 38.  Scale changed to 28."))
 				ElseIf FieldDataType.Precision(voField) > 38 And FieldDataType.Scale(voField) < 28 Then
-					fenvevikVal &= "(38, " & FieldDataType.Scale(voField) & ")"
+					lsType &= "(38, " & FieldDataType.Scale(voField) & ")"
 					OnWarning(New WarningEventArgs("A numeric datatype in SQL Server cannot have a size > 38.  Size changed to 38."))
 				ElseIf FieldDataType.Precision(voField) < 38 And FieldDataType.Scale(voField) > 28 Then
-					fenvevikVal &= "(" & FieldDataType.Precision(voField) & ", 28)"
+					lsType &= "(" & FieldDataType.Precision(voField) & ", 28)"
 					OnWarning(New WarningEventArgs("A numeric datatype in SQL Server cannot have a scale > 28.  Scale changed to 28."))
 				ElseIf FieldDataType.Precision(voField) = 19 AndAlso FieldDataType.Scale(voField) = 4 Then
-					fenvevikVal = "money"
+					lsType = "money"
 				ElseIf FieldDataType.Precision(voField) = 10 AndAlso FieldDataType.Scale(voField) = 4 Then
-					fenvevikVal = "smallmoney"
+					lsType = "smallmoney"
 				Else
-					fenvevikVal &= GetNumericQualifiers(voField)
+					lsType &= GetNumericQualifiers(voField)
 				End If
 			Case GetType(UInt64).ToString()
 				OnWarning(New WarningEventArgs("Datatype 'unsignedlongint' does not exist in " & ServerTypeName() & "'.  Datatype 'unsignedlongint' converted to 'int'"))
-				fenvevikVal = "int"
+				lsType = "int"
 			Case GetType(UInt32).ToString()
 				OnWarning(New WarningEventArgs("Datatype 'unsignedint' does not exist in " & ServerTypeName() & "'.  Datatype 'unsignedlongint' converted to 'int'"))
-				fenvevikVal = "int"
+				lsType = "int"
 			Case GetType(Single).ToString
-				fenvevikVal = "real"
+				lsType = "real"
 			' Over 8000 bytes gives Image, and 0 gives varbinary(max). Any other size is
 			' appended to the suggested type, so "varbinary" with 16 gives varbinary(16).
 			Case GetType(Byte()).ToString
 				If FieldDataType.ColumnSize(voField) > 8000 Then
-					fenvevikVal = "Image"
+					lsType = "Image"
 				ElseIf FieldDataType.ColumnSize(voField) = 0 Then
-					fenvevikVal = "varbinary"
-					fenvevikVal &= "(max)"
+					lsType = "varbinary"
+					lsType &= "(max)"
 
 				Else
-					fenvevikVal &= "(" & FieldDataType.ColumnSize(voField) & ")"
+					lsType &= "(" & FieldDataType.ColumnSize(voField) & ")"
 				End If
 			Case GetType(DateTime).ToString()
 				' 6 is the importer's smalldatetime marker. Any other DateTime keeps the
 				' suggested type.
 				If FieldDataType.ColumnSize(voField) = 6 Then
-					fenvevikVal = "smalldatetime"
+					lsType = "smalldatetime"
 				End If
 		End Select
 		' Only the full form adds IDENTITY, NOT NULL and DEFAULT, in that order. For example,
@@ -354,16 +354,16 @@ Public Class ServerGenSQLServer
 		If vnType = FieldInfoType.CreationSyntax Then
 			' Deal with defaults etc.
 			If voField.AutoIncrement Then
-				fenvevikVal &= " IDENTITY(" & voField.AutoIncrementSeed & "," & voField.AutoIncrementStep & ")"
+				lsType &= " IDENTITY(" & voField.AutoIncrementSeed & "," & voField.AutoIncrementStep & ")"
 			End If
 			If Not voField.AllowDBNull Then
-				fenvevikVal &= " NOT NULL"
+				lsType &= " NOT NULL"
 			End If
 			If FieldDataType.DefaultValue(voField) <> "" Then
-				fenvevikVal &= " DEFAULT " & FieldDataType.DefaultValue(voField)
+				lsType &= " DEFAULT " & FieldDataType.DefaultValue(voField)
 			End If
 		End If
-		Return fenvevikVal
+		Return lsType
 	End Function
 
 
@@ -407,14 +407,14 @@ Public Class ServerGenSQLServer
 	  <Description("The column identifying the item of Data")> ByVal voCol As System.Data.DataColumn) As String
 
 
-		Dim fenvevikVal As Object
+		Dim lvData As Object
 		Dim qt As String = "'"
 
-		fenvevikVal = voRow(voCol)
+		lvData = voRow(voCol)
 
 		' DBNull is handled before the type switch, so every type, binary included, yields
 		' unquoted null.
-		If IsDBNull(fenvevikVal) Then
+		If IsDBNull(lvData) Then
 			Return "null"
 		End If
 
@@ -429,14 +429,14 @@ Public Class ServerGenSQLServer
 
 			Case GetType(Boolean).ToString
 				' bit columns take 1 and 0 rather than true and false.
-				Return IIf(CBool(fenvevikVal), "1", "0")
+				Return IIf(CBool(lvData), "1", "0")
 
 			Case GetType(Date).ToString, GetType(TimeSpan).ToString
-				If TypeOf fenvevikVal Is TimeSpan Then
-					dtTemp = Date.MinValue.Add(DirectCast(fenvevikVal, TimeSpan))
+				If TypeOf lvData Is TimeSpan Then
+					dtTemp = Date.MinValue.Add(DirectCast(lvData, TimeSpan))
 					Return qt & Format(dtTemp, "HH:mm:ss") & qt
 				End If
-				dtTemp = CDate(fenvevikVal)
+				dtTemp = CDate(lvData)
 				' A value at midnight is written as a date only. Otherwise the fractional
 				' seconds are dropped, so 14:30:15.250 is written as 14:30:15.
 				If dtTemp.TimeOfDay.Equals(TimeSpan.Zero) Then
@@ -456,14 +456,14 @@ Public Class ServerGenSQLServer
 				GetType(UInt32).ToString, _
 				GetType(Single).ToString
 
-				Return Convert.ToString(fenvevikVal, System.Globalization.CultureInfo.InvariantCulture)
+				Return Convert.ToString(lvData, System.Globalization.CultureInfo.InvariantCulture)
 
 			Case GetType(Guid).ToString
-				Return qt & fenvevikVal.ToString & qt
+				Return qt & lvData.ToString & qt
 
 			Case Else
 				' Embedded single quotes are doubled, so it's becomes 'it''s'.
-				Return qt & Replace(fenvevikVal.ToString, qt, qt & qt) & qt
+				Return qt & Replace(lvData.ToString, qt, qt & qt) & qt
 
 		End Select
 

@@ -57,7 +57,7 @@ Public Class ServerODBCImportOracle
         ' The caller's DataTableName is changed below, so its owner is saved here and restored
         ' in the Finally block, even if the import throws.
         Dim lsSavedOwner As String = voTableName.DBName
-        Dim loFenvevikVal As DataTable = Nothing
+        Dim loTable As DataTable = Nothing
 
         Try
 
@@ -68,7 +68,7 @@ Public Class ServerODBCImportOracle
             voTableName.DBName = "" 'lsSavedOwner should not be used as a parameter for base class functions
 
             'Import the table as usual
-            loFenvevikVal = MyBase.ImportTable(voFromDB, voTableName, voToDataSet)
+            loTable = MyBase.ImportTable(voFromDB, voTableName, voToDataSet)
 
         Finally
 
@@ -77,14 +77,14 @@ Public Class ServerODBCImportOracle
             ' table to name.
             voTableName.DBName = lsSavedOwner
 
-            If loFenvevikVal IsNot Nothing Then
-                Dim loTempDataHelper As New DataTableHelper(loFenvevikVal)
+            If loTable IsNot Nothing Then
+                Dim loTempDataHelper As New DataTableHelper(loTable)
                 loTempDataHelper.SetTableName(voTableName)
             End If
 
         End Try
 
-        Return loFenvevikVal
+        Return loTable
 
     End Function
 
@@ -119,13 +119,13 @@ Public Class ServerODBCImportOracle
 
     Protected Overrides Function GetTableSchema(ByVal voDB As System.Data.Odbc.OdbcConnection, ByVal voTableName As DBTable.DataTableName) As System.Data.DataTable
 
-        Dim loFenvevikVal As DataTable
+        Dim loTable As DataTable
 
         ' The ODBC "Columns" restrictions are catalog, schema, table and column. The owner
         ' fills the schema slot, and Nothing leaves catalog and column unrestricted.
-        loFenvevikVal = voDB.GetSchema("Columns", New String() {Nothing, StringOrNothing(voTableName.Owner), voTableName.TableName, Nothing})
+        loTable = voDB.GetSchema("Columns", New String() {Nothing, StringOrNothing(voTableName.Owner), voTableName.TableName, Nothing})
 
-        Return loFenvevikVal
+        Return loTable
 
     End Function
 
@@ -281,13 +281,13 @@ Public Class ServerODBCImportOracle
             loCommand.CommandText = lsCCollect & "(" & lsCommand & ") order by POSITION"
             loDAdapter.SelectCommand = loCommand
 
-            Dim loFenvevikTable As New DataTable
+            Dim loKeyColumns As New DataTable
 
-            loDAdapter.Fill(loFenvevikTable)
+            loDAdapter.Fill(loKeyColumns)
 
 
             For Each lsConstraintName As String In loNameCollection
-                Dim loOtherColView As New DataView(loFenvevikTable)
+                Dim loOtherColView As New DataView(loKeyColumns)
 
                 If loCNameCol.Contains(lsConstraintName) Then
 

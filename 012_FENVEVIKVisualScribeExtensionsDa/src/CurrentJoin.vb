@@ -106,11 +106,11 @@ Public Class CurrentJoin
     <Description("Returns a collection of ParserFunction objects that represent the allowable functions in the Input Script.")> _
     Public Overrides Function FunctionName(<Description("Provides a Script Template context to allow dynamic functions.")> Optional ByVal voContextTemplate As ScriptTemplate = Nothing) As Collection
 
-        Dim loFenvevik As New Collection
+        Dim lcolFunctions As New Collection
         ' A new collection is built on each call and filled from the shared FKConstraint_Basics
         ' function list.
-        FKConstraint_Basics.AddScriptFunctions(loFenvevik, "", True)
-        Return loFenvevik
+        FKConstraint_Basics.AddScriptFunctions(lcolFunctions, "", True)
+        Return lcolFunctions
 
     End Function
 

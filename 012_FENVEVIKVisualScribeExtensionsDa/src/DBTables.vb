@@ -863,7 +863,7 @@ Public Class DBTables
         ByVal vnItemNum As Integer, ByVal voScript As Engine.ScriptOutput) As Boolean
 
         '   Process Item or Constraint
-        Dim lbFenvevik As Boolean = True
+        Dim lbHandled As Boolean = True
         Dim lnLen As Integer
         Dim lsKeys As String = vsPrefix & "S"
 
@@ -889,13 +889,13 @@ Public Class DBTables
                     voScript.ScriptWrite(CType(vnItemNum = vcolKeys.Count, String))
 
                 Case Else
-                    lbFenvevik = False
+                    lbHandled = False
             End Select
         Else
-            lbFenvevik = False
+            lbHandled = False
         End If
 
-        Return lbFenvevik
+        Return lbHandled
     End Function
 
     <System.ComponentModel.Description("Returns the design-time settings for the specified VarDefinition.  For Property Definitions only.")> _

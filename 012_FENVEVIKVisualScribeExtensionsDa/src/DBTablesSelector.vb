@@ -280,7 +280,7 @@ End Class
         Select Case vsDataType
             Case Me.NativeType
                 'Cast From Native
-                Dim loFenvevik As DBTablesInfo
+                Dim loTablesInfo As DBTablesInfo
                 Dim loCastFrom As DBTablesSelectorInfo
                 Dim loDS As DataSet
 
@@ -288,9 +288,9 @@ End Class
                 ' The native cast produces a plain DBTablesInfo that holds only the selected
                 ' tables, built from the selection's dataset.
                 loDS = loCastFrom.TableSelection.CreateAsDataset
-                loFenvevik = New DBTablesInfo(loCastFrom.BelongsToElement, loDS, loCastFrom.GenerateForNodeRef, loCastFrom.TablesPosition, Nothing)
+                loTablesInfo = New DBTablesInfo(loCastFrom.BelongsToElement, loDS, loCastFrom.GenerateForNodeRef, loCastFrom.TablesPosition, Nothing)
 
-                roCastObject = loFenvevik
+                roCastObject = loTablesInfo
             Case "SelectableListMulti"
                 lcolItems = New ElmeLia.DynamicListInfoItems
                 'Cast From Native

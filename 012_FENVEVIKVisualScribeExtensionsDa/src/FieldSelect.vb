@@ -54,33 +54,33 @@ Public Class FieldSelect
 
   <Description("Returns a collection of ParserFunction objects that represent the allowable functions in the Input Script.")> _
   Public Overrides Function FunctionName(<Description("Provides a Script Template context to allow dynamic functions.")> Optional ByVal voContextTemplate As VisualScribe.Engine.ScriptTemplate = Nothing) As Microsoft.VisualBasic.Collection
-    Dim lcolFenvevikVal As Microsoft.VisualBasic.Collection
-    lcolFenvevikVal = MyBase.FunctionName(voContextTemplate)
+    Dim lcolFunctions As Microsoft.VisualBasic.Collection
+    lcolFunctions = MyBase.FunctionName(voContextTemplate)
     ' These names must match the cases handled in Generate. A name listed here without a case
     ' falls through to the "Unknown function" error.
-    lcolFenvevikVal.Add(New ParserFunction("FIELDS", "Loops through each Field in the Selected List"))
-    lcolFenvevikVal.Add(New ParserFunction("FIELDLIST", "Comma seperated list of the selected fields"))
-    lcolFenvevikVal.Add(New ParserFunction("FIELDLISTQUALIFIED", "Comma seperated list of fully qualified selected fields"))
-    lcolFenvevikVal.Add(New ParserFunction("FIELDLISTNOTSELECTED", "Comma seperated list of fields not selected"))
-    lcolFenvevikVal.Add(New ParserFunction("FIELDLISTNOTSELECTEDQUALIFIED", "Comma seperated list of fully qualified fields not selected"))
-    lcolFenvevikVal.Add(New ParserFunction("FIELD.NAME", "The name of the current field"))
-    lcolFenvevikVal.Add(New ParserFunction("FIELD.NAMEQUALIFIED", "The qualified name of the current field"))
-    lcolFenvevikVal.Add(New ParserFunction("FIELD.NAMERAW", "The raw name of the current field"))
-    lcolFenvevikVal.Add(New ParserFunction("FIELD.TABLE", "The table from where the current field came"))
-    lcolFenvevikVal.Add(New ParserFunction("FIELD.TABLERAW", "The raw table from where the current field came"))
-    lcolFenvevikVal.Add(New ParserFunction("FIELD.TABLEDBRAW", "The raw name of the associated database from where the current field came"))
-    lcolFenvevikVal.Add(New ParserFunction("FIELD.TYPE", "The datatype of the current field"))
-    lcolFenvevikVal.Add(New ParserFunction("FIELD.TYPEDEF", "The datatype definition of the current field, for the current Database Type"))
-    lcolFenvevikVal.Add(New ParserFunction("FIELD.FIELDDEF", "The full field definition of the current field as used in a CREATE TABLE statement"))
-    lcolFenvevikVal.Add(New ParserFunction("FIELD.HASSIZE", "'True' if the current Field has a size associated with it"))
-    lcolFenvevikVal.Add(New ParserFunction("FIELD.SIZE", "The size of the current field"))
-    lcolFenvevikVal.Add(New ParserFunction("FIELD.ISLAST", "'True' if the current field is the last in the table"))
-    lcolFenvevikVal.Add(New ParserFunction("FIELD.ISFIRST", "'True' if the current field is the first in the table"))
-    lcolFenvevikVal.Add(New ParserFunction("FIELD.NULLS", "'True' if nulls are allowed in the data of the current field"))
-    lcolFenvevikVal.Add(New ParserFunction("FIELD.PRECISION", "The Precision of the current field, if applicable"))
-    lcolFenvevikVal.Add(New ParserFunction("FIELD.SCALE", "The Precision of the current field, if applicable"))
-    lcolFenvevikVal.Add(New ParserFunction("FIELDCOUNT", "The number of selected fields"))
-    Return lcolFenvevikVal
+    lcolFunctions.Add(New ParserFunction("FIELDS", "Loops through each Field in the Selected List"))
+    lcolFunctions.Add(New ParserFunction("FIELDLIST", "Comma seperated list of the selected fields"))
+    lcolFunctions.Add(New ParserFunction("FIELDLISTQUALIFIED", "Comma seperated list of fully qualified selected fields"))
+    lcolFunctions.Add(New ParserFunction("FIELDLISTNOTSELECTED", "Comma seperated list of fields not selected"))
+    lcolFunctions.Add(New ParserFunction("FIELDLISTNOTSELECTEDQUALIFIED", "Comma seperated list of fully qualified fields not selected"))
+    lcolFunctions.Add(New ParserFunction("FIELD.NAME", "The name of the current field"))
+    lcolFunctions.Add(New ParserFunction("FIELD.NAMEQUALIFIED", "The qualified name of the current field"))
+    lcolFunctions.Add(New ParserFunction("FIELD.NAMERAW", "The raw name of the current field"))
+    lcolFunctions.Add(New ParserFunction("FIELD.TABLE", "The table from where the current field came"))
+    lcolFunctions.Add(New ParserFunction("FIELD.TABLERAW", "The raw table from where the current field came"))
+    lcolFunctions.Add(New ParserFunction("FIELD.TABLEDBRAW", "The raw name of the associated database from where the current field came"))
+    lcolFunctions.Add(New ParserFunction("FIELD.TYPE", "The datatype of the current field"))
+    lcolFunctions.Add(New ParserFunction("FIELD.TYPEDEF", "The datatype definition of the current field, for the current Database Type"))
+    lcolFunctions.Add(New ParserFunction("FIELD.FIELDDEF", "The full field definition of the current field as used in a CREATE TABLE statement"))
+    lcolFunctions.Add(New ParserFunction("FIELD.HASSIZE", "'True' if the current Field has a size associated with it"))
+    lcolFunctions.Add(New ParserFunction("FIELD.SIZE", "The size of the current field"))
+    lcolFunctions.Add(New ParserFunction("FIELD.ISLAST", "'True' if the current field is the last in the table"))
+    lcolFunctions.Add(New ParserFunction("FIELD.ISFIRST", "'True' if the current field is the first in the table"))
+    lcolFunctions.Add(New ParserFunction("FIELD.NULLS", "'True' if nulls are allowed in the data of the current field"))
+    lcolFunctions.Add(New ParserFunction("FIELD.PRECISION", "The Precision of the current field, if applicable"))
+    lcolFunctions.Add(New ParserFunction("FIELD.SCALE", "The Precision of the current field, if applicable"))
+    lcolFunctions.Add(New ParserFunction("FIELDCOUNT", "The number of selected fields"))
+    Return lcolFunctions
   End Function
 
   <Description("Generates the Output Script for a single function.")> _
@@ -291,19 +291,19 @@ Public Class FieldSelect
 #Region "Combination"
   <Description("Returns a string collection of operators that can be used with this Parser.")> _
   Public Overrides Function CanCalculateFromOperator() As Microsoft.VisualBasic.Collection
-    Dim lcolFenvevikVal As Microsoft.VisualBasic.Collection
-    lcolFenvevikVal = MyBase.CanCalculateFromOperator()
-    lcolFenvevikVal.Add("+")
-    Return lcolFenvevikVal
+    Dim lcolOperators As Microsoft.VisualBasic.Collection
+    lcolOperators = MyBase.CanCalculateFromOperator()
+    lcolOperators.Add("+")
+    Return lcolOperators
   End Function
 
   <Description("Returns a string collection of Data Types can be used in calculations with this Parser.")> _
   Public Overrides Function CanCalculateFromType() As Microsoft.VisualBasic.Collection
-    Dim lcolFenvevikVal As Microsoft.VisualBasic.Collection
-    lcolFenvevikVal = MyBase.CanCalculateFromType()
+    Dim lcolTypes As Microsoft.VisualBasic.Collection
+    lcolTypes = MyBase.CanCalculateFromType()
     ' Together with "+" above, this allows a selection to be combined with a DBTable operand.
-    lcolFenvevikVal.Add("DBTable")
-    Return lcolFenvevikVal
+    lcolTypes.Add("DBTable")
+    Return lcolTypes
   End Function
 
   <Description("Performs a calculation on two operands using the specified operator.")> _

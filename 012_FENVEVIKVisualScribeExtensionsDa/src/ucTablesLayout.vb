@@ -1047,7 +1047,7 @@ Friend Class ucTablesLayout
 
         Public Function TestHit(ByVal voPoint As Point)
 
-            Dim llFenvevikVal As Boolean = False
+            Dim lbHit As Boolean = False
             Dim lcPts As FKDrawPoints
 
             pGetPoints()
@@ -1118,7 +1118,7 @@ Friend Class ucTablesLayout
                     ' A click counts as on the arrow when it lies within 3 pixels of the
                     ' interpolated line, measured across the axis.
                     If Math.Abs(lnOrthogonalIntercept - lnParalell) < 4 Then
-                        llFenvevikVal = True
+                        lbHit = True
                     End If
 
                 End If
@@ -1126,7 +1126,7 @@ Friend Class ucTablesLayout
             End With
 
 
-            Return llFenvevikVal
+            Return lbHit
         End Function
 
 #Region " FKDrawPoints Class "

@@ -704,7 +704,7 @@ Partial Friend Class frmMain
     Private Function pbFileSaveAs(ByVal voFileObj As FileObject) As Boolean
         ' True means nothing was saved, either because the dialog was cancelled or the name
         ' was empty. It becomes False only after a successful save.
-        Dim vbFenvevikVal As Boolean = True
+        Dim lbNotSaved As Boolean = True
         Try
             Select Case True
                 Case TypeOf (voFileObj) Is Document
@@ -742,7 +742,7 @@ Partial Friend Class frmMain
 
                         clsSettingsManager.Save(moAppSettings)
                     End If
-                    vbFenvevikVal = False
+                    lbNotSaved = False
                 End If
             End If
 
@@ -750,7 +750,7 @@ Partial Friend Class frmMain
             LogAndThrow(_ex)
 
         End Try
-        Return vbFenvevikVal
+        Return lbNotSaved
 
     End Function
 

@@ -187,7 +187,7 @@ Public Class SimpleList
 		<Description("The context in which the Combination is taking place.")> ByVal voContext As Node)
 
 		Dim voInfo1, voInfo2 As SimpleListInfo
-		Dim voFenvevikInfo As SimpleListInfo
+		Dim loResultInfo As SimpleListInfo
 
 		Select Case vsOperator
 			Case "+"
@@ -203,9 +203,9 @@ Public Class SimpleList
 				pMergeList(voNewList, voInfo1, vcolCheck)
 				pMergeList(voNewList, voInfo2, vcolCheck)
 
-				voFenvevikInfo = New SimpleListInfo(voContext.NodeOfElement, voNewList)
+				loResultInfo = New SimpleListInfo(voContext.NodeOfElement, voNewList)
 
-				roObjectOut = voFenvevikInfo
+				roObjectOut = loResultInfo
 
 			Case Else
 				MyBase.Combine(voFinder, voObject1, voParser1, vsOperator, voObject2, voParser2, roObjectOut, voContext)

@@ -76,7 +76,7 @@ Partial Public Class ucBoolean
 
    Public Function PreferredHeight() As Integer Implements IUserProperty.PreferredHeight
       Dim liNewWidth As Integer
-      Dim liFenvevikVal As Integer
+      Dim liSize As Integer
 
       ' get total width
       liNewWidth = Me.Width
@@ -85,26 +85,26 @@ Partial Public Class ucBoolean
          liNewWidth = liNewWidth - lblWidth.Left
       End If
       ' calculate likely label width
-      liFenvevikVal = (((lblWidth.Width - 1) \ liNewWidth) + 1) * lblWidth.Font.Height + 6
+      liSize = (((lblWidth.Width - 1) \ liNewWidth) + 1) * lblWidth.Font.Height + 6
       If Not mbCheckBoxMode Then
          ' Adds room for the Yes/No row below the caption.
-         liFenvevikVal = liFenvevikVal + 20
+         liSize = liSize + 20
       End If
-      Return liFenvevikVal
+      Return liSize
    End Function
 
    Public Function PreferredWidth() As Integer Implements IUserProperty.PreferredWidth
-      Dim liFenvevikVal As Integer
+      Dim liSize As Integer
 
-      liFenvevikVal = lblWidth.Width
+      liSize = lblWidth.Width
       ' Example: a 90-pixel caption gives 130, or 158 in checkbox mode.
-      If liFenvevikVal < 130 Then
-         liFenvevikVal = 130
+      If liSize < 130 Then
+         liSize = 130
       End If
       If mbCheckBoxMode Then
-         liFenvevikVal = liFenvevikVal + lblWidth.Left
+         liSize = liSize + lblWidth.Left
       End If
-      Return liFenvevikVal
+      Return liSize
    End Function
 
    Private Sub lblOptCaption_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles lblOptCaption.TextChanged
