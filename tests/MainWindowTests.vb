@@ -32,7 +32,7 @@ End Class
 
 Partial Public Class ProgramSession
 
-    ''' <summary>M2: closing the window with an unsaved project asks once; Cancel keeps both.</summary>
+    ''' <summary>Closing the window with an unsaved project asks once; Cancel keeps both.</summary>
     Public Sub pClosing()
         Do_(Sub() moMain.Close())
         Do_(Sub()
@@ -45,7 +45,7 @@ Partial Public Class ProgramSession
         Do_(Sub() See("asked again"))
     End Sub
 
-    ''' <summary>M2: File > Open of the shipped project (the new one is not saved), then File > Save
+    ''' <summary>File > Open of the shipped project (the new one is not saved), then File > Save
     ''' As, which the trial licence refuses.</summary>
     Public Sub pFiles()
         Dim lsSaved As String = IO.Path.Combine(IO.Path.GetTempPath(), "vs-saved-" & Guid.NewGuid.ToString("N") & ".vsdoc")
@@ -74,7 +74,7 @@ Partial Public Class ProgramSession
         Click(moMain, vsMenu)
     End Sub
 
-    ''' <summary>M7: Generate Script on two chosen elements; the bar shows each percent reported.</summary>
+    ''' <summary>Generate Script on two chosen elements; the bar shows each percent reported.</summary>
     Public Sub pProgress()
         Do_(Sub()
                 Dim loArea As Form = W("frmElements")
@@ -89,7 +89,7 @@ Partial Public Class ProgramSession
             End Sub)
     End Sub
 
-    ''' <summary>M7: the Send Result To item chosen is the one ticked when the menu opens.</summary>
+    ''' <summary>The Send Result To item chosen is the one ticked when the menu opens.</summary>
     Public Sub pSendTo()
         Do_(Sub()
                 Dim loSendTo As MenuItem = CType(G(moMain, "mnuGenSendTo"), MenuItem)

@@ -2,7 +2,7 @@ Imports System.Reflection
 Imports FENVEVIK.VisualScribe.Engine
 
 ''' <summary>
-''' The main program's jobs M3-M8 (libraries, script templates, elements, properties, generate,
+''' The main program's jobs (libraries, script templates, elements, properties, generate,
 ''' undo), each used through the program's own windows, menus and tree actions in a running
 ''' main window; then the engine rules those jobs rest on.
 ''' </summary>
@@ -441,7 +441,7 @@ Public Class ProgramSession
 
     ' ---- the jobs ----
 
-    ''' <summary>M3: File > Manage Libraries registers a library file, Project > Add/Remove Library
+    ''' <summary>File > Manage Libraries registers a library file, Project > Add/Remove Library
     ''' adds it; the library tree selects it, edits its output map, saves it (refused in the trial)
     ''' and removes it.</summary>
     Public Sub pLibraries()
@@ -484,7 +484,7 @@ Public Class ProgramSession
         Do_(Sub() See("removed: " & Not Has("Libraries", "Other Library")))
     End Sub
 
-    ''' <summary>M4: a new template, renamed and given an output in its editor, copied and the copy
+    ''' <summary>A new template, renamed and given an output in its editor, copied and the copy
     ''' deleted from the library tree; Project > Manage Script Templates copies and moves between
     ''' libraries.</summary>
     Public Sub pTemplates()
@@ -530,7 +530,7 @@ Public Class ProgramSession
         Do_(Sub() See("project: " & Texts(Node("Project/Templates").Nodes)))
     End Sub
 
-    ''' <summary>M5: two elements added from templates, an input linked to the other's output (an
+    ''' <summary>Two elements added from templates, an input linked to the other's output (an
     ''' input to an input is not), renamed, zoomed, copied and pasted (Ctrl+V), the link removed
     ''' from its menu and the copy deleted.</summary>
     Public Sub pElements()
@@ -570,7 +570,7 @@ Public Class ProgramSession
         Return CType(G(CType(G(W("frmElements"), "mcolControls"), Collection).Item(voElement.Key), "DisplayControl"), Control)
     End Function
 
-    ''' <summary>M5 by the mouse (real pointer input): dragging an element moves it; a right press
+    ''' <summary>By the mouse (real pointer input): dragging an element moves it; a right press
     ''' on it opens its menu, whose Rename renames that element.</summary>
     Public Sub pMouse()
         Do_(Sub()
@@ -590,7 +590,7 @@ Public Class ProgramSession
             End Sub)
     End Sub
 
-    ''' <summary>M5/M8 through the menu shown beside a work area (the main menu merged with the
+    ''' <summary>Through the menu shown beside a work area (the main menu merged with the
     ''' work area's): Edit > Undo offers and takes back an add; View > Zoom zooms and ticks.</summary>
     Public Sub pMergedMenu()
         Do_(Sub()
@@ -610,7 +610,7 @@ Public Class ProgramSession
             End Sub)
     End Sub
 
-    ''' <summary>M7 with several windows: Generate opens the result beside the work area, which hides
+    ''' <summary>With several windows: Generate opens the result beside the work area, which hides
     ''' the right-hand panes; the window bar's buttons bring each window forward; closing the result
     ''' brings the panes back.</summary>
     Public Sub pWindows()
@@ -629,7 +629,7 @@ Public Class ProgramSession
         Do_(Sub() See("panes: " & CType(G(moMain, "pnlRight"), Control).Visible))
     End Sub
 
-    ''' <summary>M4 with M2: a property added in the template editor, then renamed there, is
+    ''' <summary>A property added in the template editor, then renamed there, is
     ''' offered by its script editor's Ctrl+Space list in the same session.</summary>
     Public Sub pEditorProperties()
         Do_(Sub()
@@ -648,7 +648,7 @@ Public Class ProgramSession
             End Sub)
     End Sub
 
-    ''' <summary>M5/M6: an element's Properties dialog (frmEditProperty) sizes the Showcase
+    ''' <summary>An element's Properties dialog (frmEditProperty) sizes the Showcase
     ''' template's Label property Note so that its caption is drawn.</summary>
     Public Sub pLabelCaption()
         Do_(Sub()
@@ -665,7 +665,7 @@ Public Class ProgramSession
             End Sub)
     End Sub
 
-    ''' <summary>M6: Project > Property Settings adds a project property (frmEditRootProperties),
+    ''' <summary>Project > Property Settings adds a project property (frmEditRootProperties),
     ''' gives it a type and a place on the toolbar's Properties menu (frmMenuPosition); that menu
     ''' sets it and the data pane shows it; a library gets a predefined property
     ''' (frmEditSingleProperty).</summary>
@@ -711,7 +711,7 @@ Public Class ProgramSession
         Do_(Sub() See("predefined: " & Has("Libraries/Sample Library/Predefined Project Properties", "PREDEF1 (Not Defined)")))
     End Sub
 
-    ''' <summary>M7: progress and cancel (frmCancel); Generate Script shows one tab per output; its
+    ''' <summary>Progress and cancel (frmCancel); Generate Script shows one tab per output; its
     ''' Save is refused in the trial; a script error shows its source (frmShowSource); the Send To
     ''' settings (frmDefaultOutputConfigure) are kept.</summary>
     Public Sub pGenerate()
@@ -760,7 +760,7 @@ Public Class ProgramSession
         Do_(Sub() See("autosave: " & Doc.CustomProperties.SubItem("POSTPROCESSORSCONFIG").SubItem("POSTPROCESSOR", "Standard Script Viewer").SubItem("AUTOSAVE").Value("Value")))
     End Sub
 
-    ''' <summary>M8: Edit > Undo takes back a rename, the toolbar Undo an element delete, and the
+    ''' <summary>Edit > Undo takes back a rename, the toolbar Undo an element delete, and the
     ''' Undo drop-down list (frmUndoPopup) a template edit together with the element add before it.</summary>
     Public Sub pUndo()
         Do_(Sub()

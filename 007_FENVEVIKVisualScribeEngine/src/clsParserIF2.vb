@@ -10,7 +10,7 @@ Friend Class clsParserIF2
     Inherits ParserBaseClass
 
     Private Shared moInputXML As XPathDocument = New XPathDocument(New StringReader("<true>1</true>"))
-    ' Changed to string comparison rather than check IF() != 0 to allow for fix to Bug 554
+    ' A string comparison rather than a check of IF() != 0
     Private Shared msXSL1 As String = "<?xml version=""1.0""?><xsl:stylesheet xmlns:xsl=""http://www.w3.org/1999/XSL/Transform"" version=""1.0""><xsl:output method=""text"" />" _
             & "   <xsl:template match=""/"">" _
             & "       <xsl:if test="""
@@ -48,7 +48,7 @@ Friend Class clsParserIF2
             Err.Raise(vbObjectError, , "Incorrect number of parameters for 'IF' statement")
         End If
 
-        ' String compare IF condition to "true" rather than condition != 0, due to bug 554
+        ' String compare IF condition to "true" rather than condition != 0
         Dim ovRes As ScriptResult
         ovRes = voContextElement.GenerateTestScript(vcolScripts.Item(1))
 

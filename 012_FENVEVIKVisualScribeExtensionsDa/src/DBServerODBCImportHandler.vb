@@ -619,8 +619,6 @@ Partial Public MustInherit Class DBServerODBCImportHandler
                 Catch ex As Exception
                 End Try
 
-                ' 20050928
-                ' to deal with defects 1194 & 1201
                 FieldDataType.Precision(rnField) = lnPrecision
                 FieldDataType.Scale(rnField) = lnScale
 

@@ -1,4 +1,4 @@
--- The MariaDB test database of the database jobs: two related tables.
+-- The MariaDB test database of the database tests: two related tables.
 CREATE DATABASE IF NOT EXISTS vstest;
 USE vstest;
 DROP TABLE IF EXISTS orders;
