@@ -202,7 +202,7 @@ Friend Class FKConstraint_Basics
 
     ' Set only for names this class does not know. The function returns the opposite of this
     ' value.
-    Dim vbError As Boolean = False
+    Dim lbNotHandled As Boolean = False
 
     Dim voFK As ForeignKeyConstraint = ConstraintInfo.Constraint
     ' Paired with ResetWarningScript in the Finally below, so warnings go to this script only
@@ -429,11 +429,11 @@ Friend Class FKConstraint_Basics
                   Case Else
                     ' An unknown COLUMN. member is reported as not handled, so the base parser
                     ' gets a chance to handle it.
-                    vbError = True
+                    lbNotHandled = True
                 End Select
 
               Else
-                vbError = True
+                lbNotHandled = True
               End If
 
             End With
@@ -441,7 +441,7 @@ Friend Class FKConstraint_Basics
         End Select
 
         ' True only when one of the cases above handled the function.
-        Return Not vbError
+        Return Not lbNotHandled
 
       End With
     Catch Ex As Exception

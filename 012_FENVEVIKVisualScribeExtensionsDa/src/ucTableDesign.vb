@@ -240,10 +240,10 @@ Public Class ucTableDesign
     Private Sub pPopulateUKCols(ByVal voTable As DataTable)
         lstFields.Items.Clear()
 
-        Dim loCeriokColumn As DataColumn
+        Dim loColumn As DataColumn
         Dim loItem As GenericListItem
-        For Each loCeriokColumn In voTable.Columns
-            loItem = New GenericListItem(loCeriokColumn.ColumnName, loCeriokColumn)
+        For Each loColumn In voTable.Columns
+            loItem = New GenericListItem(loColumn.ColumnName, loColumn)
             lstFields.Items.Add(loItem)
         Next
     End Sub

@@ -1770,9 +1770,9 @@ Friend Class frmElements
 
     Private Sub uWorkArea_evSelectArea(ByVal sender As System.Object, ByVal e As SelectAreaArgs) Handles uWorkArea.evSelectArea
         Dim loPos As CoordMatch
-        Dim loError As clsElement
+        Dim loElement As clsElement
         Dim loOffset As Point
-        Dim loErrorRgn As Region
+        Dim loAreaRgn As Region
 
         Try
             moSelection.Clear()
@@ -1782,19 +1782,19 @@ Friend Class frmElements
             ' Translated by the real-to-display offset so the region uses the same coordinates as
             ' each control's Location. An element is selected when any part of its rectangle lies
             ' in the region.
-            loErrorRgn = e.Region.Clone
+            loAreaRgn = e.Region.Clone
 
-            loErrorRgn.Translate(loOffset.X, loOffset.Y)
+            loAreaRgn.Translate(loOffset.X, loOffset.Y)
 
             For Each loPos In mcolPositions
-                loError = CType(mcolControls.Item(loPos.Key), clsElement)
-                With loError
-                    If loErrorRgn.IsVisible(New Rectangle(.Location, .Size)) Then
-                        moSelection.Add(moElements.Item(loError.Key))
+                loElement = CType(mcolControls.Item(loPos.Key), clsElement)
+                With loElement
+                    If loAreaRgn.IsVisible(New Rectangle(.Location, .Size)) Then
+                        moSelection.Add(moElements.Item(loElement.Key))
                     End If
                 End With
             Next
-            loErrorRgn.Dispose()
+            loAreaRgn.Dispose()
 
             pShowSelection(moSelection)
 

@@ -8,7 +8,7 @@ Partial Friend Class frmMain
 
 #Region " Open Project "
     Private Sub pOpenFile(ByVal vsFile As String)
-        Dim volibs As Collection = Nothing
+        Dim lcolLibs As Collection = Nothing
         ' When FileClose returns False, nothing is opened and the current project stays as it
         ' is.
         If FileClose() Then
@@ -24,36 +24,36 @@ Partial Friend Class frmMain
                 moUndo = New ProjectUndo(moDoc)
                 Try
 
-                    moDoc.InitOpen(vsFile, volibs, "")
+                    moDoc.InitOpen(vsFile, lcolLibs, "")
                     moRootElement = moDoc.DocumentElement
                     vbLoaded = True
-                Catch _etmex As FENVEVIK.VisualScribe.Engine.ItemMissingException
+                Catch exItemMissing As FENVEVIK.VisualScribe.Engine.ItemMissingException
                     Dim vsMsg2 As String
                     Dim vsNew As String
                     Select Case True
-                        Case TypeOf _etmex Is FENVEVIK.VisualScribe.Engine.TemplateNotFoundException
+                        Case TypeOf exItemMissing Is FENVEVIK.VisualScribe.Engine.TemplateNotFoundException
                             vsMsg2 = "Do you wish to specify an alternate Library that contains the required Template?"
                         Case Else
                             vsMsg2 = "Do you wish to specify an alternate Library that contains the missing item?"
                     End Select
-                    If MsgBox(_etmex.Message & vbCrLf & vbCrLf & vsMsg2, _
+                    If MsgBox(exItemMissing.Message & vbCrLf & vbCrLf & vsMsg2, _
                             MsgBoxStyle.OkCancel, "Template Not Found") = MsgBoxResult.Ok Then
                         Dim ofrmFind As New frmAlsoLoadLibs
                         vsNew = ofrmFind.GetLibrary(Me, ucLibList.ImageList)
                         ' Choosing no library goes to LogAndThrow instead of retrying, the
                         ' same as pressing Cancel.
                         If vsNew = "" Then
-                            LogAndThrow(_etmex)
+                            LogAndThrow(exItemMissing)
                         End If
-                        ' volibs starts as Nothing and is kept across retries. Every library
+                        ' lcolLibs starts as Nothing and is kept across retries. Every library
                         ' the user picks is added to it and passed to each later InitOpen, so
                         ' after two prompts both libraries are offered together.
-                        If volibs Is Nothing Then
-                            volibs = New Collection
+                        If lcolLibs Is Nothing Then
+                            lcolLibs = New Collection
                         End If
-                        volibs.Add(vsNew)
+                        lcolLibs.Add(vsNew)
                     Else
-                        LogAndThrow(_etmex)
+                        LogAndThrow(exItemMissing)
                     End If
                 End Try
 
@@ -111,25 +111,25 @@ Partial Friend Class frmMain
 
         Try
             Dim vomnu As MenuItem = sender
-            Dim voidentifier As clsCustomMenu.IdentifierItem
+            Dim loIdentifier As clsCustomMenu.IdentifierItem
             If TypeOf vomnu Is CustomMenuItem Then
-                voidentifier = CType(CType(sender, CustomMenuItem).Identifier, clsCustomMenu.IdentifierItem)
-                Dim vomnuList As IMenuList = voidentifier.Control
+                loIdentifier = CType(CType(sender, CustomMenuItem).Identifier, clsCustomMenu.IdentifierItem)
+                Dim vomnuList As IMenuList = loIdentifier.Control
                 poLoadPropertyControl(vomnuList)
 
-                vomnuList.Init(voidentifier.Element, voidentifier.VarDef.Name)
+                vomnuList.Init(loIdentifier.Element, loIdentifier.VarDef.Name)
                 Try
-                    Dim vousnap As ProjectSnapShot
+                    Dim loSnapShot As ProjectSnapShot
                     ' The snapshot is taken before SelectItem changes the value, so undo can
                     ' go back to the earlier selection.
-                    vousnap = moUndo.GetSnapShot(voidentifier.Element, ProjectUndo.ElementSnapShotType.WholeElement)
+                    loSnapShot = moUndo.GetSnapShot(loIdentifier.Element, ProjectUndo.ElementSnapShotType.WholeElement)
                     Dim vsMsg As String
-                    If voidentifier.Element Is moDoc.DocumentElement Then
-                        vsMsg = "Editing of Project Property '" & voidentifier.VarDef.Name & "'"
+                    If loIdentifier.Element Is moDoc.DocumentElement Then
+                        vsMsg = "Editing of Project Property '" & loIdentifier.VarDef.Name & "'"
                     Else
-                        vsMsg = "Editing of Property '" & voidentifier.VarDef.Name & "' of Element '" & voidentifier.Element.Name & "'"
+                        vsMsg = "Editing of Property '" & loIdentifier.VarDef.Name & "' of Element '" & loIdentifier.Element.Name & "'"
                     End If
-                    vousnap.Validate(vsMsg, False)
+                    loSnapShot.Validate(vsMsg, False)
 
                     vomnuList.SelectItem(vomnu.Text)
                     Dim vomnuTarget As Menu = vomnu.Parent
@@ -139,7 +139,7 @@ Partial Friend Class frmMain
                         ' radio group.
                         vomnuSibling.Checked = (vomnuSibling Is vomnu)
                     Next
-                    voidentifier.Element.PropertyDataChanged()
+                    loIdentifier.Element.PropertyDataChanged()
 
                 Catch ex As Exception
                     ' The property control is unloaded before the rethrow, so a failed edit
@@ -181,10 +181,10 @@ Partial Friend Class frmMain
                     If TypeOf voControl Is IMenuEntry Then
                         voMeny = voControl
                         AddHandler voMeny.StatusMessage, AddressOf moDoc_StatusMessage
-                        Dim vousnap As ProjectSnapShot
+                        Dim loSnapShot As ProjectSnapShot
                         ' The snapshot is taken before MenuClick, so the undo entry holds the
                         ' state from before the edit.
-                        vousnap = moUndo.GetSnapShot(voControlIdentifier.Element, ProjectUndo.ElementSnapShotType.WholeElement)
+                        loSnapShot = moUndo.GetSnapShot(voControlIdentifier.Element, ProjectUndo.ElementSnapShotType.WholeElement)
                         Try
                             voMeny.MenuClick()
                         Finally
@@ -202,7 +202,7 @@ Partial Friend Class frmMain
                         Else
                             vsMsg = "Editing of Property '" & voControlIdentifier.VarDef.Name & "' of Element '" & voControlIdentifier.Element.Name & "'"
                         End If
-                        vousnap.Validate(vsMsg, False)
+                        loSnapShot.Validate(vsMsg, False)
                     Else
                         'Any other
                         Throw New ApplicationException("Unable to Perform click operation for this item")
@@ -370,13 +370,13 @@ Partial Friend Class frmMain
 
             Dim voElement As Element = voIdentifier.Element
             Dim voTemplate As ScriptTemplate = voElement.Template
-            Dim vousnap As ProjectSnapShot
+            Dim loSnapShot As ProjectSnapShot
             Dim vsMsg As String = "Copying of Project Property '" & voIdentifier.VarDef.Name & "'"
             ' The template is snapshotted before the definition is added, so undo gives back
             ' the property list as it was.
-            vousnap = moUndo.GetSnapShot(voTemplate)
+            loSnapShot = moUndo.GetSnapShot(voTemplate)
             voTemplate.Properties.Add(voIdentifier.VarDef)
-            vousnap.Validate(vsMsg, False)
+            loSnapShot.Validate(vsMsg, False)
         Catch ex As Exception
             ShowError(ex, "")
         End Try
@@ -407,11 +407,11 @@ Partial Friend Class frmMain
 
             If MsgBox("Are you sure you wish to delete this Project Property", MsgBoxStyle.OkCancel, _
                         "Delete Project Property") = MsgBoxResult.Ok Then
-                Dim vousnap As ProjectSnapShot
+                Dim loSnapShot As ProjectSnapShot
                 ' The whole document is snapshotted, because the definition is removed from
                 ' its owning VarDefinitions collection by name.
-                vousnap = moUndo.GetSnapShot(moDoc)
-                vousnap.Validate("Deleting Project Property '" & voVarDef.Name & "'", False)
+                loSnapShot = moUndo.GetSnapShot(moDoc)
+                loSnapShot.Validate("Deleting Project Property '" & voVarDef.Name & "'", False)
                 voVarDef.VarDefinitions.Remove(voVarDef.Name)
             End If
         Catch ex As Exception

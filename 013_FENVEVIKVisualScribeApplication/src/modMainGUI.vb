@@ -211,14 +211,14 @@ Friend Module modMainGUI
     Private Declare Function DestroyIcon Lib "user32" (ByVal hIcon As IntPtr) As Boolean
 
     Friend Sub SetFormIcon(ByVal vfrmIcon As Form, ByVal vimlIcons As ImageList, ByVal vnIndex As Integer)
-        Dim vhIcon As IntPtr = CType(vimlIcons.Images.Item(vnIndex), System.Drawing.Bitmap).GetHicon()
+        Dim lhIcon As IntPtr = CType(vimlIcons.Images.Item(vnIndex), System.Drawing.Bitmap).GetHicon()
         Try
-            Using voTmpIcon As System.Drawing.Icon = System.Drawing.Icon.FromHandle(vhIcon)
-                vfrmIcon.Icon = CType(voTmpIcon.Clone(), System.Drawing.Icon)
+            Using loTmpIcon As System.Drawing.Icon = System.Drawing.Icon.FromHandle(lhIcon)
+                vfrmIcon.Icon = CType(loTmpIcon.Clone(), System.Drawing.Icon)
             End Using
         Finally
             Try
-                DestroyIcon(vhIcon)
+                DestroyIcon(lhIcon)
             Catch ex As EntryPointNotFoundException
                 ' No user32 under Mono: the handle is then left to Mono.
             End Try
