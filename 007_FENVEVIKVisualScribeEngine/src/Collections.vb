@@ -410,7 +410,7 @@ End Class
 				End If
 			End If
 			mcolParentElemOutput.Add(voNodeObject, voVarDefinition.Key)
-			ElementOutputLink = CType(voNodeObject, Node)
+			ElementOutputLink = voNodeObject
 
 		End Get
 		Set(ByVal Value As Node)

@@ -702,8 +702,7 @@ Public Class OutputMap
         ' The new item's Order is one past the current count, so AddInput and DeleteInput work as
         ' a stack.
         Dim iNewIndex As Short = CShort(Inputs() + 1)
-        Dim oNewItem As System.Xml.XmlNode
-        oNewItem = AddUniqueNode(AddSingleNode(moXML, "INPUTS"), "ITEM", "Order", CStr(iNewIndex))
+        AddUniqueNode(AddSingleNode(moXML, "INPUTS"), "ITEM", "Order", CStr(iNewIndex))
         pReplaceProjectMapIfRequired()
         AddInput = iNewIndex
     End Function
@@ -726,8 +725,7 @@ Public Class OutputMap
     Public Function AddOutput() As Short
         pCheckOKToAlter()
         Dim iNewIndex As Short = CShort(Outputs() + 1)
-        Dim oNewItem As System.Xml.XmlNode
-        oNewItem = AddUniqueNode(AddSingleNode(moXML, "OUTPUTS"), "ITEM", "Order", CStr(iNewIndex))
+        AddUniqueNode(AddSingleNode(moXML, "OUTPUTS"), "ITEM", "Order", CStr(iNewIndex))
         pReplaceProjectMapIfRequired()
         AddOutput = iNewIndex
     End Function

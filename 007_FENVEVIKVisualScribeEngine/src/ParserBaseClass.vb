@@ -45,8 +45,7 @@ Public MustInherit Class ParserBaseClass
   Public Overridable Function CanCalculateFromOperator() As Microsoft.VisualBasic.Collection
     ' An empty collection means this Parser offers no operators for Combine; derived Parsers add
     ' their operator strings.
-    Dim colOperators As New Microsoft.VisualBasic.Collection
-    Return colOperators
+    Return New Microsoft.VisualBasic.Collection
   End Function
 
   ''' <summary>Returns a string collection of Data Types can be used in calculations with this Parser.</summary>
@@ -202,8 +201,7 @@ Public MustInherit Class ParserBaseClass
   Public Overridable ReadOnly Property ObjectValue() As ParserValueObject
     Get
       ' The base class holds no value; derived Parsers return their own ParserValueObject.
-      Dim oValue As ParserValueObject = Nothing
-      Return oValue
+      Return Nothing
     End Get
   End Property
 

@@ -106,8 +106,8 @@ Friend Class clsCollection
         ' and they stay aligned.
         mcolItems.Remove(vsOldKey)
         mcolItems.Add(ovTest, vsNewKey)
-        mcolKeys.Remove(CStr(vsOldKey))
-        mcolKeys.Add(vsNewKey, CStr(vsNewKey))
+        mcolKeys.Remove(vsOldKey)
+        mcolKeys.Add(vsNewKey, vsNewKey)
     End Sub
     ''' <summary>
     ''' The key list stores each key as its own value, so a non-empty lookup means the key

@@ -257,7 +257,7 @@ Public Class StringManipulation
                        lsVal = Mid(lsVal, Len(lsMatch) + 1)
                    End If
 
-                   voScript.ScriptWrite(CStr(lsVal))
+                   voScript.ScriptWrite(lsVal)
 
                Case "RIGHTSTRIP"
                    Dim lsVal As String
@@ -276,7 +276,7 @@ Public Class StringManipulation
                        lsVal = Left(lsVal, Len(lsVal) - Len(lsMatch))
                    End If
 
-                   voScript.ScriptWrite(CStr(lsVal))
+                   voScript.ScriptWrite(lsVal)
 
                Case "REPLACE"
                    If vcolScripts.Count <> 3 Then
