@@ -1,7 +1,7 @@
 Imports FENVEVIK.VisualScribe.Engine
 
 ''' <summary>
-''' The database plug-ins (012 with 011's MySQL handlers) used as the host uses them, against the
+''' The database plug-ins (Database, with StandardDBServers' MySQL handlers) used as the host uses them, against the
 ''' MariaDB test database that .ci/run loads (tests/data/testdb.sql): a template with a database
 ''' connection (DB), a database type selection (G) and database tables (T) generated in memory.
 ''' </summary>

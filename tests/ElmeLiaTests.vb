@@ -1,7 +1,7 @@
 Imports FENVEVIK.VisualScribe.Engine
 
 ''' <summary>
-''' The standard data types plug-in (015), used as the host uses it: the engine creates its
+''' The standard data types plug-in, used as the host uses it: the engine creates its
 ''' parsers and template types from the register the installer wrote. Templates are added to the
 ''' installed Sample library in memory only.
 ''' </summary>

@@ -1,7 +1,7 @@
 Imports FENVEVIK.VisualScribe.Engine
 
 ''' <summary>
-''' The main window's own jobs (013 frmMain): closing asks to save, File Open, Save under the trial,
+''' The main window's own jobs (frmMain): closing asks to save, File Open, Save under the trial,
 ''' the progress bar while generating and the Send Result To ticks, each used in a running main
 ''' window through ProgramSession (ProgramJobsTests.vb).
 ''' </summary>

@@ -2,7 +2,7 @@ Imports System.Reflection
 Imports IxreVio.ScriptEditor
 
 ''' <summary>
-''' The script editor (009) on a form, as a script is edited in it. Keystrokes that need
+''' The script editor on a form, as a script is edited in it. Keystrokes that need
 ''' the keyboard's own state (Ctrl+Space) cannot be sent here; the mouse and the "." key are.
 ''' </summary>
 Public Class ScriptEditorTests

@@ -1,3 +1,0 @@
-<Assembly: ExtensionKeyProcessor(2, "DalnoRex.lic")> 
-' 014 (DatabaseData) checks its licence through this module's KeyValid.
-<Assembly: System.Runtime.CompilerServices.InternalsVisibleTo("FENVEVIK.VisualScribe.Extensions.DatabaseData")> 
