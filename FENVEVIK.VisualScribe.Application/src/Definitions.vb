@@ -3,7 +3,6 @@ Option Strict Off
 Imports System.Windows.Forms
 Imports FENVEVIK.VisualScribe.Engine
 Imports FENVEVIK.VisualScribe.Utility
-Imports FENVEVIK.VisualScribe.Configuration
 Imports System.Security
 Imports System.Security.Permissions
 

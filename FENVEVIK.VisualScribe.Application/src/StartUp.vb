@@ -2,8 +2,6 @@
 
 Imports System.IO
 Imports System.Drawing.Printing
-Imports FENVEVIK.VisualScribe.Branding
-Imports FENVEVIK.VisualScribe.SystemUtilities
 
 #End Region
 

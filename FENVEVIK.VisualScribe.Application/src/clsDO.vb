@@ -1,7 +1,6 @@
 Imports System.Windows.Forms
 Imports FENVEVIK.VisualScribe.Engine
 Imports FENVEVIK.VisualScribe.Utility
-Imports FENVEVIK.VisualScribe.Configuration
 Imports System.Security.Permissions
 Imports FENVEVIK.VisualScribe.Overlay
 

@@ -1,7 +1,6 @@
 Imports FENVEVIK.VisualScribe.Engine
 Imports FENVEVIK.VisualScribe.Utility
 Imports FENVEVIK.VisualScribe.Utility.TreeNodeTag
-Imports FENVEVIK.ScriptEditor
 
 Partial Friend Class frmMain
     Inherits FENVEVIK.VisualScribe.Utility.PositionSavableForm

@@ -4,7 +4,6 @@ Imports FENVEVIK.VisualScribe.SpecialEdit
 Imports ScribeSecure.DAO_Object
 Imports FENVEVIK.VisualScribe.Utility
 Imports FENVEVIK.VisualScribe.Document
-Imports FENVEVIK.VisualScribe.Template
 Imports FENVEVIK.VisualScribe.Framework
 
 
