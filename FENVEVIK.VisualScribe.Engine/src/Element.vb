@@ -815,30 +815,30 @@ Public Class Element
 	End Sub
 
 	Private Sub pGenerate(ByVal voInputScript As XmlNode, ByVal voOut As ScriptOutput)
-		Dim moScriptRoot As XmlNode
-		Dim moInputNodes As XmlNodeList, moInputNode As XmlNode
-		Dim moTmp As XmlNode, msNodeType As String
-		Dim moOldRecGroup As Element
-		Dim moToken As XmlNode
+		Dim loScriptRoot As XmlNode
+		Dim loInputNodes As XmlNodeList, loInputNode As XmlNode
+		Dim loTmp As XmlNode, lsNodeType As String
+		Dim loOldRecGroup As Element
+		Dim loToken As XmlNode
 
 		' The generating context is per document. It is saved here and restored in Finally, so
 		' nested generation of other Elements hands control back correctly.
-		moOldRecGroup = moDoc.foCurrentGeneratingContext
+		loOldRecGroup = moDoc.foCurrentGeneratingContext
 		Try
 			'this ensures corrrect funciton of new engine code
 			'while still allowing for out-of-context work with C++ API.
 			moDoc.foCurrentGeneratingContext = Me
 
-			moScriptRoot = voOut.foRootScript()
+			loScriptRoot = voOut.foRootScript()
 			' Save as root script (so downlines go to bottom!)
 			voOut.fSetRootInpScript(Me, voInputScript, False)
 
 			'Select node directly below node (could be SCRIPT, TAB, CR, TOKEN)
-			moInputNodes = voInputScript.SelectNodes("T | TAB | CR | TOKEN | SCRIPT")
+			loInputNodes = voInputScript.SelectNodes("T | TAB | CR | TOKEN | SCRIPT")
 
-			For Each moInputNode In moInputNodes
+			For Each loInputNode In loInputNodes
 
-				voOut.fCurrentParsing(moInputNode)
+				voOut.fCurrentParsing(loInputNode)
 
 				' If Document's generation cancelled flag set, then
 				' Stop Script generation and clear the Script
@@ -846,43 +846,43 @@ Public Class Element
 					Throw New ApplicationException("Script Generation cancelled by the user")
 				End If
 
-				Select Case (moInputNode.Name)
+				Select Case (loInputNode.Name)
 
 					Case "SCRIPT"
-						pGenerate(moInputNode, voOut)
+						pGenerate(loInputNode, voOut)
 
 					Case "TOKEN"
-						moToken = moInputNode.Attributes.GetNamedItem("Name")
-						If moToken Is Nothing Then
+						loToken = loInputNode.Attributes.GetNamedItem("Name")
+						If loToken Is Nothing Then
 							' A token with no Name still goes to pProcessToken, where it fails
 							' to resolve and raises "not found".
-							msNodeType = "?????"
+							lsNodeType = "?????"
 						Else
-							msNodeType = moToken.Value
+							lsNodeType = loToken.Value
 						End If
 
-						Select Case msNodeType
+						Select Case lsNodeType
 							Case "_COMMENT"
 								' Do nothing with comments
 							Case "WARNING"
-								pProcessWarning(moInputNode, voOut)
+								pProcessWarning(loInputNode, voOut)
 							Case "RAISEERROR"
-								pProcessError(moInputNode, voOut)
+								pProcessError(loInputNode, voOut)
 							Case Else
-								pProcessToken(msNodeType, moInputNode, voOut)
+								pProcessToken(lsNodeType, loInputNode, voOut)
 						End Select
 
 					Case "CR"
 						voOut.ScriptWrite(vbNewLine)
 
 					Case "T"
-						moTmp = moInputNode.Attributes.GetNamedItem("spc")
-						If Not moTmp Is Nothing Then
+						loTmp = loInputNode.Attributes.GetNamedItem("spc")
+						If Not loTmp Is Nothing Then
 							' The spc attribute gives the number of leading spaces. For
 							' example spc="4" writes four spaces and then the text.
-							voOut.ScriptWrite(New String(" "c, Val(moTmp.Value)))
+							voOut.ScriptWrite(New String(" "c, Val(loTmp.Value)))
 						End If
-						voOut.ScriptWrite(moInputNode.InnerText)
+						voOut.ScriptWrite(loInputNode.InnerText)
 
 					Case "TAB"
 						voOut.ScriptWrite(vbTab)
@@ -895,7 +895,7 @@ Public Class Element
 			Next
 
 			' Restore the current root script (so downlines go to bottom!)
-			voOut.fSetRootInpScript(Me, moScriptRoot, True)
+			voOut.fSetRootInpScript(Me, loScriptRoot, True)
 		Catch ex As Exception
 			' The first exception becomes the script error. Once an error is set, exceptions
 			' are rethrown, so the first message is kept and enclosing levels stop as well.
@@ -905,7 +905,7 @@ Public Class Element
 				Throw ex
 			End If
 		Finally
-			moDoc.foCurrentGeneratingContext = moOldRecGroup
+			moDoc.foCurrentGeneratingContext = loOldRecGroup
 		End Try
 	End Sub
 

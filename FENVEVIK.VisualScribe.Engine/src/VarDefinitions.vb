@@ -531,10 +531,10 @@ Public Class VarDefinitions
 
         If mcolItems Is Nothing Then
             mcolItems = New clsCollection()
-            Dim lnList As XmlNodeList = moXML.SelectNodes("VARDEFINITION")
+            Dim loList As XmlNodeList = moXML.SelectNodes("VARDEFINITION")
 
-            For i As Short = 0 To lnList.Count - 1
-                Dim ln As XmlNode = lnList.Item(i)
+            For i As Short = 0 To loList.Count - 1
+                Dim ln As XmlNode = loList.Item(i)
                 Dim loVarDef As VarDefinition
                 ' Check if it's a linked property
                 If ModXML.GetAttribute(ln, "LinkDefKey") <> "" Then

@@ -488,23 +488,23 @@ Public Class DBTables
 
                         End Try
                         Dim loDT1 As New DBTable
-                        Dim lsName1 As DBTable.DataTableName
-                        Dim lsHelper2 As DBTable.DataTableHelper
-                        Dim lsHelper1 As DBTable.DataTableHelper
+                        Dim loName1 As DBTable.DataTableName
+                        Dim loHelper2 As DBTable.DataTableHelper
+                        Dim loHelper1 As DBTable.DataTableHelper
 
                         ' The table returned here carries the changes from this TABLE node,
                         ' and its name is treated as the table's new name.
                         loDT2 = loDT1.foProcessModifyCalculation(loXTable, loDT2)
                         ' replace loDT in ldsMod with loDT2
-                        lsName1 = New DBTable.DataTableName
-                        lsHelper2 = New DBTable.DataTableHelper(loDT2)
-                        lsHelper1 = New DBTable.DataTableHelper(loModifiedTable)
-                        lsName1.SetTableName(lsHelper2) ' save new table name
+                        loName1 = New DBTable.DataTableName
+                        loHelper2 = New DBTable.DataTableHelper(loDT2)
+                        loHelper1 = New DBTable.DataTableHelper(loModifiedTable)
+                        loName1.SetTableName(loHelper2) ' save new table name
                         ' This gives loDT2 the name of the table being modified.
                         ' AddTableToDataset matches by TableName, so it then replaces that
                         ' table instead of adding a second one. The name that came back from
-                        ' foProcessModifyCalculation was saved in lsName1 just above.
-                        lsHelper2.SetTableName(lsHelper1) ' replace the table name with the new table name.
+                        ' foProcessModifyCalculation was saved in loName1 just above.
+                        loHelper2.SetTableName(loHelper1) ' replace the table name with the new table name.
                         Dim loDSh As New DBTables.DataSetHelper(ldsMod)
 
                         ' ldsMod is replaced by a fresh copy for every modified table. Table
@@ -516,9 +516,9 @@ Public Class DBTables
                         ' AddTableToDataset returned a new DataSet, so the replaced table is
                         ' looked up again there by the original name. Only after that is it
                         ' given the saved name.
-                        loDT2 = loDSh.ResolveTable(lsHelper1) ' find the new table
-                        lsHelper2 = New DBTable.DataTableHelper(loDT2)
-                        lsHelper2.SetTableName(lsName1) ' replace the table name with the new table name.
+                        loDT2 = loDSh.ResolveTable(loHelper1) ' find the new table
+                        loHelper2 = New DBTable.DataTableHelper(loDT2)
+                        loHelper2.SetTableName(loName1) ' replace the table name with the new table name.
                     End If
 
                 Next

@@ -46,7 +46,7 @@ Public Class stdContainer
     ''' </summary>
     Public Overrides Function InputTypeFromElement(ByVal vsInputKey As String, ByVal voElement As Element) _
                                     As String
-        Dim sI As Integer
+        Dim nI As Integer
         Dim sNdType As String = ""
         Dim oInputNode As Node
         Dim oSubElements As Elements
@@ -67,8 +67,8 @@ Public Class stdContainer
             End If
         End If
         If sNdType = "" Then
-            For sI = 1 To oSubElements.Count
-                oSubElementTemplate = oSubElements.Item(sI)
+            For nI = 1 To oSubElements.Count
+                oSubElementTemplate = oSubElements.Item(nI)
                 With oSubElementTemplate.Template.Inputs()
                     For iInput = 1 To .Count
                         oInputNode = oSubElementTemplate.InputNode(.Item(iInput).Name)

@@ -166,9 +166,9 @@ Public Class ucStdTemplate
             ' Font is 7 points times the zoom scale. The label gets it too, so the preferred size
             ' tracks the zoom.
             moZoom = New FENVEVIK.VisualScribe.Utility.clsZoom(CType(Value, Utility.enumElementZoom))
-            Dim lsFont As Single = moZoom.Scale * 7.0!
-            Font = New System.Drawing.Font(Font.FontFamily, lsFont)
-            lblElement.Font = New System.Drawing.Font(Font.FontFamily, lsFont)
+            Dim lnFontSize As Single = moZoom.Scale * 7.0!
+            Font = New System.Drawing.Font(Font.FontFamily, lnFontSize)
+            lblElement.Font = New System.Drawing.Font(Font.FontFamily, lnFontSize)
             OnRequestSizeChange()
         End Set
     End Property

@@ -70,9 +70,9 @@ Partial Public Class ScriptEditControl
                         Brackets()
                         e.Handled = True
                     Else
-                        Dim bType As ItemType
-                        bType = BlockType(rtfScript.SelectionStart, rtfScript)
-                        If bType = ItemType.itToken Then
+                        Dim nType As ItemType
+                        nType = BlockType(rtfScript.SelectionStart, rtfScript)
+                        If nType = ItemType.itToken Then
                             e.Handled = True
                             ' Setting e.Handled in KeyDown does not stop the KeyPress event, so
                             ' mbCancelKey is also set; rtfScript_KeyPress reads it and drops the
@@ -287,11 +287,11 @@ Partial Public Class ScriptEditControl
 
                     If mbFormVisible = False Then
 
-                        Dim bType As ItemType = Me.BlockType(rtfScript.SelectionStart, rtfScript)
+                        Dim nType As ItemType = Me.BlockType(rtfScript.SelectionStart, rtfScript)
                         Dim bValid As Boolean = bCharValid("", KeyWithoutModifiers)
 
                         ' Only allow moves or backspace as the first char in a token with red marks or formatting
-                        If bType = ItemType.itToken Then
+                        If nType = ItemType.itToken Then
                             ' if movement key not pressed or a character
                             If Not (bMovementKey(KeyWithoutModifiers) = False And KeyWithoutModifiers <> Keys.OemPeriod _
                                     And KeyWithoutModifiers <> Keys.Delete And KeyWithoutModifiers <> Keys.Back _
@@ -439,7 +439,7 @@ Partial Public Class ScriptEditControl
     Private Sub rtfScript_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles rtfScript.KeyPress
 
         Dim abType As Boolean = False
-        Dim bType As ItemType
+        Dim nType As ItemType
 
         Try
 
@@ -492,9 +492,9 @@ Partial Public Class ScriptEditControl
                 ' Mono gives Ctrl+Space as character 0.
                 If (e.KeyChar = " " Or e.KeyChar = ChrW(0)) And (ModifierKeys And Keys.Control) = Keys.Control And mbFormVisible = False And rtfScript.SelectionLength = 0 Then
 
-                    bType = BlockType(rtfScript.SelectionStart, rtfScript)
+                    nType = BlockType(rtfScript.SelectionStart, rtfScript)
 
-                    If bType = ItemType.itPlainText Then
+                    If nType = ItemType.itPlainText Then
                         rtfScript.SelectionColor = TokenColour
                         rtfScript.SelectionFont = Me.moFontTokenDelimiter
                         rtfScript.SelectedText = DELIM_TOKEN_OPEN & DELIM_TOKEN_CLOSE
@@ -520,11 +520,11 @@ Partial Public Class ScriptEditControl
                         ToggleButtons()
                         rtfScript.Focus()
 
-                    ElseIf bType = ItemType.itToken Then
+                    ElseIf nType = ItemType.itToken Then
 
                         ' need to work out whether in a token name or in brackets of a token
-                        Dim bCol As Collection = GetBlock(rtfScript.SelectionStart, rtfScript, True)
-                        Dim sChar As String = Mid$(rtfScript.Text, bCol.Item(1).StartPos, 1)
+                        Dim colBlock As Collection = GetBlock(rtfScript.SelectionStart, rtfScript, True)
+                        Dim sChar As String = Mid$(rtfScript.Text, colBlock.Item(1).StartPos, 1)
 
                         ' The list is offered only when the block starts with a delimiter.
                         ' Ctrl+Space inside token brackets is simply swallowed.
@@ -563,8 +563,8 @@ Partial Public Class ScriptEditControl
                 If Asc(e.KeyChar) > 31 Then
                     If rtfScript.SelectionLength = 0 Then
 
-                        bType = Me.BlockType(rtfScript.SelectionStart, rtfScript, abType)
-                        Select Case bType
+                        nType = Me.BlockType(rtfScript.SelectionStart, rtfScript, abType)
+                        Select Case nType
                             Case ItemType.itComment
                                 pSetCaretColour(CommentColour)
                             Case ItemType.itPlainText
@@ -590,7 +590,7 @@ Partial Public Class ScriptEditControl
                     ElseIf SelectionMovable(rtfScript) Then
 
                         ' For a selection, the type is read one position past its start.
-                        bType = Me.BlockType(rtfScript.SelectionStart + 1, rtfScript, abType)
+                        nType = Me.BlockType(rtfScript.SelectionStart + 1, rtfScript, abType)
                         If abType Then
                             Me.rtfScript.SelectionColor = CommentColour
                             Me.rtfScript.SelectionFont = New System.Drawing.Font(rtfScript.Font, FontStyle.Regular)
@@ -647,7 +647,7 @@ Partial Public Class ScriptEditControl
     Private Sub rtfScript_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles rtfScript.KeyUp
 
         Dim stoken As String
-        Dim bType As ItemType
+        Dim nType As ItemType
 
         Try
 
@@ -745,8 +745,8 @@ Partial Public Class ScriptEditControl
                 ' already handled this full stop.
                 If Not Me.mbFormVisible And KeyWithoutModifiers = Keys.OemPeriod And Not Me.mbIgnoreFullStop Then
                     Dim abType As Boolean = False
-                    bType = BlockType(rtfScript.SelectionStart, rtfScript, abType)
-                    If bType = ItemType.itToken Then
+                    nType = BlockType(rtfScript.SelectionStart, rtfScript, abType)
+                    If nType = ItemType.itToken Then
 
                         Dim vColInfo As Collection
                         vColInfo = Me.GetBlock(rtfScript.SelectionStart, rtfScript, True)
@@ -794,7 +794,7 @@ Partial Public Class ScriptEditControl
         '---------------------------------------------------------------------
 
         Dim colBlocks As Collection
-        Dim bTextStatus As ItemType
+        Dim nTextStatus As ItemType
         Dim sChar As String
 
         Try
@@ -848,9 +848,9 @@ Partial Public Class ScriptEditControl
                     If mbHighlightBlock Then
                         If rtfScript.SelectionLength = 0 Then
 
-                            bTextStatus = BlockType(rtfScript.SelectionStart, rtfScript)
+                            nTextStatus = BlockType(rtfScript.SelectionStart, rtfScript)
 
-                            If bTextStatus = ItemType.itToken Or bTextStatus = ItemType.itComment Then
+                            If nTextStatus = ItemType.itToken Or nTextStatus = ItemType.itComment Then
                                 colBlocks = Me.GetBlock(rtfScript.SelectionStart, rtfScript, False)
                                 sChar = Mid$(Me.rtfScript.Text, colBlocks.Item(1).StartPos, 1)
                                 ' Only blocks that start with a delimiter can be highlighted.

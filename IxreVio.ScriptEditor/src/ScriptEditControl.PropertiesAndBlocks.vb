@@ -404,7 +404,7 @@ Partial Public Class ScriptEditControl
     ''' Returns the run of letters and digits ending at vnStartPos, or "" when that position is not
     ''' inside a token. With text "ab cd" and vnStartPos 5 it returns "cd".
     ''' </summary>
-    Private Function sGetToken(ByVal voRTF As RichTextBox, ByVal mbStripLastKeyPressed As Boolean, ByVal vnStartPos As Integer) As String
+    Private Function sGetToken(ByVal voRTF As RichTextBox, ByVal vbStripLastKeyPressed As Boolean, ByVal vnStartPos As Integer) As String
 
         Dim nCounter As Long
         Dim sChar As String
@@ -422,7 +422,7 @@ Partial Public Class ScriptEditControl
 
         ' When the key just typed is already in the text, start one character back so that key is
         ' not part of the token.
-        If mbStripLastKeyPressed Then
+        If vbStripLastKeyPressed Then
             nCounter = vnStartPos - 1
         Else
             nCounter = vnStartPos
