@@ -174,7 +174,8 @@ Public Class ServerODBCImportOracle
                                 " from User_cons_columns, User_Constraints, " & _
                                 " User_Constraints pc where User_cons_columns.constraint_name = User_constraints.Constraint_name " & _
                                 " and user_constraints.r_constraint_name = pc.constraint_name  " & _
-                                " and user_constraints.CONSTRAINT_TYPE='R' and pc.TABLE_NAME='" & loTableHelper.TableName.Replace("'", "''") & "'"
+                                " and user_constraints.CONSTRAINT_TYPE='R' and pc.TABLE_NAME='" & loTableHelper.TableName.Replace("'", "''") & "'" & _
+                                " and user_constraints.TABLE_NAME <> pc.TABLE_NAME"
         End If
 
 

@@ -180,6 +180,7 @@ Public MustInherit Class DBServerOLEDBImportHandler
                         End If
                     Next
 
+                    If loColumnList.Count = 0 Then Continue For
                     loUniqueConstraint = New System.Data.UniqueConstraint(lsConstraintName, CType(loColumnList.ToArray(GetType(System.Data.DataColumn)), System.Data.DataColumn()))
                     Try
                         ' A constraint the table rejects is skipped so the remaining keys
