@@ -86,13 +86,7 @@ Public Class DynamicListMultiInfo
 		' No saved node means every lookup misses, so with DefaultUnSelected on nothing starts
 		' selected.
 		If voRoot Is Nothing Then Return Nothing
-		Return voRoot.SelectSingleNode("ITEM[@Value=" & psXPathLiteral(vsItemValue) & "]")
-	End Function
-
-	Private Function psXPathLiteral(ByVal vsValue As String) As String
-		If vsValue.IndexOf("""") < 0 Then Return """" & vsValue & """"
-		If vsValue.IndexOf("'") < 0 Then Return "'" & vsValue & "'"
-		Return "concat(""" & vsValue.Replace("""", """, '""', """) & """)"
+		Return voRoot.SelectSingleNode("ITEM[@Value=" & XPathLiteral(vsItemValue) & "]")
 	End Function
 
 	Protected Overrides Sub OnSave()

@@ -23,7 +23,7 @@ Friend Module modXML
 		Return voNode
 	End Function
 
-	Private Function XPathLiteral(ByVal vsValue As String) As String
+	Public Function XPathLiteral(ByVal vsValue As String) As String
 		If Not vsValue.Contains("""") Then Return """" & vsValue & """"
 		If Not vsValue.Contains("'") Then Return "'" & vsValue & "'"
 		Return "concat(""" & vsValue.Replace("""", """,'""',""") & """)"
