@@ -118,6 +118,52 @@ Public Class ScriptEditorTests
     End Sub
 
     <Fact>
+    Public Sub Replace_ReplacesOnlyFoundMatches_EachOnce()
+        SetScript("<SCRIPT><T>one two one</T></SCRIPT>")
+        Box.Select(0, 0)
+        CType(moEdit.Controls.Find("Search", True)(0), Button).PerformClick()
+        Dim oSearch As Form = OpenForm("frmSearch")
+        Dim oReplace As Button = CType(oSearch.Controls.Find("Replace", True)(0), Button)
+        oSearch.Controls.Find("SearchText", True)(0).Text = "one"
+        oSearch.Controls.Find("ReplaceText", True)(0).Text = "1"
+        Dim oTimer As New Timer With {.Interval = 200, .Enabled = True}
+        AddHandler oTimer.Tick, Sub()
+                                    Dim oBox As Form = OpenForm("MessageBoxForm")
+                                    If oBox IsNot Nothing Then oBox.Close()
+                                End Sub
+
+        ' Found, then the caret moved away: Replace searches on instead of writing at the caret.
+        CType(oSearch.Controls.Find("Find", True)(0), Button).PerformClick()
+        Box.Select(5, 0)
+        oReplace.PerformClick()
+        Assert.Equal("<SCRIPT><T>one two one</T></SCRIPT>", moEdit.oText.OuterXml)
+        Assert.Equal(8, Box.SelectionStart)
+
+        ' The text grows with each replacement made after the search wraps round, and a
+        ' Replace after Replace All finds nothing more.
+        SetScript("<SCRIPT><T>x x x x</T></SCRIPT>")
+        Box.Select(6, 0)
+        oSearch.Controls.Find("SearchText", True)(0).Text = "x"
+        oSearch.Controls.Find("ReplaceText", True)(0).Text = "yy"
+        CType(oSearch.Controls.Find("ReplaceAll", True)(0), Button).PerformClick()
+        oReplace.PerformClick()
+        Assert.Equal("<SCRIPT><T>yy yy yy yy</T></SCRIPT>", moEdit.oText.OuterXml)
+
+        ' Upward, a replacement that holds the search text is not found again.
+        SetScript("<SCRIPT><T>a a</T></SCRIPT>")
+        Box.Select(3, 0)
+        oSearch.Controls.Find("ReplaceText", True)(0).Text = "ba"
+        oSearch.Controls.Find("SearchText", True)(0).Text = "a"
+        CType(oSearch.Controls.Find("Combo1", True)(0), ComboBox).SelectedIndex = 2
+        For i As Integer = 1 To 3
+            oReplace.PerformClick()
+        Next
+        oTimer.Dispose()
+        oSearch.Close()
+        Assert.Equal("<SCRIPT><T>ba ba</T></SCRIPT>", moEdit.oText.OuterXml)
+    End Sub
+
+    <Fact>
     Public Sub ClickPastTheEndOfALineEndingInAToken_PutsTheCaretOnThatLine()
         ' As the template editor does: the script is set before its editor is shown.
         Dim oForm As New Form With {.StartPosition = FormStartPosition.Manual, .Location = New Point(0, 0)}

@@ -418,9 +418,9 @@ Public Class Search
             MsgBox("No replacement was made.  Search string cannot be empty.")
             mfrmSearchForm.Focus()
         Else
-            ' The first press only finds and selects. Text is replaced only after a search has
-            ' found a match or when the selection already equals the search text.
-            If mbFound = False And mseSearch.InternalControl.SelectedText <> mfrmSearchForm.SearchText.Text Then
+            ' The first press only finds and selects. Text is replaced only when the selection is
+            ' still the match a search found, or when it already equals the search text.
+            If (mbFound = False Or mseSearch.InternalControl.SelectionStart <> mnCurrentPos) And mseSearch.InternalControl.SelectedText <> mfrmSearchForm.SearchText.Text Then
                 nPos = pSearch()
                 If nPos = 0 Then
                     MsgBox("Search text is not found.", MsgBoxStyle.OkOnly, "Visual Scribe")
@@ -431,11 +431,13 @@ Public Class Search
                 mseSearch.TakeSnapshot(True)
 
                 mseSearch.InternalControl.SelectedText = mfrmSearchForm.ReplaceText.Text
+                ' Searching up, the caret goes back to the start of the replacement.
+                If mfrmSearchForm.Combo1.SelectedIndex = 2 Then mseSearch.InternalControl.SelectionStart -= Len(mfrmSearchForm.ReplaceText.Text)
 
                 ' Setting SelectedText leaves the caret after the inserted text with nothing
                 ' selected. Recording that position stops pSearch from taking it as a user move.
-                ' The next search then starts after the replacement, so replacement text that
-                ' contains the search string is not matched again.
+                ' The next search then starts beyond the replacement in the search's direction,
+                ' so replacement text that contains the search string is not matched again.
                 mnCurrentPos = mseSearch.InternalControl.SelectionStart
 
                 nPos = pSearch()
@@ -497,8 +499,12 @@ Public Class Search
                 mseSearch.InternalControl.SelectedText = mfrmSearchForm.ReplaceText.Text
                 mnCurrentPos = mseSearch.InternalControl.SelectionStart
                 nNumberOfReplaces += 1
+                ' After the wrap, replacements lie before the start, which moves with them.
+                If mbLoopComplete Then mnStartPos += Len(mfrmSearchForm.ReplaceText.Text) - Len(msSearch)
 
             Loop
+            ' No match is selected now, so the next Replace must search again.
+            pResetSearch()
             If nNumberOfReplaces = 1 Then
                 MsgBox(CStr(nNumberOfReplaces) & " replacement was made.")
             Else
