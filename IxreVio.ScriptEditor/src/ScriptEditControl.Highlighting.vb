@@ -266,6 +266,7 @@ Partial Public Class ScriptEditControl
 
       ' Restore the scroll position
       SetScrollInfo(voRTF.Handle.ToInt32(), SB_VERT, oPos, True)
+      SendMessage(voRTF.Handle.ToInt32(), WM_VSCROLL, (oPos.nPos << 16) Or SB_THUMBPOSITION, 0)
       ' Repaint so the text matches the restored scroll position.
       voRTF.Invalidate()
     End If

@@ -523,7 +523,8 @@ Partial Public Class ScriptEditControl
 
     Private Sub RemoveFullStopFromDropDownList()
 
-        mfrmCurrent.SetFullStopInList(False, "")
+        ' The full stop is only ever added to the top-level list.
+        CType(mcolForms(1), frmList).SetFullStopInList(False, "")
 
     End Sub
 

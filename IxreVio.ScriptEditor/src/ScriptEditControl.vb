@@ -117,6 +117,10 @@ Partial Public Class ScriptEditControl
             ByRef lpScrollInfo As SCROLLINFO, _
             ByVal fReDraw As Short) As Integer
 
+    Private Declare Auto Function SendMessage Lib "user32" _
+            (ByVal hwnd As Integer, ByVal wMsg As Integer, _
+            ByVal wParam As Integer, ByVal lParam As Integer) As Integer
+
     Private Declare Sub Sleep Lib "kernel32" _
     Alias "Sleep" (ByVal dwMilliseconds As Long)
 
@@ -128,6 +132,11 @@ Partial Public Class ScriptEditControl
     ''' SB_VERT selects the vertical scroll bar of the window.
     ''' </summary>
     Private Const SB_VERT As Integer = &H1
+    ''' <summary>
+    ''' WM_VSCROLL with SB_THUMBPOSITION scrolls the text itself; SetScrollInfo moves only the bar.
+    ''' </summary>
+    Private Const WM_VSCROLL As Integer = &H115
+    Private Const SB_THUMBPOSITION As Integer = 4
 
     ' Identifies formatted nodes in the XML structure
     Private mbMarkAllNodes As Boolean = False
