@@ -688,8 +688,9 @@ Public Class Element
 			mbCreate = True
 		End If
 
-		' A ScriptOutputDirect is never wrapped in a new output.
-		If mbCreate And Not TypeOf voScriptOutput Is ScriptOutputDirect Then
+		' A ScriptOutputDirect is not wrapped in a new output, except by a test script, which
+		' always gets a fresh output of its own.
+		If mbCreate And (Not vbUseExistingOutputTarget Or Not TypeOf voScriptOutput Is ScriptOutputDirect) Then
 			moOut = poCreateOutput(voScriptOutput, vbUseExistingOutputTarget, False)
 		Else
 			moOut = voScriptOutput
@@ -711,7 +712,7 @@ Public Class Element
 			End If
 		End If
 		' Only outputs created here are detached from their parent.
-		If mbCreate Then
+		If Not moNewScript Is voScriptOutput Then
 			moNewScript.fClearParent()
 		End If
 		Return moNewScript
@@ -1295,7 +1296,8 @@ Public Class Element
 			moCustom = New CustomProperty(modXML.AddSingleNode(moXML, "CUSTOM"))
 
 			moSICol = moScriptTemplate.fTemplate().SubElementsList(Me)
-			' Templates without sub-elements leave the sub-element collections as Nothing.
+			' Template types return an empty list when they have no sub-elements; only a list of
+			' Nothing leaves the sub-element collections as Nothing.
 			If Not moSICol Is Nothing Then
 				mcolSubElement = New Collection
 				mcolSubElementNode = New Collection

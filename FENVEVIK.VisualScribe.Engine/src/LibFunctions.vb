@@ -59,6 +59,9 @@ Public Class LibFunctions
   Public Function Key(ByVal vnIndex As Short) As String
     Key = mcolFunctions.Key(vnIndex)
   End Function
+  Friend Sub fRekey(ByVal vsOldKey As String, ByVal vsNewKey As String)
+    mcolFunctions.ReKey(vsOldKey, vsNewKey)
+  End Sub
 
 
   '*****************************************************************************************************
@@ -118,6 +121,7 @@ Public Class LibFunction
       If Value <> Name Then
         loFunc = moFunctions.Item(Value)
         If loFunc Is Nothing Then
+          moFunctions.fRekey(Name, Value)
           Call modXML.SetAttribute(moXML, "Name", Value)
           moFunctions.Library.foLibraries.fPopulateFunctionsFinder()
         End If
