@@ -325,8 +325,8 @@ Public Class ServerOLEDBImportSQLServer
             Case roType Is GetType(DateTime) 'vDateTime 
                 ' the schema table TO BE buggy -- it returns a column size of 16, but really they are 8!
                 If rnColSize = 16 And rnPrecision = 16 Then
-                    ' Any DateTime column not reported as size 16 with precision 16 is set to
-                    ' 16.
+                    ' 6 marks a smalldatetime for ServerGenSQLServer.GetFieldInfo. Any other
+                    ' DateTime column is set to 16.
                     rnColSize = 6
                 Else
                     rnColSize = 16
