@@ -220,7 +220,7 @@ Friend Module modMainGUI
             Try
                 DestroyIcon(lhIcon)
             Catch ex As EntryPointNotFoundException
-                ' No user32 under Mono: the handle is then left to Mono.
+                ' Mono's user32 has no DestroyIcon: the handle is then left to Mono.
             End Try
         End Try
     End Sub

@@ -56,7 +56,7 @@ Friend Class clsParserIF2
         ' Now convert the result to lowercase, outside quoted literals, to standardize
         Dim nd_test As System.Xml.XmlNode = Nothing
         ' Lowercasing lets "TRUE" or "True" reach the test as "true".
-        Dim sCondition As String = LowerOutsideLiterals(ovRes.Script())
+        Dim sCondition As String = psLowerOutsideLiterals(ovRes.Script())
         Select Case sCondition
             Case ""
                 Err.Raise(vbObjectError, , "No boolean condition provided for 'IF'")
@@ -88,23 +88,23 @@ Friend Class clsParserIF2
         NativeType = "__IF"
     End Function
 
-    Private Shared Function LowerOutsideLiterals(ByVal vsText As String) As String
-        Dim sb As New System.Text.StringBuilder(vsText.Length)
+    Private Shared Function psLowerOutsideLiterals(ByVal vsText As String) As String
+        Dim oText As New System.Text.StringBuilder(vsText.Length)
         Dim bInQuote As Boolean = False
         Dim cQuote As Char = " "c
-        For Each c As Char In vsText
+        For Each cNext As Char In vsText
             If bInQuote Then
-                sb.Append(c)
-                If c = cQuote Then bInQuote = False
-            ElseIf c = "'"c OrElse c = """"c Then
+                oText.Append(cNext)
+                If cNext = cQuote Then bInQuote = False
+            ElseIf cNext = "'"c OrElse cNext = """"c Then
                 bInQuote = True
-                cQuote = c
-                sb.Append(c)
+                cQuote = cNext
+                oText.Append(cNext)
             Else
-                sb.Append(Char.ToLower(c))
+                oText.Append(Char.ToLower(cNext))
             End If
         Next
-        Return sb.ToString()
+        Return oText.ToString()
     End Function
     Public Overrides Sub InitFromValues(ByVal voObject As ParserValueObject)
         'Nothing

@@ -320,7 +320,6 @@ Imports FENVEVIK.VisualScribe.Utility.Utility
                     ' empty DBName. Only the table name is used as a restriction; the owner is
                     ' left open.
                     Dim voRetryTableName As New DBTable.DataTableName(voHelper.TableName, voHelper.Owner, "")
-                    Dim vsRetryTableName As String = RelatedGenHandler.GetSQLFormattedTableName(voRetryTableName)
                     ' This flag switches the column loop below to the positional OLE DB schema
                     ' layout.
                     vbNoAutoIncrementColumns = True
@@ -448,34 +447,34 @@ Imports FENVEVIK.VisualScribe.Utility.Utility
                         End If
                     End If
 
-                        If Not (voColumnDefn Is Nothing) Then
-                            'Verify Type is correct
-                            voColumnDefn.DataType = voColumnType
-                            'Verify Allow DB null
-                            voColumnDefn.AllowDBNull = vbAllowDBNull
-                            voColumnDefn.AutoIncrement = vbAutoIncrement
-                            ' Seed and step are always 1, whatever the database uses.
-                            voColumnDefn.AutoIncrementSeed = 1
-                            voColumnDefn.AutoIncrementStep = 1
-                            'Vital Column Sizes and precision
-                            Try
-                                FieldDataType.ColumnSize(voColumnDefn) = vnColSize
+                    If Not (voColumnDefn Is Nothing) Then
+                        'Verify Type is correct
+                        voColumnDefn.DataType = voColumnType
+                        'Verify Allow DB null
+                        voColumnDefn.AllowDBNull = vbAllowDBNull
+                        voColumnDefn.AutoIncrement = vbAutoIncrement
+                        ' Seed and step are always 1, whatever the database uses.
+                        voColumnDefn.AutoIncrementSeed = 1
+                        voColumnDefn.AutoIncrementStep = 1
+                        'Vital Column Sizes and precision
+                        Try
+                            FieldDataType.ColumnSize(voColumnDefn) = vnColSize
 
-                            Catch
-                            End Try
+                        Catch
+                        End Try
 
-                            FieldDataType.Precision(voColumnDefn) = vnPrecision
+                        FieldDataType.Precision(voColumnDefn) = vnPrecision
 
-                            FieldDataType.Scale(voColumnDefn) = vnScale
+                        FieldDataType.Scale(voColumnDefn) = vnScale
 
-                            'keep the original database type if one was given
-                            If Not vsOrigType = "" Then
-                                FieldDataType.OriginalType(voColumnDefn, RelatedGenHandler) = vsOrigType
-                            End If
-
-                            'Add to table
-                            voTable.Columns.Add(voColumnDefn)
+                        'keep the original database type if one was given
+                        If Not vsOrigType = "" Then
+                            FieldDataType.OriginalType(voColumnDefn, RelatedGenHandler) = vsOrigType
                         End If
+
+                        'Add to table
+                        voTable.Columns.Add(voColumnDefn)
+                    End If
                 End With
             Next vdr
 

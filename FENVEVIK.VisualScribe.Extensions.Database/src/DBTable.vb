@@ -281,13 +281,13 @@ Imports FENVEVIK.VisualScribe.Engine
                     List.Remove(voIndex)
                 End If
             End Sub
-            ''' <summary>
-            ''' Removals go through List, including RemoveAt inherited from CollectionBase, so
-            ''' each one also rewrites the stored index XML.
-            ''' </summary>
             Protected Overrides Sub OnRemove(ByVal index As Integer, ByVal value As Object)
                 MyBase.OnRemove(index, value)
             End Sub
+            ''' <summary>
+            ''' Removals go through List, including RemoveAt inherited from CollectionBase, so
+            ''' each one also rewrites the stored index XML once it is done.
+            ''' </summary>
             Protected Overrides Sub OnRemoveComplete(ByVal index As Integer, ByVal value As Object)
                 MyBase.OnRemoveComplete(index, value)
                 fSave()

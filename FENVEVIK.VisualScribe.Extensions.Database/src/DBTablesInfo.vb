@@ -206,7 +206,6 @@ Imports FENVEVIK.VisualScribe.Engine
         Do While loTables.Count > 0
 
             loTable = CType(loTables.Item(1), DataTable)
-            Dim loSetEnd As DataTable = loTable
             Dim loVisited As New Collection
             loVisited.Add(loTable, loTable.TableName)
 

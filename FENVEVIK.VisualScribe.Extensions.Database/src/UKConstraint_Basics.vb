@@ -68,9 +68,9 @@ Friend Class UKConstraint_Basics
         ConstraintInfo.GenerateFor().SetWarningScript(voScript)
         Dim uc As UniqueConstraint = ConstraintInfo.Constraint
         Try
-        ' All of the functions below read uc, so they need a key from the enclosing .UNIQUEKEYS or
-        ' .PRIMARYKEY loop.
-        If uc Is Nothing Then voScript.ScriptError("This function is only valid inside the .UNIQUEKEYS or .PRIMARYKEY loop of the related table.")
+            ' All of the functions below read uc, so they need a key from the enclosing .UNIQUEKEYS
+            ' or .PRIMARYKEY loop.
+            If uc Is Nothing Then voScript.ScriptError("This function is only valid inside the .UNIQUEKEYS or .PRIMARYKEY loop of the related table.")
             Try
                 ' Option Compare Text makes these function name matches case-insensitive.
                 Select Case vsFunction

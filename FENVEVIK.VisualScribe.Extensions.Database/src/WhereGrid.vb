@@ -742,8 +742,8 @@ Friend Class WhereGrid
                     If moMDInfo.Type = DataGridViewHitTestType.RowHeader Then
                         Dim oView As DataView = DirectCast(Me.DataSource, DataView)
                         If moMDInfo.RowIndex < oView.Count Then
-                            Dim loDragRow As DataRowView = oView(moMDInfo.RowIndex)
-                            Me.DoDragDrop(loDragRow, DragDropEffects.Move)
+                            Dim oDragRow As DataRowView = oView(moMDInfo.RowIndex)
+                            Me.DoDragDrop(oDragRow, DragDropEffects.Move)
                         End If
                     End If
                 End If
@@ -757,9 +757,9 @@ Friend Class WhereGrid
     Private Sub WhereGrid_DragOver(ByVal sender As Object, ByVal e As System.Windows.Forms.DragEventArgs) Handles Me.DragOver
         Try
             'If the constrained list contains this object
-            Dim loDragRow As DataRowView = poGetDragRow(e)
+            Dim oDragRow As DataRowView = poGetDragRow(e)
 
-            If Not loDragRow Is Nothing Then
+            If Not oDragRow Is Nothing Then
                 Dim pt As Point = Me.PointToClient(New Point(e.X, e.Y))
                 Dim hti As DataGridView.HitTestInfo = Me.HitTest(pt.X, pt.Y)
                 If Not hti.Equals(DataGridView.HitTestInfo.Nowhere) AndAlso hti.Type = DataGridViewHitTestType.RowHeader Then
@@ -777,12 +777,12 @@ Friend Class WhereGrid
         'See if the data should be dropped at this point
 
         If e.Data.GetDataPresent(GetType(DataRowView)) Then
-            Dim loDragRow As DataRowView = DirectCast(e.Data.GetData(GetType(DataRowView)), DataRowView)
+            Dim oDragRow As DataRowView = DirectCast(e.Data.GetData(GetType(DataRowView)), DataRowView)
             ' Only rows dragged from this grid's own table are accepted.
-            If loDragRow.Row.Table Is DirectCast(Me.DataSource, DataView).Table Then
+            If oDragRow.Row.Table Is DirectCast(Me.DataSource, DataView).Table Then
                 Dim pt As Point = Me.PointToClient(New Point(e.X, e.Y))
                 Dim hti As DataGridView.HitTestInfo = Me.HitTest(pt.X, pt.Y)
-                Return loDragRow
+                Return oDragRow
             End If
         End If
         Return Nothing
@@ -790,9 +790,9 @@ Friend Class WhereGrid
 
     Private Sub WhereGrid_DragDrop(ByVal sender As Object, ByVal e As System.Windows.Forms.DragEventArgs) Handles Me.DragDrop
         Try
-            Dim loDragRow As DataRowView = poGetDragRow(e)
+            Dim oDragRow As DataRowView = poGetDragRow(e)
 
-            If Not loDragRow Is Nothing Then
+            If Not oDragRow Is Nothing Then
                 ' IsOKToUpdate reads False while rows are cleared and re-added. The add handler is
                 ' detached so the re-added rows are not taken for new free-text entries.
                 mbOKToUpdate = False
@@ -801,7 +801,7 @@ Friend Class WhereGrid
                     Dim pt As Point = Me.PointToClient(New Point(e.X, e.Y))
                     Dim hti As DataGridView.HitTestInfo = Me.HitTest(pt.X, pt.Y)
                     If Not hti.Equals(DataGridView.HitTestInfo.Nowhere) Then
-                        Dim oRow As DataRow = loDragRow.Row
+                        Dim oRow As DataRow = oDragRow.Row
                         Dim oTable As DataTable = oRow.Table
                         ' The drop target is the current row, which DragOver moves to the hovered
                         ' row.

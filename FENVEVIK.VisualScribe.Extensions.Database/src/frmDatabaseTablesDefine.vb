@@ -283,7 +283,7 @@ Friend Class frmDatabaseTablesDefine
     End Sub
 
     Private Sub pGetDBConnection()
-        ' Any error in these two assignments is ignored rather than raised.
+        ' Any error in these assignments is ignored rather than raised.
         On Error Resume Next
         moDB = Nothing
         moDBInfo = Nothing
@@ -795,9 +795,6 @@ Friend Class frmDatabaseTablesDefine
                     ovarname = New DBTable.DataTableName
                     otableHelper = New DBTable.DataTableHelper(otable)
                     ovarname.SetTableName(otableHelper)
-                    Dim osOldName As String = otableHelper.TableName
-                    Dim osOldOwner As String = otableHelper.Owner
-                    Dim osOldDBName As String = otableHelper.DBName
 
                     Try
                         ' The old table is renamed and its owner and DB name cleared before
@@ -829,7 +826,7 @@ Friend Class frmDatabaseTablesDefine
                     Finally
                         ucEditTables.AnswerEvents()
                         ucEditTables.SelectTable(onew)
-                        pRestoreTableName(otable, osOldName, osOldOwner, osOldDBName)
+                        pRestoreTableName(otable, ovarname)
                     End Try
 
                     If Not onew Is Nothing Then
@@ -932,9 +929,6 @@ Friend Class frmDatabaseTablesDefine
             Dim onew As DataTable
             Dim otableHelper As DBTable.DataTableHelper
             Dim oloc As Point
-            Dim osOldName As String = ""
-            Dim osOldOwner As String = ""
-            Dim osOldDBName As String = ""
 
             ovartabs = poGetTablesAndViews()
 
@@ -991,9 +985,6 @@ Friend Class frmDatabaseTablesDefine
 
                             ovartabImport = New DBTable.DataTableName
                             otableHelper = New DBTable.DataTableHelper(otable)
-                            osOldName = otableHelper.TableName
-                            osOldOwner = otableHelper.Owner
-                            osOldDBName = otableHelper.DBName
                             ovartabImport.SetTableName(otableHelper)
 
                             pRemoveFKs(otable)
@@ -1013,7 +1004,7 @@ Friend Class frmDatabaseTablesDefine
                                     moTables.Tables.Remove(otable)
                                 End If
                             End If
-                            pRestoreTableName(otable, osOldName, osOldOwner, osOldDBName)
+                            pRestoreTableName(otable, ovartabImport)
 
 
                             ocolTablesToRefresh.Remove(1)
@@ -1022,7 +1013,7 @@ Friend Class frmDatabaseTablesDefine
                     Catch ex As Exception
                         ' The error is logged and rethrown to the outer Catch, which shows it;
                         ' the Finally first restores events and visibility of the layout.
-                        pRestoreTableName(otable, osOldName, osOldOwner, osOldDBName)
+                        pRestoreTableName(otable, ovartabImport)
                         LogAndThrow(ex)
                     Finally
                         ucEditTables.AnswerEvents()
@@ -1046,16 +1037,15 @@ Friend Class frmDatabaseTablesDefine
     End Sub
 
     ''' <summary>
-    ''' A table still in the list after a refresh attempt gets its name, owner and DB name back.
+    ''' A table still in the list after a refresh attempt gets back the name, owner and DB name
+    ''' saved before it.
     ''' </summary>
-    Private Sub pRestoreTableName(ByVal voTable As DataTable, ByVal vsName As String, ByVal vsOwner As String, ByVal vsDBName As String)
+    Private Sub pRestoreTableName(ByVal voTable As DataTable, ByVal voOldName As DBTable.DataTableName)
         Dim otableHelper As DBTable.DataTableHelper
 
-        If Not voTable Is Nothing AndAlso moTables.Tables.Contains(voTable) Then
+        If Not voTable Is Nothing AndAlso Not voOldName Is Nothing AndAlso moTables.Tables.Contains(voTable) Then
             otableHelper = New DBTable.DataTableHelper(voTable)
-            otableHelper.TableName = vsName
-            otableHelper.Owner = vsOwner
-            otableHelper.DBName = vsDBName
+            otableHelper.SetTableName(voOldName)
             ucEditTables.RefreshTable(voTable)
         End If
     End Sub

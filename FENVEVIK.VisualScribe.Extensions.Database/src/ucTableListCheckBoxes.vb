@@ -8,7 +8,7 @@ Partial Public Class ucTableListCheckBoxes
     Protected moVar As VarDefinition
     Private moDesign As DesignTimeSettingsWithTableSelect
     Private msConfigKey As String = "ITEMS"
-    Private mlPopulating As Boolean = False
+    Private mbPopulating As Boolean = False
 
     Public Event DataChanged(ByVal sender As Object, ByVal e As System.EventArgs) Implements FENVEVIK.VisualScribe.Utility.IDesignProperty.DataChanged
 
@@ -82,9 +82,9 @@ Partial Public Class ucTableListCheckBoxes
                 Catch ex As Exception
                     llExist = False
                 End Try
-                mlPopulating = True
+                mbPopulating = True
                 lnIndex = lstItems.Items.Add(New GenericListItem(loItem.Name, loItem), llExist)
-                mlPopulating = False
+                mbPopulating = False
                 If llExist Then
                     'Remove from collections where we store what is supposed to be there
                     loFieldsInRef.Remove(loItem.Key)
@@ -110,7 +110,7 @@ Partial Public Class ucTableListCheckBoxes
         Dim loItem As GenericListItem
         Dim loVarDef As VarDefinition
         Try
-            If e.Index > -1 AndAlso Not mlPopulating Then
+            If e.Index > -1 AndAlso Not mbPopulating Then
                 loItem = CType(lstItems.Items(e.Index), GenericListItem)
                 loVarDef = CType(loItem.Value, VarDefinition)
                 ' ItemCheck fires before the checked state changes, so NewValue is the state to

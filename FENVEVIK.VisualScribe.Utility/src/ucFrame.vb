@@ -15,8 +15,8 @@ Public Class ucFrame
     ''' calling the base background painting.
     ''' </summary>
     Protected Overrides Sub OnPaintBackground(ByVal pevent As System.Windows.Forms.PaintEventArgs)
-        Using backBrush As New System.Drawing.SolidBrush(Me.BackColor)
-            pevent.Graphics.FillRectangle(backBrush, Me.DisplayRectangle)
+        Using oBrush As New System.Drawing.SolidBrush(Me.BackColor)
+            pevent.Graphics.FillRectangle(oBrush, Me.DisplayRectangle)
         End Using
         ControlPaint.DrawBorder(pevent.Graphics, Me.DisplayRectangle, Me.BackColor, ButtonBorderStyle.Outset)
     End Sub
